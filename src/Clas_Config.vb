@@ -8,7 +8,7 @@ Public Class Clas_Config
     ''' </summary>
     Public Shared Sub Initialize_Schema_Name_Integration(Optional Tabela_Config As String = "")
 
-        With Falcon_Sup.Clas_Main.Integracao
+        With New Falcon_Sup.Clas_Main.Integracao
             .BD_Imob = Falcon_Sup.Clas_MySQL.Get_Config("integracao.bd.imob", "", Falcon_Sup.Clas_Main.Integracao.BD_Falcon, Tabela_Config)
             .BD_FatD = Falcon_Sup.Clas_MySQL.Get_Config("integracao.bd.fatd", "", Falcon_Sup.Clas_Main.Integracao.BD_Falcon, Tabela_Config)
             .BD_Vida = Falcon_Sup.Clas_MySQL.Get_Config("integracao.bd.vida", "", Falcon_Sup.Clas_Main.Integracao.BD_Falcon, Tabela_Config)

@@ -304,6 +304,17 @@ Partial Public Class Clas_Pad_Pesq
 
     End Sub
 
+    Public Shared Sub Id_Sub_Tabelas_LostFocus(ByVal sender As Object, ByVal pId As Double, ByRef pCampos() As System.Windows.Forms.Control, Optional ByVal pstr_Criterio As String = "")
+        ' Looks up the typed id in the general schema when it is positive and differs from pId.
+        If IIf(IsNumeric(sender.Text), sender.Text, 0) > 0 Then
+            If pId <> Convert.ToDouble(sender.Text) Then
+                Localizar_Tabela_Padrao_1(Convert.ToDouble(sender.Text), Get_Table_Name(sender.Name.ToString), pCampos, "Geral", Clas_Main.Integracao.BD_Falcon)
+            End If
+        ElseIf sender.Text.ToString.Trim.Length = 0 Then
+            sender.Text = "0"
+        End If
+    End Sub
+
 
     '-------------------------------------------------------------------------------------------------------
     '-------------------------------------------------------------------------------------------------------

@@ -1107,4 +1107,41 @@ Partial Public Module Mod_Business_Rules
 
 #End Region
 
+#Region "Estrutura do Ponto Notável"
+    ''' <summary>
+    ''' Verifica se o ponto notável possui unidade transformadora que atenda ao critério extra
+    ''' (vazio para qualquer unidade).
+    ''' </summary>
+    Public Function IsValid_Notable_Point_Tranformer_Unit(ByVal Id_Notable_Point As Double, ByVal Criterion As String) As Boolean
+        Return Valid_Registry_Table("`id`", Clas_Objetos.CO_View_Un_Transformador, Get_Criterion_Notable_Point_Strucutre(Id_Notable_Point) & IIf(Criterion.Trim.Length > 0, " AND " & Criterion, ""), Clas_Main.Integracao.BD_Falcon)
+    End Function
+
+    ''' <summary>
+    ''' Verifica se o ponto notável não possui segmento de baixa tensão que atenda ao critério
+    ''' extra (vazio para qualquer segmento).
+    ''' </summary>
+    Public Function IsValid_Notable_Point_Not_Segment_Low_Voltage(ByVal Id_Notable_Point As Double, ByVal Criterion As String) As Boolean
+        Return Not Valid_Registry_Table("`id`", Clas_Objetos.CO_View_Segmento_Baixa_Tensao, Get_Criterion_Notable_Point_Segment(Id_Notable_Point) & IIf(Criterion.Trim.Length > 0, " AND " & Criterion, ""), Clas_Main.Integracao.BD_Falcon)
+    End Function
+
+    ''' <summary>
+    ''' Verifica se o ponto notável não possui segmento de média tensão que atenda ao critério
+    ''' extra (vazio para qualquer segmento).
+    ''' </summary>
+    Public Function IsValid_Notable_Point_Not_Segment_Medium_Voltage(ByVal Id_Notable_Point As Double, ByVal Criterion As String) As Boolean
+        Return Not Valid_Registry_Table("`id`", Clas_Objetos.CO_View_Segmento_Media_Tensao, Get_Criterion_Notable_Point_Segment(Id_Notable_Point) & IIf(Criterion.Trim.Length > 0, " AND " & Criterion, ""), Clas_Main.Integracao.BD_Falcon)
+    End Function
+
+    ''' <summary>
+    ''' Verifica se a conexão secundária da unidade transformadora tem ao menos as fases do tipo de
+    ''' fase/conexão informado pela sigla.
+    ''' </summary>
+    Public Function IsValid_Type_Connection_Phase_Secondary_Transformer(ByVal Txt_Sg_Phase_Connect As TextBox, ByVal Txt_Id_Un_Transformador As TextBox) As Boolean
+        Dim Id_Secondary As Double = CDbl(Get_Value_Field_Table("`id_tipo_fase_conexao_secundaria`", Clas_Objetos.CO_View_Un_Transformador, "`id` = " & Val(Txt_Id_Un_Transformador.Text), 0, Clas_Main.Integracao.BD_Falcon, False, True))
+        Dim Quantity_Secondary As Integer = CInt(Get_Value_Field_Table("`qt_fases`", Clas_Objetos.CO_Table_Tipo_Fase_Conexao, "`id` = " & Id_Secondary, 0, Clas_Main.Integracao.BD_Falcon, False, True))
+        Dim Quantity_Meterage As Integer = CInt(Get_Value_Field_Table("`qt_fases`", Clas_Objetos.CO_Table_Tipo_Fase_Conexao, "`sigla` = '" & Set_String_MySql(Txt_Sg_Phase_Connect.Text, False) & "'", 0, Clas_Main.Integracao.BD_Falcon, False, True))
+        Return Id_Secondary > 0 AndAlso Quantity_Secondary >= Quantity_Meterage
+    End Function
+#End Region
+
 End Module
