@@ -1,0 +1,43 @@
+''' <summary>
+''' Answers the dialogs a job opens (message boxes, search windows) as a person would: a WinForms
+''' timer, running inside the dialog's own message loop, hands each new form to the answer
+''' given, then closes it (a modal one with DialogResult.OK).
+''' </summary>
+Public Module Ui
+
+    ''' <summary>Title and texts of each form answered by the last Run_Answering.</summary>
+    Public ReadOnly Messages As New List(Of String)
+
+    Public Sub Run_Answering(ByVal Action As Action, Optional ByVal Answer As Action(Of Form) = Nothing)
+        Dim Before As New List(Of Form)(Application.OpenForms.Cast(Of Form)())
+        Dim Seen As New HashSet(Of Form)
+        Messages.Clear()
+        Using Timer As New Timer With {.Interval = 100}
+            AddHandler Timer.Tick,
+                Sub()
+                    For Each Open As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                        If Before.Contains(Open) OrElse Seen.Contains(Open) OrElse Not Open.Visible Then Continue For
+                        Seen.Add(Open)
+                        Messages.Add(Open.Text & ": " & Form_Text(Open))
+                        If Answer IsNot Nothing Then Answer(Open)
+                        If Not Open.IsDisposed AndAlso Open.Visible Then
+                            If Open.Modal Then Open.DialogResult = DialogResult.OK Else Open.Close()
+                        End If
+                    Next
+                End Sub
+            Timer.Start()
+            Action()
+            Timer.Stop()
+        End Using
+    End Sub
+
+    ''' <summary>The texts a form shows: its controls', and the text fields of a message box that paints its own text.</summary>
+    Private Function Form_Text(ByVal Open As Form) As String
+        Dim Texts As New List(Of String)(Open.Controls.Cast(Of Control)().Select(Function(C) C.Text))
+        For Each Field As Reflection.FieldInfo In Open.GetType().GetFields(Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+            If Field.FieldType Is GetType(String) Then Texts.Add(CStr(Field.GetValue(Open)))
+        Next
+        Return String.Join(" ", Texts)
+    End Function
+
+End Module
