@@ -112,21 +112,12 @@ Public Class Frm_Cadastro_Tabela_Pesquisa
         dgv_Columns.Columns("column_friend").AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill
 
         lbl_Status.Name = "lbl_Status"
-        lbl_Status.Dock = DockStyle.Fill
-        lbl_Status.TextAlign = ContentAlignment.MiddleLeft
         btn_Save.Name = "btn_Save"
         btn_Save.Text = "Salvar"
-        btn_Save.Dock = DockStyle.Right
-        btn_Save.Width = 100
         btn_Close.Name = "btn_Close"
         btn_Close.Text = "Fechar"
-        btn_Close.Dock = DockStyle.Right
-        btn_Close.Width = 100
         pnl_Bottom.Name = "pnl_Bottom"
-        pnl_Bottom.Dock = DockStyle.Bottom
-        pnl_Bottom.Height = 34
-        pnl_Bottom.Padding = New Padding(3)
-        pnl_Bottom.Controls.AddRange(New Control() {lbl_Status, btn_Save, btn_Close})
+        Lay_Bottom_Bar(pnl_Bottom, lbl_Status, btn_Save, btn_Close)
 
         Controls.AddRange(New Control() {dgv_Columns, pnl_Top, pnl_Bottom})
         CancelButton = btn_Close

@@ -185,21 +185,12 @@ Public Class Frm_Pesquisa_Simples
         dgv_Search.RowHeadersVisible = False
 
         lbl_Count.Name = "lbl_Count"
-        lbl_Count.Dock = DockStyle.Fill
-        lbl_Count.TextAlign = ContentAlignment.MiddleLeft
         btn_Select.Name = "btn_Select"
         btn_Select.Text = "Selecionar"
-        btn_Select.Dock = DockStyle.Right
-        btn_Select.Width = 100
         btn_Close.Name = "btn_Close"
         btn_Close.Text = "Fechar"
-        btn_Close.Dock = DockStyle.Right
-        btn_Close.Width = 100
         pnl_Bottom.Name = "pnl_Bottom"
-        pnl_Bottom.Dock = DockStyle.Bottom
-        pnl_Bottom.Height = 34
-        pnl_Bottom.Padding = New Padding(3)
-        pnl_Bottom.Controls.AddRange(New Control() {lbl_Count, btn_Select, btn_Close})
+        Lay_Bottom_Bar(pnl_Bottom, lbl_Count, btn_Select, btn_Close)
 
         ' The grid comes first in the z-order so that it takes the room the docked bars leave.
         Controls.AddRange(New Control() {dgv_Search, flp_Combo_Filters, flp_Filter, pnl_Bottom})

@@ -97,17 +97,10 @@ Public Class Frm_Visualiza_Auditoria
         dgv_Audit.Columns("ds_alteracao").AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill
 
         lbl_Status.Name = "lbl_Status"
-        lbl_Status.Dock = DockStyle.Fill
-        lbl_Status.TextAlign = ContentAlignment.MiddleLeft
         btn_Close.Name = "btn_Close"
         btn_Close.Text = "Fechar"
-        btn_Close.Dock = DockStyle.Right
-        btn_Close.Width = 100
         pnl_Bottom.Name = "pnl_Bottom"
-        pnl_Bottom.Dock = DockStyle.Bottom
-        pnl_Bottom.Height = 34
-        pnl_Bottom.Padding = New Padding(3)
-        pnl_Bottom.Controls.AddRange(New Control() {lbl_Status, btn_Close})
+        Lay_Bottom_Bar(pnl_Bottom, lbl_Status, btn_Close)
 
         Controls.AddRange(New Control() {dgv_Audit, lbl_Title, pnl_Bottom})
         CancelButton = btn_Close
