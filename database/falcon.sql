@@ -83,6 +83,232 @@ CREATE TABLE `search_setting` (
 -- ==== end Projects, warehouse, patrimony (G1-G7): tables and procedures ====
 
 -- ==== Service orders (H1-H8): tables and procedures ====
+-- Types the service orders read (id, sigla, descricao); shared with the registration forms.
+CREATE TABLE IF NOT EXISTS `tipo_situacao_os` (`id` INT AUTO_INCREMENT PRIMARY KEY);
+ALTER TABLE `tipo_situacao_os` ADD COLUMN IF NOT EXISTS `sigla` VARCHAR(20) NULL, ADD COLUMN IF NOT EXISTS `descricao` VARCHAR(120) NULL, ADD COLUMN IF NOT EXISTS `ativo` TINYINT NOT NULL DEFAULT 1;
+INSERT IGNORE INTO `tipo_situacao_os` (`id`, `sigla`, `descricao`) VALUES (1, 'INC', 'Incluída'), (2, 'CON', 'Concluída'), (3, 'CAN', 'Cancelada');
+CREATE TABLE IF NOT EXISTS `tipo_situacao_sub_os` (`id` INT AUTO_INCREMENT PRIMARY KEY);
+ALTER TABLE `tipo_situacao_sub_os` ADD COLUMN IF NOT EXISTS `sigla` VARCHAR(20) NULL, ADD COLUMN IF NOT EXISTS `descricao` VARCHAR(120) NULL, ADD COLUMN IF NOT EXISTS `ativo` TINYINT NOT NULL DEFAULT 1;
+INSERT IGNORE INTO `tipo_situacao_sub_os` (`id`, `sigla`, `descricao`) VALUES
+  (1, 'PEN', 'Pendente'), (2, 'EPR', 'Enviada para projeto'), (3, 'FPR', 'Projeto encerrado'),
+  (4, 'LIB', 'Liberada para operação'), (5, 'EOP', 'Em operação'), (6, 'FOP', 'Fim da operação'),
+  (7, 'APR', 'Aprovada'), (8, 'REP', 'Reprovada'), (9, 'CAN', 'Cancelada');
+CREATE TABLE IF NOT EXISTS `tipo_km_movimento` (`id` INT AUTO_INCREMENT PRIMARY KEY);
+ALTER TABLE `tipo_km_movimento` ADD COLUMN IF NOT EXISTS `sigla` VARCHAR(20) NULL, ADD COLUMN IF NOT EXISTS `descricao` VARCHAR(120) NULL, ADD COLUMN IF NOT EXISTS `ativo` TINYINT NOT NULL DEFAULT 1;
+INSERT IGNORE INTO `tipo_km_movimento` (`id`, `sigla`, `descricao`) VALUES
+  (1, 'ZI', 'Zero início'), (2, 'ZF', 'Zero finalizado'), (3, 'KI', 'Quilometragem inicial'), (4, 'KF', 'Quilometragem final');
+CREATE TABLE IF NOT EXISTS `tipo_servico` (`id` INT AUTO_INCREMENT PRIMARY KEY);
+ALTER TABLE `tipo_servico` ADD COLUMN IF NOT EXISTS `sigla` VARCHAR(20) NULL, ADD COLUMN IF NOT EXISTS `descricao` VARCHAR(120) NULL, ADD COLUMN IF NOT EXISTS `ativo` TINYINT NOT NULL DEFAULT 1;
+CREATE TABLE IF NOT EXISTS `tipo_prazo` (`id` INT AUTO_INCREMENT PRIMARY KEY);
+ALTER TABLE `tipo_prazo` ADD COLUMN IF NOT EXISTS `sigla` VARCHAR(20) NULL, ADD COLUMN IF NOT EXISTS `descricao` VARCHAR(120) NULL, ADD COLUMN IF NOT EXISTS `ativo` TINYINT NOT NULL DEFAULT 1;
+CREATE TABLE IF NOT EXISTS `tipo_motivo_projeto` (`id` INT AUTO_INCREMENT PRIMARY KEY);
+ALTER TABLE `tipo_motivo_projeto` ADD COLUMN IF NOT EXISTS `sigla` VARCHAR(20) NULL, ADD COLUMN IF NOT EXISTS `descricao` VARCHAR(120) NULL, ADD COLUMN IF NOT EXISTS `ativo` TINYINT NOT NULL DEFAULT 1;
+CREATE TABLE IF NOT EXISTS `tipo_motivo_liberar` (`id` INT AUTO_INCREMENT PRIMARY KEY);
+ALTER TABLE `tipo_motivo_liberar` ADD COLUMN IF NOT EXISTS `sigla` VARCHAR(20) NULL, ADD COLUMN IF NOT EXISTS `descricao` VARCHAR(120) NULL, ADD COLUMN IF NOT EXISTS `ativo` TINYINT NOT NULL DEFAULT 1;
+CREATE TABLE IF NOT EXISTS `tipo_motivo_cancelamento` (`id` INT AUTO_INCREMENT PRIMARY KEY);
+ALTER TABLE `tipo_motivo_cancelamento` ADD COLUMN IF NOT EXISTS `sigla` VARCHAR(20) NULL, ADD COLUMN IF NOT EXISTS `descricao` VARCHAR(120) NULL, ADD COLUMN IF NOT EXISTS `ativo` TINYINT NOT NULL DEFAULT 1;
+CREATE TABLE IF NOT EXISTS `regiao` (`id` INT AUTO_INCREMENT PRIMARY KEY);
+ALTER TABLE `regiao` ADD COLUMN IF NOT EXISTS `sigla` VARCHAR(20) NULL, ADD COLUMN IF NOT EXISTS `descricao` VARCHAR(120) NULL, ADD COLUMN IF NOT EXISTS `ativo` TINYINT NOT NULL DEFAULT 1;
+
+-- Service order (one row per order and sub-order) and its status history.
+CREATE TABLE IF NOT EXISTS `os` (
+  `id` BIGINT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  `id_sub` INT NOT NULL DEFAULT 1,
+  `dt_cadastro` DATETIME NULL,
+  `dt_os` DATETIME NULL,
+  `id_tipo_servico` INT NULL, `sg_tipo_servico` VARCHAR(20) NULL, `ds_tipo_servico` VARCHAR(120) NULL,
+  `id_tipo_prazo` INT NULL, `sg_tipo_prazo` VARCHAR(20) NULL, `ds_tipo_prazo` VARCHAR(120) NULL,
+  `prazo_execucao` DOUBLE NULL,
+  `id_tipo_situacao_os` INT NULL, `sg_tipo_situacao_os` VARCHAR(20) NULL, `ds_tipo_situacao_os` VARCHAR(120) NULL,
+  `id_tipo_situacao_sub_os` INT NULL, `sg_tipo_situacao_sub_os` VARCHAR(20) NULL, `ds_tipo_situacao_sub_os` VARCHAR(120) NULL,
+  `dt_situacao` DATETIME NULL,
+  `projeto` TINYINT NOT NULL DEFAULT 0,
+  `agendamento` TINYINT NOT NULL DEFAULT 0,
+  `operacao` TINYINT NOT NULL DEFAULT 0,
+  `vistoria` TINYINT NOT NULL DEFAULT 0,
+  `dt_projeto_ini` DATETIME NULL, `dt_projeto_fim` DATETIME NULL, `dt_liberacao` DATETIME NULL,
+  `dt_agendamento` DATETIME NULL, `dt_cancelamento` DATETIME NULL,
+  `ativo` TINYINT NOT NULL DEFAULT 1,
+  `id_usuario` INT NULL, `ds_usuario` VARCHAR(120) NULL
+);
+CREATE TABLE IF NOT EXISTS `os_situacao` (
+  `id` BIGINT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  `dt_cadastro` DATETIME NULL, `dt_situacao` DATETIME NULL,
+  `id_os` BIGINT NULL, `id_os_sub` INT NULL,
+  `id_tipo_situacao_os` INT NULL, `sg_tipo_situacao_os` VARCHAR(20) NULL, `ds_tipo_situacao_os` VARCHAR(120) NULL,
+  `id_tipo_situacao_sub_os` INT NULL, `sg_tipo_situacao_sub_os` VARCHAR(20) NULL, `ds_tipo_situacao_sub_os` VARCHAR(120) NULL,
+  `id_usuario` INT NULL, `ds_usuario` VARCHAR(120) NULL
+);
+-- Where the service is: address (ids from the CEP schema), coordinates and network assets.
+CREATE TABLE IF NOT EXISTS `os_ponto_referencia` (
+  `id` BIGINT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  `dt_cadastro` DATETIME NULL, `id_os` BIGINT NULL, `id_os_sub` INT NULL,
+  `id_uf` INT NULL, `ds_uf` VARCHAR(120) NULL, `id_cidade` INT NULL, `ds_cidade` VARCHAR(120) NULL,
+  `id_distrito` INT NULL, `ds_distrito` VARCHAR(120) NULL, `id_bairro` INT NULL, `ds_bairro` VARCHAR(120) NULL,
+  `id_logradouro` INT NULL, `ds_logradouro` VARCHAR(255) NULL, `complemento_logradouro` VARCHAR(255) NULL,
+  `f_nox` DOUBLE NULL, `f_noy` DOUBLE NULL,
+  `id_regiao` INT NULL, `sg_regiao` VARCHAR(20) NULL, `ds_regiao` VARCHAR(120) NULL,
+  `id_distribuidora` INT NULL, `sg_distribuidora` VARCHAR(20) NULL, `ds_distribuidora` VARCHAR(120) NULL,
+  `id_conjunto_eletrico` INT NULL, `sg_conjunto_eletrico` VARCHAR(20) NULL, `ds_conjunto_eletrico` VARCHAR(120) NULL,
+  `id_subestacao` INT NULL, `sg_subestacao` VARCHAR(20) NULL, `ds_subestacao` VARCHAR(120) NULL,
+  `id_alimentador` INT NULL, `sg_alimentador` VARCHAR(20) NULL, `ds_alimentador` VARCHAR(120) NULL,
+  `id_ponto_notavel` BIGINT NULL, `sg_ponto_notavel` VARCHAR(40) NULL, `ds_ponto_notavel` VARCHAR(120) NULL,
+  `id_usuario` INT NULL, `ds_usuario` VARCHAR(120) NULL
+);
+-- Project stage of an order and the motives given for it.
+CREATE TABLE IF NOT EXISTS `os_projeto` (
+  `id` BIGINT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  `dt_cadastro` DATETIME NULL, `dt_projeto` DATETIME NULL,
+  `id_os` BIGINT NULL, `id_os_sub` INT NULL, `observacao` TEXT NULL,
+  `id_usuario` INT NULL, `ds_usuario` VARCHAR(120) NULL
+);
+CREATE TABLE IF NOT EXISTS `os_projeto_motivo` (
+  `id` BIGINT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  `dt_cadastro` DATETIME NULL, `id_os_projeto` BIGINT NOT NULL DEFAULT 0,
+  `id_tipo_motivo_projeto` INT NULL, `ds_tipo_motivo_projeto` VARCHAR(255) NULL,
+  `id_usuario` INT NULL, `ds_usuario` VARCHAR(120) NULL
+);
+-- Release, scheduling and cancellation of an order.
+CREATE TABLE IF NOT EXISTS `os_liberar` (
+  `id` BIGINT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  `dt_cadastro` DATETIME NULL, `dt_liberacao` DATETIME NULL, `id_os` BIGINT NULL, `id_os_sub` INT NULL,
+  `id_tipo_motivo_liberar` INT NULL, `ds_tipo_motivo_liberar` VARCHAR(120) NULL, `observacao` TEXT NULL,
+  `id_usuario` INT NULL, `ds_usuario` VARCHAR(120) NULL
+);
+CREATE TABLE IF NOT EXISTS `os_agendamento` (
+  `id` BIGINT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  `dt_cadastro` DATETIME NULL, `dt_agendamento` DATETIME NULL, `id_os` BIGINT NULL, `id_os_sub` INT NULL,
+  `tempo_estimado` DOUBLE NULL, `observacao` TEXT NULL,
+  `id_usuario` INT NULL, `ds_usuario` VARCHAR(120) NULL
+);
+CREATE TABLE IF NOT EXISTS `os_cancelamento` (
+  `id` BIGINT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  `dt_cadastro` DATETIME NULL, `dt_cancelamento` DATETIME NULL, `id_os` BIGINT NULL, `id_os_sub` INT NULL,
+  `id_tipo_motivo_cancelamento` INT NULL, `ds_tipo_motivo_cancelamento` VARCHAR(120) NULL, `observacao` TEXT NULL,
+  `id_usuario` INT NULL, `ds_usuario` VARCHAR(120) NULL
+);
+
+-- Sectors, collaborators, teams and their members (ListViews of the dispatch board).
+CREATE TABLE IF NOT EXISTS `setor` (`id` INT AUTO_INCREMENT PRIMARY KEY);
+ALTER TABLE `setor` ADD COLUMN IF NOT EXISTS `sigla` VARCHAR(20) NULL, ADD COLUMN IF NOT EXISTS `descricao` VARCHAR(120) NULL,
+  ADD COLUMN IF NOT EXISTS `equipe` TINYINT NOT NULL DEFAULT 0, ADD COLUMN IF NOT EXISTS `ativo` TINYINT NOT NULL DEFAULT 1;
+CREATE TABLE IF NOT EXISTS `colaborador` (`id` INT AUTO_INCREMENT PRIMARY KEY);
+ALTER TABLE `colaborador` ADD COLUMN IF NOT EXISTS `sigla` VARCHAR(40) NULL, ADD COLUMN IF NOT EXISTS `descricao` VARCHAR(120) NULL,
+  ADD COLUMN IF NOT EXISTS `id_setor` INT NULL, ADD COLUMN IF NOT EXISTS `sg_setor` VARCHAR(20) NULL, ADD COLUMN IF NOT EXISTS `ds_setor` VARCHAR(120) NULL,
+  ADD COLUMN IF NOT EXISTS `id_profissao` INT NULL, ADD COLUMN IF NOT EXISTS `sg_profissao` VARCHAR(20) NULL, ADD COLUMN IF NOT EXISTS `ds_profissao` VARCHAR(120) NULL,
+  ADD COLUMN IF NOT EXISTS `imagem_colaborador` LONGBLOB NULL, ADD COLUMN IF NOT EXISTS `ativo` TINYINT NOT NULL DEFAULT 1;
+CREATE TABLE IF NOT EXISTS `equipe` (`id` INT AUTO_INCREMENT PRIMARY KEY);
+ALTER TABLE `equipe` ADD COLUMN IF NOT EXISTS `sigla` VARCHAR(20) NULL, ADD COLUMN IF NOT EXISTS `descricao` VARCHAR(120) NULL,
+  ADD COLUMN IF NOT EXISTS `ativo` TINYINT NOT NULL DEFAULT 1;
+CREATE TABLE IF NOT EXISTS `equipe_col` (`id` INT AUTO_INCREMENT PRIMARY KEY);
+ALTER TABLE `equipe_col` ADD COLUMN IF NOT EXISTS `id_equipe` INT NULL, ADD COLUMN IF NOT EXISTS `id_colaborador` INT NULL,
+  ADD COLUMN IF NOT EXISTS `sg_colaborador` VARCHAR(40) NULL, ADD COLUMN IF NOT EXISTS `ds_colaborador` VARCHAR(120) NULL,
+  ADD COLUMN IF NOT EXISTS `sg_setor` VARCHAR(20) NULL, ADD COLUMN IF NOT EXISTS `ds_setor` VARCHAR(120) NULL,
+  ADD COLUMN IF NOT EXISTS `sg_profissao` VARCHAR(20) NULL, ADD COLUMN IF NOT EXISTS `ds_profissao` VARCHAR(120) NULL,
+  ADD COLUMN IF NOT EXISTS `ativo` TINYINT NOT NULL DEFAULT 1;
+
+-- Vehicles, their brand, model and use, with the pictures shown by Load_Info_Veiculo.
+CREATE TABLE IF NOT EXISTS `tipo_marca_veiculo` (`id` INT AUTO_INCREMENT PRIMARY KEY);
+ALTER TABLE `tipo_marca_veiculo` ADD COLUMN IF NOT EXISTS `sigla` VARCHAR(20) NULL, ADD COLUMN IF NOT EXISTS `descricao` VARCHAR(120) NULL,
+  ADD COLUMN IF NOT EXISTS `logo_marca` LONGBLOB NULL, ADD COLUMN IF NOT EXISTS `ativo` TINYINT NOT NULL DEFAULT 1;
+CREATE TABLE IF NOT EXISTS `tipo_modelo_veiculo` (`id` INT AUTO_INCREMENT PRIMARY KEY);
+ALTER TABLE `tipo_modelo_veiculo` ADD COLUMN IF NOT EXISTS `sigla` VARCHAR(20) NULL, ADD COLUMN IF NOT EXISTS `descricao` VARCHAR(120) NULL,
+  ADD COLUMN IF NOT EXISTS `id_tipo_marca_veiculo` INT NULL, ADD COLUMN IF NOT EXISTS `imagem_lado` LONGBLOB NULL, ADD COLUMN IF NOT EXISTS `ativo` TINYINT NOT NULL DEFAULT 1;
+CREATE TABLE IF NOT EXISTS `tipo_uso_veiculo` (`id` INT AUTO_INCREMENT PRIMARY KEY);
+ALTER TABLE `tipo_uso_veiculo` ADD COLUMN IF NOT EXISTS `sigla` VARCHAR(20) NULL, ADD COLUMN IF NOT EXISTS `descricao` VARCHAR(120) NULL,
+  ADD COLUMN IF NOT EXISTS `ativo` TINYINT NOT NULL DEFAULT 1;
+CREATE TABLE IF NOT EXISTS `veiculo` (`id` INT AUTO_INCREMENT PRIMARY KEY);
+ALTER TABLE `veiculo` ADD COLUMN IF NOT EXISTS `sigla` VARCHAR(20) NULL, ADD COLUMN IF NOT EXISTS `descricao` VARCHAR(120) NULL,
+  ADD COLUMN IF NOT EXISTS `indicativo` VARCHAR(20) NULL, ADD COLUMN IF NOT EXISTS `placa` VARCHAR(10) NULL, ADD COLUMN IF NOT EXISTS `versao` VARCHAR(60) NULL,
+  ADD COLUMN IF NOT EXISTS `id_tipo_marca_veiculo` INT NULL, ADD COLUMN IF NOT EXISTS `sg_tipo_marca_veiculo` VARCHAR(20) NULL,
+  ADD COLUMN IF NOT EXISTS `id_tipo_modelo_veiculo` INT NULL, ADD COLUMN IF NOT EXISTS `sg_tipo_modelo_veiculo` VARCHAR(20) NULL, ADD COLUMN IF NOT EXISTS `ds_tipo_modelo_veiculo` VARCHAR(120) NULL,
+  ADD COLUMN IF NOT EXISTS `id_veiculo_proprietario` INT NULL, ADD COLUMN IF NOT EXISTS `sg_veiculo_proprietario` VARCHAR(20) NULL,
+  ADD COLUMN IF NOT EXISTS `id_tipo_uso_veiculo` INT NULL, ADD COLUMN IF NOT EXISTS `ds_tipo_uso_veiculo` VARCHAR(120) NULL,
+  ADD COLUMN IF NOT EXISTS `km_atual` INT NULL, ADD COLUMN IF NOT EXISTS `munck` TINYINT NOT NULL DEFAULT 0,
+  ADD COLUMN IF NOT EXISTS `imagem_frente` LONGBLOB NULL, ADD COLUMN IF NOT EXISTS `imagem_tras` LONGBLOB NULL,
+  ADD COLUMN IF NOT EXISTS `ativo` TINYINT NOT NULL DEFAULT 1;
+
+-- Dispatch: an operation, the orders it serves, its teams, their members and vehicles.
+-- `situacao` 1 marks a team or vehicle link in force (the readers ask for it; new links start so).
+CREATE TABLE IF NOT EXISTS `processo_operacao` (
+  `id` BIGINT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  `dt_cadastro` DATETIME NULL, `dt_processo` DATETIME NULL, `observacao` TEXT NULL,
+  `id_usuario` INT NULL, `ds_usuario` VARCHAR(120) NULL
+);
+CREATE TABLE IF NOT EXISTS `processo_os` (
+  `id` BIGINT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  `dt_cadastro` DATETIME NULL, `id_processo_operacao` BIGINT NULL, `dt_processo_os` DATETIME NULL,
+  `id_os` BIGINT NULL, `id_os_sub` INT NULL,
+  `id_usuario` INT NULL, `ds_usuario` VARCHAR(120) NULL
+);
+CREATE TABLE IF NOT EXISTS `processo_equipe` (
+  `id` BIGINT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  `dt_cadastro` DATETIME NULL, `id_processo_operacao` BIGINT NULL,
+  `id_equipe` INT NULL, `sg_equipe` VARCHAR(20) NULL, `ds_equipe` VARCHAR(120) NULL,
+  `situacao` TINYINT NOT NULL DEFAULT 1, `ativo` TINYINT NOT NULL DEFAULT 1,
+  `id_usuario` INT NULL, `ds_usuario` VARCHAR(120) NULL
+);
+CREATE TABLE IF NOT EXISTS `processo_equipe_col` (
+  `id` BIGINT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  `dt_cadastro` DATETIME NULL, `id_processo_equipe` BIGINT NULL, `id_processo_operacao` BIGINT NULL,
+  `id_equipe` INT NULL, `sg_equipe` VARCHAR(20) NULL, `ds_equipe` VARCHAR(120) NULL,
+  `dt_processo_col` DATETIME NULL,
+  `id_colaborador` INT NULL, `sg_colaborador` VARCHAR(40) NULL, `ds_colaborador` VARCHAR(120) NULL,
+  `situacao` TINYINT NOT NULL DEFAULT 1, `ativo` TINYINT NOT NULL DEFAULT 1,
+  `id_usuario` INT NULL, `ds_usuario` VARCHAR(120) NULL
+);
+CREATE TABLE IF NOT EXISTS `processo_equipe_vei` (
+  `id` BIGINT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  `dt_cadastro` DATETIME NULL, `id_processo_operacao` BIGINT NULL,
+  `id_equipe` INT NULL, `sg_equipe` VARCHAR(20) NULL, `ds_equipe` VARCHAR(120) NULL,
+  `dt_processo_vei` DATETIME NULL,
+  `id_veiculo` INT NULL, `sg_veiculo` VARCHAR(20) NULL, `ds_veiculo` VARCHAR(120) NULL,
+  `situacao` TINYINT NOT NULL DEFAULT 1, `ativo` TINYINT NOT NULL DEFAULT 1,
+  `id_usuario` INT NULL, `ds_usuario` VARCHAR(120) NULL
+);
+-- Mileage readings of a vehicle in an operation, and its latest reading (one row per vehicle).
+CREATE TABLE IF NOT EXISTS `processo_veiculo_mov` (
+  `id` BIGINT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  `dt_cadastro` DATETIME NULL, `id_processo_operacao` BIGINT NULL,
+  `id_veiculo` INT NULL, `sg_veiculo` VARCHAR(20) NULL, `ds_veiculo` VARCHAR(120) NULL,
+  `dt_processo_vei_mov` DATETIME NULL,
+  `id_tipo_km_movimento` INT NULL, `sg_tipo_km_movimento` VARCHAR(20) NULL, `ds_tipo_km_movimento` VARCHAR(120) NULL,
+  `km` INT NULL, `km_anterior` INT NULL, `km_total` INT NULL,
+  `ativo` TINYINT NOT NULL DEFAULT 1,
+  `id_usuario` INT NULL, `ds_usuario` VARCHAR(120) NULL
+);
+CREATE TABLE IF NOT EXISTS `processo_veiculo_grid` (
+  `id` BIGINT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  `id_veiculo` INT NULL, `id_processo` BIGINT NULL, `id_tipo_km_movimento` INT NULL, `km_atual` INT NULL,
+  UNIQUE KEY `ux_processo_veiculo_grid_veiculo` (`id_veiculo`)
+);
+
+-- Grid columns of the service-order board (Carrega_DataGrid_Fill reads them).
+INSERT INTO `search_setting` (`schema_name`, `table_name`, `column_name`, `column_friend`, `type`, `alignment`, `filter`, `order`, `visible_grid`, `visible_search`) VALUES
+  ('falcon', 'vw_operacao_os', 'id', 'OS', 'txt', 'D', 1, 1, 1, 1),
+  ('falcon', 'vw_operacao_os', 'id_sub', 'Sub', 'txt', 'D', 0, 2, 1, 1),
+  ('falcon', 'vw_operacao_os', 'ds_tipo_servico', 'Serviço', 'txt', 'E', 1, 3, 1, 1),
+  ('falcon', 'vw_operacao_os', 'ds_tipo_situacao_sub_os', 'Situação', 'txt', 'E', 1, 4, 1, 1),
+  ('falcon', 'vw_operacao_os_pendente', 'id', 'OS', 'txt', 'D', 1, 1, 1, 1),
+  ('falcon', 'vw_operacao_os_pendente', 'id_sub', 'Sub', 'txt', 'D', 0, 2, 1, 1),
+  ('falcon', 'vw_operacao_os_pendente', 'ds_tipo_servico', 'Serviço', 'txt', 'E', 1, 3, 1, 1),
+  ('falcon', 'vw_operacao_os_projeto', 'id', 'OS', 'txt', 'D', 1, 1, 1, 1),
+  ('falcon', 'vw_operacao_os_projeto', 'id_sub', 'Sub', 'txt', 'D', 0, 2, 1, 1),
+  ('falcon', 'vw_operacao_os_projeto', 'dt_projeto_ini', 'Projeto', 'dtp', 'C', 0, 3, 1, 1),
+  ('falcon', 'vw_operacao_os_liberada', 'id', 'OS', 'txt', 'D', 1, 1, 1, 1),
+  ('falcon', 'vw_operacao_os_liberada', 'id_sub', 'Sub', 'txt', 'D', 0, 2, 1, 1),
+  ('falcon', 'vw_operacao_os_liberada', 'dt_liberacao', 'Liberação', 'dtp', 'C', 0, 3, 1, 1),
+  ('falcon', 'vw_operacao_os_agendamento', 'id', 'OS', 'txt', 'D', 1, 1, 1, 1),
+  ('falcon', 'vw_operacao_os_agendamento', 'id_sub', 'Sub', 'txt', 'D', 0, 2, 1, 1),
+  ('falcon', 'vw_operacao_os_agendamento', 'dt_agendamento', 'Agendamento', 'dtp', 'C', 0, 3, 1, 1),
+  ('falcon', 'vw_processo_operacao_equipe_os', 'id_processo_operacao', 'Processo', 'txt', 'D', 0, 1, 1, 1),
+  ('falcon', 'vw_processo_operacao_equipe_os', 'id_os', 'OS', 'txt', 'D', 1, 2, 1, 1),
+  ('falcon', 'vw_processo_operacao_equipe_os', 'id_os_sub', 'Sub', 'txt', 'D', 0, 3, 1, 1),
+  ('falcon', 'vw_processo_operacao_equipe_os', 'sg_equipe', 'Equipe', 'txt', 'E', 1, 4, 1, 1),
+  ('falcon', 'processo_veiculo_mov', 'dt_processo_vei_mov', 'Data', 'dtp', 'C', 0, 1, 1, 1),
+  ('falcon', 'processo_veiculo_mov', 'ds_tipo_km_movimento', 'Movimento', 'txt', 'E', 1, 2, 1, 1),
+  ('falcon', 'processo_veiculo_mov', 'km', 'Km', 'txt', 'D', 0, 3, 1, 1),
+  ('falcon', 'processo_veiculo_mov', 'km_total', 'Km total', 'txt', 'D', 0, 4, 1, 1);
 
 -- ==== end Service orders (H1-H8): tables and procedures ====
 
@@ -129,6 +355,27 @@ CREATE TABLE `search_setting` (
 -- ==== end Projects, warehouse, patrimony (G1-G7): views ====
 
 -- ==== Service orders (H1-H8): views ====
+-- The service-order board: every order, and one view per column of the board.
+CREATE OR REPLACE VIEW `vw_operacao_os` AS
+  SELECT `os`.* FROM `os`;
+CREATE OR REPLACE VIEW `vw_operacao_os_pendente` AS
+  SELECT * FROM `vw_operacao_os` WHERE `projeto` = 0 AND `agendamento` = 0 AND `operacao` = 0;
+CREATE OR REPLACE VIEW `vw_operacao_os_projeto` AS
+  SELECT * FROM `vw_operacao_os` WHERE `projeto` = 1 AND `agendamento` = 0 AND `operacao` = 0;
+CREATE OR REPLACE VIEW `vw_operacao_os_liberada` AS
+  SELECT * FROM `vw_operacao_os` WHERE `projeto` IN (0, 2) AND `operacao` = 1;
+CREATE OR REPLACE VIEW `vw_operacao_os_agendamento` AS
+  SELECT * FROM `vw_operacao_os` WHERE `projeto` IN (0, 2) AND `operacao` IN (0, 1, 2) AND `agendamento` = 1;
+-- Teams of each operation with the orders the operation serves.
+CREATE OR REPLACE VIEW `vw_processo_operacao_equipe_os` AS
+  SELECT `pe`.`id`, `pe`.`id_processo_operacao`, `po`.`id_os`, `po`.`id_os_sub`, `pe`.`id_equipe`, `pe`.`sg_equipe`, `pe`.`ds_equipe`,
+         `pe`.`situacao`, `pe`.`ativo`
+    FROM `processo_equipe` `pe` JOIN `processo_os` `po` ON `po`.`id_processo_operacao` = `pe`.`id_processo_operacao`;
+-- Vehicles for the dispatch lists (in use / in the yard) and their pictures.
+CREATE OR REPLACE VIEW `vw_veiculo_operacao` AS
+  SELECT `v`.`id`, `v`.`sigla`, `v`.`descricao`, `v`.`indicativo`, `v`.`placa`, `v`.`id_tipo_uso_veiculo`, `v`.`ds_tipo_uso_veiculo`,
+         `v`.`km_atual`, `v`.`imagem_frente`, `v`.`imagem_tras`, `v`.`ativo`
+    FROM `veiculo` `v`;
 
 -- ==== end Service orders (H1-H8): views ====
 

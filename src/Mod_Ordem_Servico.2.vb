@@ -207,7 +207,7 @@ Partial Public Module Mod_Ordem_Servico
                             istrSQLTotal &= ", `ds_" & str_Tabela.Replace("cep_", "") & "` = " & Clas_Main.Set_String_MySql_Id(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0), Clas_Main.GetValorCampoTabela("`descricao`", Clas_Main.Integracao.BD_Cep_Nss & "." & Clas_Pad_Pesq.Get_Table_Name(DirectCast(objControl, System.Windows.Forms.TextBox).Name.ToString), "`id` = " & IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0)))
                         ElseIf str_Tabela.ToLower = "complemento_logradouro" Then
                             ' Free text, passed whole to Set_String_MySql.
-                            istrSQLTotal &= ", `" & str_Tabela & "` = " & Clas_Main.Set_String_MySql(DirectCast(objControl, TextBox).Text)
+                            istrSQLTotal &= ", `" & str_Tabela & "` = '" & Clas_Main.Set_String_MySql(DirectCast(objControl, TextBox).Text) & "'"
                         ElseIf str_Tabela.ToLower = "f_nox" Then
                             ' Coordinates are stored as numbers. Text that is not numeric becomes
                             ' 0.
