@@ -1502,7 +1502,7 @@ Module Mod_DataGrid
         Dim pDataGridView As New System.Windows.Forms.DataGridView
         pDataGridView = pData_Grid_View
 
-        If Clas_Pesquisa.Assemble_Columns_Search_Setting(pTable_Name, pstr_Nome_Amigavel_Colunas, pstr_Nome_Colunas_Tabela, pstr_Nome_Colunas_Filtros, CStr(IIf(pData_Base_Table.Contains(Falcon_Sup.Clas_Main.Tables_Prefix), Falcon_Sup.Clas_Main.Tables_Prefix, pData_Base_Table)), Mod_Search_Setting.SS_Visible_Grid, True, True, Nothing, False, True) Then
+        If Clas_Pesquisa.Assemble_Columns_Search_Setting(pTable_Name, pstr_Nome_Amigavel_Colunas, pstr_Nome_Colunas_Tabela, pstr_Nome_Colunas_Filtros, CStr(IIf(pData_Base_Table.Contains(Falcon_Sup.Clas_Main.Tables_Prefix), Falcon_Sup.Clas_Main.Tables_Prefix, pData_Base_Table)), Mod_Search_Setting.SS_Visible_Grid, False, True, Nothing, False, True) Then
 
             '*p Antes de iniciar o preenchimento do datagrid é necessário que carregue com nenhuma linha e coluna, assim não havendo conflito com a carga anterior
             With pDataGridView
@@ -1853,7 +1853,9 @@ Module Mod_DataGrid
             Dim ds = New System.Data.DataSet("Pesquisa")
 
             If Falcon_Sup.Clas_MySQL.Query_Consult(astrSql, ado_RS, True, True) Then
-                da.Fill(ds, ado_RS, "Tabela")
+                Dim Tabela As System.Data.DataTable = ds.Tables.Add("Tabela")
+                For Each Campo As ADODB.Field In ado_RS.Fields : Tabela.Columns.Add(Campo.Name, GetType(Object)) : Next
+                Do Until ado_RS.EOF : Tabela.Rows.Add(ado_RS.Fields.Cast(Of ADODB.Field)().Select(Function(Campo) Campo.Value).ToArray()) : ado_RS.MoveNext() : Loop
 
                 With adtgDados
                     .DataSource = ds
