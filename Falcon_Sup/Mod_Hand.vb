@@ -7,9 +7,10 @@ Partial Public Module Mod_Hand
         Return If(Name = "", Clas_MySQL.MySql_Schema_Name.Replace("`", ""), Name)
     End Function
 
-    ''' <summary>`schema`.`table`, from names given with or without backticks.</summary>
+    ''' <summary>`schema`.`table` (with its alias when one follows the name: "`equipe` `eq`"), from names given with or without backticks.</summary>
     Friend Function Qualified_Table(ByVal Table_Name As String, ByVal Schema_Name As String) As String
-        Return "`" & Schema_Or_Connected(Schema_Name) & "`.`" & Table_Name.Replace("`", "").Trim & "`"
+        Dim Parts As String() = (Table_Name.Replace("`", "").Trim & " ").Split(New Char() {" "c}, 2)
+        Return "`" & Schema_Or_Connected(Schema_Name) & "`.`" & Parts(0) & "`" & If(Parts(1).Trim = "", "", " `" & Parts(1).Trim & "`")
     End Function
 
     ''' <summary>A field name as given; a bare name gets backticks, an expression stays as it is.</summary>
