@@ -1,0 +1,42 @@
+-- MCPSE schema (setting integracao.bd.mcpse_nss): the patrimony code tables that the settings
+-- of cnf_pat_* name in table_mcpse (TUC, UAR, TI, attribute tables), each row an official code
+-- (id_aneel) and its description, and tipo_bem, the asset types of each TUC (Clas_Patrimony).
+CREATE DATABASE IF NOT EXISTS `falcon_mcpse` CHARACTER SET utf8mb4 COLLATE utf8mb4_general_ci;
+USE `falcon_mcpse`;
+
+CREATE TABLE IF NOT EXISTS `tuc` (
+  `id` INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  `id_aneel` VARCHAR(3) NULL,
+  `descricao` VARCHAR(150) NULL
+);
+
+CREATE TABLE IF NOT EXISTS `uar` (
+  `id` INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  `id_tuc` INT NULL,
+  `id_aneel` VARCHAR(3) NULL,
+  `descricao` VARCHAR(150) NULL
+);
+
+CREATE TABLE IF NOT EXISTS `ti` (
+  `id` INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  `id_aneel` VARCHAR(2) NULL,
+  `descricao` VARCHAR(150) NULL
+);
+
+-- Attribute code table (A2..A6 codes of a TUC).
+CREATE TABLE IF NOT EXISTS `atributo` (
+  `id` INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  `id_aneel` VARCHAR(3) NULL,
+  `descricao` VARCHAR(150) NULL
+);
+
+CREATE TABLE IF NOT EXISTS `tipo_bem` (
+  `id` INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  `id_aneel` VARCHAR(2) NULL,
+  `id_tuc` INT NULL,
+  `tb_a2` VARCHAR(64) NULL,
+  `tb_a3` VARCHAR(64) NULL,
+  `tb_a4` VARCHAR(64) NULL,
+  `tb_a5` VARCHAR(64) NULL,
+  `tb_a6` VARCHAR(64) NULL
+);
