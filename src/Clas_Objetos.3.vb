@@ -381,7 +381,7 @@ Partial Public Class Clas_Objetos
                                                 Bt_Remove_Ds, Bt_Add_Ds), Image)
                 Bt_New.Text = CType(IIf(CType(Bt_New.Text.ToLower.Replace("&", ""), String) = CO_Rule_New,
                                              "&" & StrConv(CO_Rule_Cancel, VbStrConv.ProperCase), "&" & StrConv(CO_Rule_New, VbStrConv.ProperCase)), String)
-                Bt_New.ToolTipText = CType(IIf(CType(Bt_New.Text.ToLower.Replace("&", ""), String) = CO_Rule_New,
+                Bt_New.ToolTipText = CType(IIf(CType(Bt_New.Text.ToLower.Replace("&", ""), String) = CO_Rule_Cancel,
                                              StrConv(CO_Rule_Cancel, VbStrConv.ProperCase) & " (Alt + C ou ESC)",
                                              StrConv(CO_Rule_New, VbStrConv.ProperCase) & " (Alt + N ou F2)"), String)
             Case CO_Rule_Delete

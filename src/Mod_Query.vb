@@ -151,10 +151,10 @@ Partial Public Module Mod_Query
 
                 Arr_Column = Get_Referenced_Columns(Table_Name, Table.ToString(), "", "")
 
-                Str_Exec = ""
-                Str_Update = ""
-
                 For Each Column As String In Arr_Column
+
+                    Str_Exec = ""
+                    Str_Update = ""
 
                     ' Dependent columns are looked up by the referencing column's name minus
                     ' "id_", e.g. id_cargo gives cargo.
@@ -196,7 +196,7 @@ Partial Public Module Mod_Query
                     Next
 
                     ' A statement is written only when both a join column and at least one
-                    ' copy column were found for this table.
+                    ' copy column were found for this column.
                     If Str_Exec.Trim().Length > 0 And Str_Update.Trim().Length > 0 Then
 
                         'realiza update
@@ -268,6 +268,8 @@ Partial Public Module Mod_Query
                 Adodb_Connection.Execute(Str_Reset)
 
             End If
+
+            Update_Registry_Dependecy = True
 
         Catch ex As Exception
 
