@@ -1170,7 +1170,7 @@ Public Class Clas_Patrimony
             M_List = Table_Cnf_Pat_Tuc.FindAll(Function(p) p.Table_Name = Table_Name.Replace("`", "") AndAlso
                                                            p.Column_Name = M_Column_Name)
         End If
-        Return (M_List.Count > 0)
+        Return (M_List IsNot Nothing AndAlso M_List.Count > 0)
     End Function
 
     Private Shared Function Valid_Field_Uar(ByRef Sender As Object, ByVal Table_Name As String) As Boolean
@@ -1180,7 +1180,7 @@ Public Class Clas_Patrimony
             M_List = Table_Cnf_Pat_Uar.FindAll(Function(p) p.Table_Name = Table_Name.Replace("`", "") AndAlso
                                                            p.Column_Name = M_Column_Name)
         End If
-        Return (M_List.Count > 0)
+        Return (M_List IsNot Nothing AndAlso M_List.Count > 0)
     End Function
 
     Private Shared Function Valid_Field_Ti(ByRef Sender As Object, ByVal Table_Name As String) As Boolean
@@ -1190,7 +1190,7 @@ Public Class Clas_Patrimony
             M_List = Table_Cnf_Pat_Ti.FindAll(Function(p) p.Table_Name = Table_Name.Replace("`", "") AndAlso
                                                                   p.Column_Name = M_Column_Name)
         End If
-        Return (M_List.Count > 0)
+        Return (M_List IsNot Nothing AndAlso M_List.Count > 0)
     End Function
 
     Private Shared Function Valid_Field_Atr(ByRef Sender As Object, ByVal Table_Name As String) As Boolean
@@ -1200,7 +1200,7 @@ Public Class Clas_Patrimony
             M_List = Table_Cnf_Pat_Atr.FindAll(Function(p) p.Table_Name = Table_Name.Replace("`", "") AndAlso
                                                            p.Column_Name = M_Column_Name)
         End If
-        Return (M_List.Count > 0)
+        Return (M_List IsNot Nothing AndAlso M_List.Count > 0)
     End Function
 
     Private Shared Function Valid_Field_Cm(ByRef Sender As Object, ByVal Table_Name As String) As Boolean
@@ -1210,7 +1210,7 @@ Public Class Clas_Patrimony
             M_List = Table_Cnf_Pat_Cm.FindAll(Function(p) p.Table_Name = Table_Name.Replace("`", "") AndAlso
                                                            p.Column_Name = M_Column_Name)
         End If
-        Return (M_List.Count > 0)
+        Return (M_List IsNot Nothing AndAlso M_List.Count > 0)
     End Function
 
 
@@ -1250,6 +1250,7 @@ Public Class Clas_Patrimony
                     ' Controls.Find searches nested containers too. Every control with this
                     ' name must be a TextBox, because the For Each cast throws for any other
                     ' control type. When several match, the last one found is used.
+                    M_TextBox_Tuc = Nothing
                     For Each Controls As TextBox In Form_Owner.Controls.Find(M_Control_ID, True)
                         M_TextBox_Tuc = Controls
                     Next
@@ -1274,6 +1275,7 @@ Public Class Clas_Patrimony
                     M_Id_Uar = M_Patrimony.Id_Tuc
                     M_Column_Name = M_Patrimony.Column_Name
                     M_Control_ID = Clas_Objetos.CO_TextBox_Id & "_" & StrConv(M_Column_Name.Replace("id_", "").Replace("_", " "), VbStrConv.ProperCase).Replace(" ", "_")
+                    M_TextBox_Uar = Nothing
                     For Each Controls As TextBox In Form_Owner.Controls.Find(M_Control_ID, True)
                         M_TextBox_Uar = Controls
                     Next
@@ -1317,6 +1319,7 @@ Public Class Clas_Patrimony
                         M_Type_Attribute = M_Patrimony.Type_Attribute
                         M_Column_Name = M_Patrimony.Column_Name
                         M_Control_ID = Clas_Objetos.CO_TextBox_Id & "_" & StrConv(M_Column_Name.Replace("id_", "").Replace("_", " "), VbStrConv.ProperCase).Replace(" ", "_")
+                        M_TextBox_Atr = Nothing
                         For Each Controls As TextBox In Form_Owner.Controls.Find(M_Control_ID, True)
                             M_TextBox_Atr = Controls
                         Next
@@ -1341,6 +1344,7 @@ Public Class Clas_Patrimony
                         M_Column_Name = M_Patrimony.Column_Name
                         M_Value_Default = M_Patrimony.Value_Default
                         M_Control_ID = Clas_Objetos.CO_TextBox_Id & "_" & StrConv(M_Column_Name.Replace("id_", "").Replace("_", " "), VbStrConv.ProperCase).Replace(" ", "_")
+                        M_TextBox_Cm = Nothing
                         For Each Controls As TextBox In Form_Owner.Controls.Find(M_Control_ID, True)
                             M_TextBox_Cm = Controls
                         Next
@@ -1380,7 +1384,7 @@ Public Class Clas_Patrimony
                         M_Value_Txt = Clas_Objetos.Get_Value_Field(Form_Owner, "Txt_Sg_Tipo_Fase_Conexao")
                         ' An empty or blank connection type switches to the material-based
                         ' rule in the Else branch.
-                        If M_Value_Txt.Trim.Length > 0 AndAlso M_Value_Txt IsNot Nothing Then
+                        If M_Value_Txt IsNot Nothing AndAlso M_Value_Txt.Trim.Length > 0 Then
                             ' Phase values are written when the upper-cased connection type
                             ' still has characters after every "N" is removed. "ABN" leaves
                             ' "AB" and fills the TUC; "N" or "n" leaves nothing and writes
@@ -1408,7 +1412,7 @@ Public Class Clas_Patrimony
                 ElseIf M_Colunms_Table(I).Contains("_neutro") Then
                     If M_Colunms_Table(I).Contains("ds_tuc") = False Then
                         M_Value_Txt = Clas_Objetos.Get_Value_Field(Form_Owner, "Txt_Sg_Tipo_Fase_Conexao")
-                        If M_Value_Txt.Trim.Length > 0 AndAlso M_Value_Txt IsNot Nothing Then
+                        If M_Value_Txt IsNot Nothing AndAlso M_Value_Txt.Trim.Length > 0 Then
                             ' Neutral is filled whenever the upper-cased connection type
                             ' contains "N". "ABN" therefore fills both phase and neutral,
                             ' while "AB" writes neutral "000" with an empty description.
@@ -1507,7 +1511,7 @@ Public Class Clas_Patrimony
                     ' description are written together.
                     If M_Colunms_Table(I).Contains("ds_a") = False Then
                         M_Value_Txt = Clas_Objetos.Get_Value_Field(Form_Owner, "Txt_Sg_Tipo_Fase_Conexao")
-                        If M_Value_Txt.Trim.Length > 0 AndAlso M_Value_Txt IsNot Nothing Then
+                        If M_Value_Txt IsNot Nothing AndAlso M_Value_Txt.Trim.Length > 0 Then
                             If M_Value_Txt.ToUpper.Replace("N", "").Trim.Length > 0 Then
                                 Clas_Objetos.Set_Value_Field_Value_String(Form_Owner, "Txt_" & M_Type_Normalized, M_Id_Aneel)
                                 Clas_Objetos.Set_Value_Field_Value_String(Form_Owner, "Txt_Ds_" & M_Type_Normalized, M_Id_Description)
@@ -1531,7 +1535,7 @@ Public Class Clas_Patrimony
                 ElseIf M_Colunms_Table(I).Contains("_neutro") Then
                     If M_Colunms_Table(I).Contains("ds_a") = False Then
                         M_Value_Txt = Clas_Objetos.Get_Value_Field(Form_Owner, "Txt_Sg_Tipo_Fase_Conexao")
-                        If M_Value_Txt.Trim.Length > 0 AndAlso M_Value_Txt IsNot Nothing Then
+                        If M_Value_Txt IsNot Nothing AndAlso M_Value_Txt.Trim.Length > 0 Then
                             If M_Value_Txt.ToUpper.Contains("N") Then
                                 Clas_Objetos.Set_Value_Field_Value_String(Form_Owner, "Txt_" & M_Type_Normalized, M_Id_Aneel)
                                 Clas_Objetos.Set_Value_Field_Value_String(Form_Owner, "Txt_Ds_" & M_Type_Normalized, M_Id_Description)
@@ -1589,7 +1593,7 @@ Public Class Clas_Patrimony
                 If M_Colunms_Table(I).Contains("_fase") Then
                     If M_Colunms_Table(I).Contains("ds_a") = False Then
                         M_Value_Txt = Clas_Objetos.Get_Value_Field(Form_Owner, "Txt_Sg_Tipo_Fase_Conexao")
-                        If M_Value_Txt.Trim.Length > 0 AndAlso M_Value_Txt IsNot Nothing Then
+                        If M_Value_Txt IsNot Nothing AndAlso M_Value_Txt.Trim.Length > 0 Then
                             If M_Value_Txt.ToUpper.Replace("N", "").Trim.Length > 0 Then
                                 Clas_Objetos.Set_Value_Field_Value_String(Form_Owner, "Txt_" & M_Type_Normalized, M_Id_Aneel)
                                 Clas_Objetos.Set_Value_Field_Value_String(Form_Owner, "Txt_Ds_" & M_Type_Normalized, M_Id_Description)
@@ -1611,7 +1615,7 @@ Public Class Clas_Patrimony
                 ElseIf M_Colunms_Table(I).Contains("_neutro") Then
                     If M_Colunms_Table(I).Contains("ds_a") = False Then
                         M_Value_Txt = Clas_Objetos.Get_Value_Field(Form_Owner, "Txt_Sg_Tipo_Fase_Conexao")
-                        If M_Value_Txt.Trim.Length > 0 AndAlso M_Value_Txt IsNot Nothing Then
+                        If M_Value_Txt IsNot Nothing AndAlso M_Value_Txt.Trim.Length > 0 Then
                             If M_Value_Txt.ToUpper.Contains("N") Then
                                 Clas_Objetos.Set_Value_Field_Value_String(Form_Owner, "Txt_" & M_Type_Normalized, M_Id_Aneel)
                                 Clas_Objetos.Set_Value_Field_Value_String(Form_Owner, "Txt_Ds_" & M_Type_Normalized, M_Id_Description)

@@ -120,6 +120,7 @@ Public Class RegistrationHelpersTests
         Assert.Equal("Novo (Alt + N ou F2)", Button(Bar, 0).ToolTipText)
         Assert.False(Button(Bar, 1).Enabled)
         Assert.True(Button(Bar, 3).Enabled)
+        Clas_Main.Usuario = New Clas_Main.Clas_Usuario With {.Id = 7, .Name = "Tester O'Neil", .Identify = "tester"}
     End Sub
 
     <Fact>
