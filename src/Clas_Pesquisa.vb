@@ -83,33 +83,36 @@ Public Class Clas_Pesquisa
         ' Combo candidates are read with SS_Combo_Filter and then checked again one by one in the
         ' loop below.
         Arr_Combo_Columns = Split(Mod_Search_Setting.Get_Columns_Name_Table_Name(IIf(lView_Name.Trim.Length = 0, Table_Name, lView_Name).Replace("`", ""), Mod_Search_Setting.SS_Combo_Filter, Schema_Name, Object_Type, Special_Andress), ",")
+        ' The lookups below take the plain column names, without the type prefix and address rewrites.
+        Dim Arr_Keys() As String = Split(Mod_Search_Setting.Get_Columns_Name_Table_Name(IIf(lView_Name.Trim.Length = 0, Table_Name, lView_Name).Replace("`", ""), Type_Valid, Schema_Name, False, False), ",")
+        Dim Arr_Combo_Keys() As String = Split(Mod_Search_Setting.Get_Columns_Name_Table_Name(IIf(lView_Name.Trim.Length = 0, Table_Name, lView_Name).Replace("`", ""), Mod_Search_Setting.SS_Combo_Filter, Schema_Name, False, False), ",")
 
         ' Each pass appends exactly one entry to the name, alignment and friendly name lists, so
         ' index i means the same column in all three.
         For iCount As Integer = Arr_Columns.GetLowerBound(0) To Arr_Columns.GetUpperBound(0)
             lColumns_Name &= IIf(lColumns_Name.Trim.Length > 0, ",", "") & Arr_Columns(iCount)
-            lColumns_Alignment &= IIf(lColumns_Alignment.Trim.Length > 0, ",", "") & Mod_Search_Setting.Get_Alignment(IIf(lView_Name.Trim.Length = 0, Table_Name, lView_Name).Replace("`", ""), Arr_Columns(iCount), Schema_Name)
-            lColumns_Friend &= IIf(lColumns_Friend.Trim.Length > 0, ",", "") & Mod_Search_Setting.Get_Column_Friend(IIf(lView_Name.Trim.Length = 0, Table_Name, lView_Name).Replace("`", ""), Arr_Columns(iCount), Schema_Name)
+            lColumns_Alignment &= IIf(lColumns_Alignment.Trim.Length > 0, ",", "") & Mod_Search_Setting.Get_Alignment(IIf(lView_Name.Trim.Length = 0, Table_Name, lView_Name).Replace("`", ""), Arr_Keys(iCount), Schema_Name)
+            lColumns_Friend &= IIf(lColumns_Friend.Trim.Length > 0, ",", "") & Mod_Search_Setting.Get_Column_Friend(IIf(lView_Name.Trim.Length = 0, Table_Name, lView_Name).Replace("`", ""), Arr_Keys(iCount), Schema_Name)
             ' The filter list is a subset of the search columns, so its indexes do not line up
             ' with the other lists.
-            If Mod_Search_Setting.Valid_Column_Filter(IIf(lView_Name.Trim.Length = 0, Table_Name, lView_Name).Replace("`", ""), Arr_Columns(iCount), Schema_Name) Then lColumns_Filter &= IIf(lColumns_Filter.Trim.Length > 0, ",", "") & Arr_Columns(iCount)
+            If Mod_Search_Setting.Valid_Column_Filter(IIf(lView_Name.Trim.Length = 0, Table_Name, lView_Name).Replace("`", ""), Arr_Keys(iCount), Schema_Name) Then lColumns_Filter &= IIf(lColumns_Filter.Trim.Length > 0, ",", "") & Arr_Columns(iCount)
         Next
 
         For iCount As Integer = Arr_Combo_Columns.GetLowerBound(0) To Arr_Combo_Columns.GetUpperBound(0)
             ' Only combo columns that pass this check are kept. Column, friendly name and data
             ' type are appended together so they stay aligned.
-            If Mod_Search_Setting.Valid_Column_Combo_Filter(IIf(lView_Name.Trim.Length = 0, Table_Name, lView_Name).Replace("`", ""), Arr_Combo_Columns(iCount), Schema_Name) Then
+            If Mod_Search_Setting.Valid_Column_Combo_Filter(IIf(lView_Name.Trim.Length = 0, Table_Name, lView_Name).Replace("`", ""), Arr_Combo_Keys(iCount), Schema_Name) Then
                 lCombo_Columns &= IIf(lCombo_Columns.Trim.Length > 0, ",", "") & Arr_Combo_Columns(iCount)
-                lCombo_Friend &= IIf(lCombo_Friend.Trim.Length > 0, ",", "") & Mod_Search_Setting.Get_Column_Friend(IIf(lView_Name.Trim.Length = 0, Table_Name, lView_Name).Replace("`", ""), Arr_Combo_Columns(iCount), Schema_Name)
+                lCombo_Friend &= IIf(lCombo_Friend.Trim.Length > 0, ",", "") & Mod_Search_Setting.Get_Column_Friend(IIf(lView_Name.Trim.Length = 0, Table_Name, lView_Name).Replace("`", ""), Arr_Combo_Keys(iCount), Schema_Name)
                 ' Uses lSchema_Original; the data type lookup needs the real schema, not the
                 ' prefix-reduced one.
-                lCombo_Data_Type &= IIf(lCombo_Data_Type.Trim.Length > 0, ",", "") & Mod_Structure_Table.Get_Data_Type(IIf(lView_Name.Trim.Length = 0, Table_Name, lView_Name).Replace("`", ""), Arr_Combo_Columns(iCount), lSchema_Original)
+                lCombo_Data_Type &= IIf(lCombo_Data_Type.Trim.Length > 0, ",", "") & Mod_Structure_Table.Get_Data_Type(IIf(lView_Name.Trim.Length = 0, Table_Name, lView_Name).Replace("`", ""), Arr_Combo_Keys(iCount), lSchema_Original)
             End If
         Next
 
         'Criando os arrays finais
         Columns_Filter = Split(lColumns_Filter, ",")
-        Columns_Name = Split(lColumns_Name, ",")
+        Columns_Name = IIf(lColumns_Name.Length > 0, Split(lColumns_Name, ","), Nothing)
 
         Dim Arr_Friend() As String = Split(lColumns_Friend, ",")
         Dim Arr_Alignment() As String = Split(lColumns_Alignment, ",")

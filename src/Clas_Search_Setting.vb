@@ -259,12 +259,12 @@ Public Class Clas_Search_Setting
 
     ''' <summary>
     ''' Arguments are positional and must follow this exact order: schema, prefix, table, column,
-    ''' friendly name, object type, alignment, then the eight flags starting with filter and order.
+    ''' friendly name, object type, alignment, then the filter flag, the order and the six other flags.
     ''' </summary>
     Public Sub New( _
                   ByVal p_schema_name As String, ByVal p_prefix As Boolean, _
                   ByVal p_table_name As String, ByVal p_column_name As String, ByVal p_column_friend As String, ByVal p_object_type As String, ByVal p_fields_alignment As String, _
-                  ByVal p_fields_filter As Boolean, ByVal p_fields_order As Boolean, _
+                  ByVal p_fields_filter As Boolean, ByVal p_fields_order As Integer, _
                   ByVal p_fields_visible_grid As Boolean,
                   ByVal p_fields_visible_search As Boolean, _
                   ByVal p_fields_control As Boolean, ByVal p_fields_required As Boolean, _

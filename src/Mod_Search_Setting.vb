@@ -93,7 +93,7 @@ Public Module Mod_Search_Setting
         Dim s_Type As String = String.Empty
         Dim s_Alignment As String = String.Empty
         Dim bo_Filter As Boolean = False
-        Dim bo_Order As Boolean = False
+        Dim bo_Order As Integer = 0
         Dim bo_Visible_Grid As Boolean = False
         Dim bo_Visible_Search As Boolean = False
         Dim bo_Control As Boolean = False
@@ -136,7 +136,7 @@ Public Module Mod_Search_Setting
                                 s_Type = IIf(IsDBNull(.Fields("type").Value), "", .Fields("type").Value)
                                 s_Alignment = IIf(IsDBNull(.Fields("alignment").Value), "", .Fields("alignment").Value)
                                 bo_Filter = IIf(IsDBNull(.Fields("filter").Value), False, .Fields("filter").Value)
-                                bo_Order = IIf(IsDBNull(.Fields("order").Value), False, .Fields("order").Value)
+                                bo_Order = IIf(IsDBNull(.Fields("order").Value), 0, .Fields("order").Value)
                                 bo_Visible_Grid = IIf(IsDBNull(.Fields("visible_grid").Value), False, .Fields("visible_grid").Value)
                                 bo_Visible_Search = IIf(IsDBNull(.Fields("visible_search").Value), False, .Fields("visible_search").Value)
                                 bo_Control = IIf(IsDBNull(.Fields("control").Value), False, .Fields("control").Value)
@@ -277,9 +277,9 @@ Public Module Mod_Search_Setting
 
                         Case Else
 
-                            ' When Schema_Name occurs within CO_Schema_Life, the column name gets
-                            ' an underscore and CO_Schema_Life appended.
-                            If Clas_Objetos.CO_Schema_Life.Contains(Schema_Name) Then
+                            ' When Schema_Name contains CO_Schema_Life, the column name gets an
+                            ' underscore and CO_Schema_Life appended.
+                            If Schema_Name.Contains(Clas_Objetos.CO_Schema_Life) Then
                                 s_Colunas &= IIf(s_Colunas.Trim <> "", ",", "") & IIf(Object_Type, obj_Resultado.Object_Type & "_", "") & obj_Resultado.Column_Name & "_" & Clas_Objetos.CO_Schema_Life
                             Else
                                 s_Colunas &= IIf(s_Colunas.Trim <> "", ",", "") & IIf(Object_Type, obj_Resultado.Object_Type & "_", "") & obj_Resultado.Column_Name
@@ -339,14 +339,14 @@ Public Module Mod_Search_Setting
 
                 ' Restrict_Field narrows the match from "contains" to "ends with" the sub-table
                 ' name, compared in lower case.
-                ls_Resultado = Table_Search_Setting.FindAll(Function(p) p.Schema_Name = Schema_Name And p.Table_Name = Table_Name.Replace("`", "").Replace("cep_", "") And Microsoft.VisualBasic.Right(p.Column_Name.ToLower, Sub_Table_Name.Replace("`", "").Length) = Sub_Table_Name.Replace("`", "").ToLower.Replace("cep_", ""))
+                ls_Resultado = Table_Search_Setting.FindAll(Function(p) p.Schema_Name = Schema_Name And p.Table_Name = Table_Name.Replace("`", "").Replace("cep_", "") And Microsoft.VisualBasic.Right(p.Column_Name.ToLower, Sub_Table_Name.Replace("`", "").ToLower.Replace("cep_", "").Length) = Sub_Table_Name.Replace("`", "").ToLower.Replace("cep_", ""))
 
                 ' When the suffix test on Sub_Table_Name finds nothing, Column_Name is tried first
                 ' as a prefix and then as a suffix. Each later step runs only if the one before
                 ' left the list empty.
                 If ls_Resultado.Count < 1 Then
                     If Column_Name.Trim.Length > 0 Then
-                        ls_Resultado = Table_Search_Setting.FindAll(Function(p) p.Schema_Name = Schema_Name And p.Table_Name = Table_Name.Replace("`", "").Replace("cep_", "") And Microsoft.VisualBasic.Left(p.Column_Name.ToLower, Column_Name.Replace("`", "").Length) = Column_Name.Replace("`", "").ToLower.Replace("cep_", ""))
+                        ls_Resultado = Table_Search_Setting.FindAll(Function(p) p.Schema_Name = Schema_Name And p.Table_Name = Table_Name.Replace("`", "").Replace("cep_", "") And Microsoft.VisualBasic.Left(p.Column_Name.ToLower, Column_Name.Replace("`", "").ToLower.Replace("cep_", "").Length) = Column_Name.Replace("`", "").ToLower.Replace("cep_", ""))
                     End If
                 End If
 
@@ -354,7 +354,7 @@ Public Module Mod_Search_Setting
                     ' This last fallback keeps columns whose name ends with Column_Name. When
                     ' Column_Name is empty, both sides of the test are empty strings, so every
                     ' column of the table matches.
-                    ls_Resultado = Table_Search_Setting.FindAll(Function(p) p.Schema_Name = Schema_Name And p.Table_Name = Table_Name.Replace("`", "").Replace("cep_", "") And Microsoft.VisualBasic.Right(p.Column_Name.ToLower, Column_Name.Replace("`", "").Length) = Column_Name.Replace("`", "").ToLower.Replace("cep_", ""))
+                    ls_Resultado = Table_Search_Setting.FindAll(Function(p) p.Schema_Name = Schema_Name And p.Table_Name = Table_Name.Replace("`", "").Replace("cep_", "") And Microsoft.VisualBasic.Right(p.Column_Name.ToLower, Column_Name.Replace("`", "").ToLower.Replace("cep_", "").Length) = Column_Name.Replace("`", "").ToLower.Replace("cep_", ""))
                 End If
 
             End If
@@ -386,7 +386,7 @@ Public Module Mod_Search_Setting
                                 ' with CO_TextBox_Id and an underscore removed, ignoring case.
                                 ' "id_cidade" is compared as "cidade".
                                 If (Column_Name.Trim.ToLower.Contains("txt_id")) Then
-                                    If Mid(obj_Resultado.Column_Name, 4).ToLower = Mid(Column_Name.Replace(Clas_Objetos.CO_TextBox_Id & "_", ""), 1).ToLower Then
+                                    If Mid(obj_Resultado.Column_Name, 4).ToLower = Mid(Replace(Column_Name, Clas_Objetos.CO_TextBox_Id & "_", "", , , CompareMethod.Text), 1).ToLower Then
                                         s_Colunas &= IIf(s_Colunas.Trim <> "", ",", "") & IIf(Object_Type, obj_Resultado.Object_Type & "_", "") & obj_Resultado.Column_Name
                                     End If
                                 Else
