@@ -56,6 +56,39 @@ CREATE TABLE `search_setting` (
 
 -- ==== Search (C1-C5): tables and procedures ====
 
+-- Saved filters of each user per table (MQ.Load/Save/Delete_Cnf_User_Filter).
+CREATE TABLE IF NOT EXISTS `cnf_user_filter` (
+  `id` INT NOT NULL AUTO_INCREMENT PRIMARY KEY
+);
+ALTER TABLE `cnf_user_filter`
+  ADD COLUMN IF NOT EXISTS `id_user` INT NOT NULL DEFAULT 0,
+  ADD COLUMN IF NOT EXISTS `ds_user` VARCHAR(100) NOT NULL DEFAULT '',
+  ADD COLUMN IF NOT EXISTS `key_user` VARCHAR(100) NOT NULL DEFAULT '',
+  ADD COLUMN IF NOT EXISTS `table_name` VARCHAR(64) NOT NULL DEFAULT '',
+  ADD COLUMN IF NOT EXISTS `filter_user` TEXT NULL,
+  ADD COLUMN IF NOT EXISTS `filter_system` TEXT NULL,
+  ADD COLUMN IF NOT EXISTS `ativo` TINYINT(1) NOT NULL DEFAULT 1,
+  ADD COLUMN IF NOT EXISTS `id_usuario` INT NULL,
+  ADD COLUMN IF NOT EXISTS `ds_usuario` VARCHAR(100) NULL;
+
+-- Phase connections allowed for each transformer type (BR.Get_Criterion_Rule_Phase_*).
+CREATE TABLE IF NOT EXISTS `rule_phase_type_transformer` (
+  `id` INT NOT NULL AUTO_INCREMENT PRIMARY KEY
+);
+ALTER TABLE `rule_phase_type_transformer`
+  ADD COLUMN IF NOT EXISTS `id_type_transformer` INT NOT NULL DEFAULT 0,
+  ADD COLUMN IF NOT EXISTS `id_type_phase_connection_primary` INT NULL,
+  ADD COLUMN IF NOT EXISTS `id_type_phase_connection_secondary` INT NULL,
+  ADD COLUMN IF NOT EXISTS `id_type_phase_connection_tertiary` INT NULL;
+
+-- Conductor formations allowed for each geometry (BR.Get_Criterion_Geometry_Formation).
+CREATE TABLE IF NOT EXISTS `rule_geometry_formation` (
+  `id` INT NOT NULL AUTO_INCREMENT PRIMARY KEY
+);
+ALTER TABLE `rule_geometry_formation`
+  ADD COLUMN IF NOT EXISTS `id_geometry` INT NOT NULL DEFAULT 0,
+  ADD COLUMN IF NOT EXISTS `id_formation` INT NOT NULL DEFAULT 0;
+
 -- ==== end Search (C1-C5): tables and procedures ====
 
 -- ==== Grids, lists, spreadsheets (D1-D8): tables and procedures ====

@@ -70,7 +70,7 @@ Public Class Clas_Dda
         Dim strNome_Tabela As String
 
         'Nome da Tabela, sem caminho
-        strNome_Tabela = Clas_Mcpse.Get_Table_Name(sender)
+        strNome_Tabela = Get_Table_Name(sender)
 
         'Chamada da Pesquisa
         Clas_Pesquisa.Pesquisar_Tabela_Dinamico(pForm, "Localizar_Sub_Tabelas", Integracao.BD_Falcon, Integracao.BD_Dda_Nss, strNome_Tabela, "`ativo` = 1", "", strNome_Tabela)

@@ -52,10 +52,7 @@ Partial Public Class Clas_Pad_Pesq
             Case "ponto_iluminacao"
                 strTable = istrTabela_Ponto_Iluminacao
             Case "ponto_iluminacao_visao"
-                ' The view name resolves to the same base table as "ponto_iluminacao". The other
-                ' *_visao names in this list each have their own constant. Changing one of these
-                ' two assignments leaves the other unchanged.
-                strTable = istrTabela_Ponto_Iluminacao
+                strTable = istrTabela_Ponto_Iluminacao_Visao
             Case "ponto_iluminacao_del"
                 strTable = istrTabela_Ponto_Iluminacao_Del
             Case "ponto_iluminacao_dlo"

@@ -172,7 +172,7 @@ Public Module Mod_Principal
 
     Function Normaliza_Table_Name_Operacao(ByVal pTabela As String) As String
 
-        Return pTabela.ToLower.Replace("ts_barra_inferior_tsddb_Projeto_", "")
+        Return pTabela.ToLower.Replace("ts_barra_inferior_tsddb_projeto_", "")
 
     End Function
 

@@ -330,7 +330,7 @@ Public Module Mod_Structure_Table
             Str_Sql = "SELECT   `T1`.`CONSTRAINT_NAME`, `T1`.`TABLE_SCHEMA`, `T1`.`TABLE_NAME`, `T1`.`COLUMN_NAME`, `T1`.`REFERENCED_TABLE_SCHEMA`, `T1`.`REFERENCED_TABLE_NAME`, `T1`.`REFERENCED_COLUMN_NAME`, `T2`.`UPDATE_RULE`, `T2`.`DELETE_RULE` " &
                       "FROM " & Clas_MySQL.MySql_Information_Schema & ".KEY_COLUMN_USAGE `T1` " &
                       "LEFT JOIN " & Clas_MySQL.MySql_Information_Schema & ".REFERENTIAL_CONSTRAINTS `T2` " &
-                      "ON(`T2`.`CONSTRAINT_SCHEMA` = `T1`.`CONSTRAINT_SCHEMA` AND `T2`.`UNIQUE_CONSTRAINT_SCHEMA` = `T1`.`REFERENCED_TABLE_SCHEMA` AND `T2`.`TABLE_NAME` = `T1`.`TABLE_NAME` AND `T2`.`REFERENCED_TABLE_NAME` = `T1`.`REFERENCED_TABLE_NAME`) " &
+                      "ON(`T2`.`CONSTRAINT_SCHEMA` = `T1`.`CONSTRAINT_SCHEMA` AND `T2`.`UNIQUE_CONSTRAINT_SCHEMA` = `T1`.`REFERENCED_TABLE_SCHEMA` AND `T2`.`TABLE_NAME` = `T1`.`TABLE_NAME` AND `T2`.`REFERENCED_TABLE_NAME` = `T1`.`REFERENCED_TABLE_NAME` AND `T2`.`CONSTRAINT_NAME` = `T1`.`CONSTRAINT_NAME`) " &
                       "WHERE TABLE_SCHEMA = '" & Schema_Name.Replace("`", "").Replace("'", "''") & "'" & _
                       "   AND REFERENCED_TABLE_SCHEMA = '" & Referenced_Schema_Name.Replace("`", "").Replace("'", "''") & "'"
 
@@ -848,7 +848,7 @@ Public Module Mod_Structure_Table
                 ' ",os,item".
                 If Ignored_Tables.Trim.Length = 0 Then
                     'Verificar se não já foi inserido
-                    If Not Result.Contains("," & row_data.Istr_Table_Name) Then
+                    If Not ("," & Result & ",").Contains("," & row_data.Istr_Table_Name & ",") Then
                         'Montar a string
                         Result &= IIf(Result.Trim.Length > 0, ",", "") & row_data.Istr_Table_Name
                     End If
@@ -856,7 +856,7 @@ Public Module Mod_Structure_Table
                     'Verificar se não está dentro das tabelas a ser ignorado
                     If Not Ignored_Tables.ToLower.Replace("`", "").Contains("," & row_data.Istr_Table_Name.ToLower.Replace("`", "")) Then
                         'Verificar se não já foi inserido
-                        If Not Result.Contains("," & row_data.Istr_Table_Name) Then
+                        If Not ("," & Result & ",").Contains("," & row_data.Istr_Table_Name & ",") Then
                             'Montar a string
                             Result &= IIf(Result.Trim.Length > 0, ",", "") & row_data.Istr_Table_Name
                         End If
@@ -1294,11 +1294,11 @@ Public Module Mod_Structure_Table
             'Atribuir nome esquema
             Schema_Name = Clas_Main.Integracao.BD_Cep_Nss
 
-        ElseIf Schema_Name.Contains(Clas_Main.Integracao.BD_Medicao) Then
+        ElseIf Clas_Main.Integracao.BD_Medicao.Length > 0 AndAlso Schema_Name.Contains(Clas_Main.Integracao.BD_Medicao) Then
             'Ajustar lista para Medicao
             List_Table_Structure = Table_Meterage_Structure
 
-        ElseIf Schema_Name.Contains(Clas_Main.Integracao.BD_Vida) Then
+        ElseIf Clas_Main.Integracao.BD_Vida.Length > 0 AndAlso Schema_Name.Contains(Clas_Main.Integracao.BD_Vida) Then
             'Ajustar lista para Vida
             List_Table_Structure = Table_Life_Structure
 
