@@ -56,7 +56,7 @@ Partial Public Class Clas_Pad_Pesq
             "`qt_fios`", _
             Integracao.BD_Falcon & "." & istrTabela_Tipo_Fase_Conexao, _
             "id = " & pId_Tipo_Fase_Conexao, _
-            "", _
+            0, _
             True)
 
     End Function
@@ -68,7 +68,7 @@ Partial Public Class Clas_Pad_Pesq
             "`qt_fases`", _
             Integracao.BD_Falcon & "." & istrTabela_Tipo_Fase_Conexao, _
             "id = " & pId_Tipo_Fase_Conexao, _
-            "", _
+            0, _
             True)
 
     End Function

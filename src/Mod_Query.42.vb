@@ -35,7 +35,7 @@ Partial Public Module Mod_Query
             ' The event name is fixed per Usuario.Identify, so a second call within the two
             ' seconds fails because an event of that name already exists. Backticks are stripped
             ' so the names cannot end the quoted identifier.
-            Sql_App = "CREATE DEFINER=`" & MySql_User_Name.Replace("`", "") & "`@`%` EVENT `job_tup_cp_" & Usuario.Identify & "` ON SCHEDULE AT CURRENT_TIMESTAMP + INTERVAL 2 SECOND " & vbNewLine & "DO BEGIN " & vbNewLine
+            Sql_App = "CREATE DEFINER=`" & MySql_User_Name.Replace("`", "") & "`@`%` EVENT `job_tup_cpd_" & Usuario.Identify & "` ON SCHEDULE AT CURRENT_TIMESTAMP + INTERVAL 2 SECOND " & vbNewLine & "DO BEGIN " & vbNewLine
             ' The schema is named explicitly so the update does not depend on the default database
             ' the event runs under.
             Sql_App = Sql_App & "  UPDATE `" & Integracao.BD_Falcon.Replace("`", "") & "`.`" & CO_Table_Clientes_Pendentes_Desativacao.Replace("`", "") & "` SET `verifica` = 1 WHERE `id` = " & Id & " AND `id_eq_medidor` = " & Id_Meterage & " AND `id_ramal_ligacao` = " & Id_Call_Extension & " AND `dt_movimento` = '" & Set_Date_MySql(Dt_Moviment, True) & "';"

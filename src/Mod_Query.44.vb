@@ -56,13 +56,13 @@ Partial Public Module Mod_Query
                   ", `t1`.`id_posicao_un_consumidor` = " & Id_Position & vbNewLine &
                   ", `t1`.`sg_posicao_un_consumidor` = " & Clas_Main.Set_String_MySql_Id(Id_Position, Sg_Position, True) & vbNewLine &
                   ", `t1`.`ds_posicao_un_consumidor` = " & Clas_Main.Set_String_MySql_Id(Id_Position, Ds_Position, True) & vbNewLine
-            ' Turn_On writes no date. Turn_Off sets `dt_desligamento`. Disable sets both
+            ' Turn_On writes no date. Turn_Off and Temporarily_Off set `dt_desligamento`. Disable sets both
             ' `dt_desligamento` and `dt_desativacao` to the same Date_Value. Any other situation
             ' id leaves both date columns as they are. When Date_Value is omitted, the default
             ' Date value (midnight of 1/1/0001) is what gets formatted.
             Select Case Id_Situation
                 Case Mod_Business_Rules.Id_Un_Consumer_Situation_Turn_On
-                Case Mod_Business_Rules.Id_Un_Consumer_Situation_Turn_Off
+                Case Mod_Business_Rules.Id_Un_Consumer_Situation_Turn_Off, Mod_Business_Rules.Id_Un_Consumer_Situation_Temporarily_Off
                     Sql = Sql & ", `t1`.`dt_desligamento` = '" & Clas_Main.Set_Date_MySql(Date_Value, False) & "'" & vbNewLine
                 Case Mod_Business_Rules.Id_Un_Consumer_Situation_Disable
                     Sql = Sql & ", `t1`.`dt_desligamento` = '" & Clas_Main.Set_Date_MySql(Date_Value, False) & "'" & vbNewLine &
@@ -114,9 +114,8 @@ Partial Public Module Mod_Query
         Dim Rst As New ADODB.Recordset
 
         Try
-            ' Id is appended to Criterion with no joining AND, so pass either a positive Id or a
-            ' Criterion, not both.
-            If Id > 0 Then Criterion &= "`id` = " & Id
+            ' A positive Id is joined to Criterion with AND.
+            If Id > 0 Then Criterion &= IIf(Criterion.Trim.Length > 0, " AND ", "") & "`id` = " & Id
             ' When Id <= 0 and Criterion is blank, no query runs, the form is left untouched and
             ' the function still returns True.
             If Criterion.Trim.Length > 0 Then
