@@ -245,7 +245,99 @@ INSERT IGNORE INTO `configuracoes` (`chave`, `valor`) VALUES ('integracao.bd.lin
 -- ==== end Asset movements part 3 (F13-F18): tables and procedures ====
 
 -- ==== Projects, warehouse, patrimony (G1-G7): tables and procedures ====
+-- Project situations (G1): the situation catalogue and the history of each project (projeto) and project copy (prj).
+CREATE TABLE IF NOT EXISTS `situacao_projeto` (`id` INT AUTO_INCREMENT PRIMARY KEY);
+ALTER TABLE `situacao_projeto` ADD COLUMN IF NOT EXISTS `sigla` VARCHAR(20) NULL, ADD COLUMN IF NOT EXISTS `descricao` VARCHAR(100) NULL;
+CREATE TABLE IF NOT EXISTS `projeto_sit` (`id` INT AUTO_INCREMENT PRIMARY KEY);
+ALTER TABLE `projeto_sit` ADD COLUMN IF NOT EXISTS `dt_cadastro` DATETIME NULL, ADD COLUMN IF NOT EXISTS `id_projeto` INT NULL,
+  ADD COLUMN IF NOT EXISTS `id_situacao_projeto` INT NULL, ADD COLUMN IF NOT EXISTS `sg_situacao_projeto` VARCHAR(20) NULL,
+  ADD COLUMN IF NOT EXISTS `ds_situacao_projeto` VARCHAR(100) NULL, ADD COLUMN IF NOT EXISTS `observacao` TEXT NULL,
+  ADD COLUMN IF NOT EXISTS `dt_situacao` DATETIME NULL, ADD COLUMN IF NOT EXISTS `id_usuario` INT NULL, ADD COLUMN IF NOT EXISTS `ds_usuario` VARCHAR(100) NULL;
+CREATE TABLE IF NOT EXISTS `prj_sit` (`id` INT AUTO_INCREMENT PRIMARY KEY);
+ALTER TABLE `prj_sit` ADD COLUMN IF NOT EXISTS `dt_cadastro` DATETIME NULL, ADD COLUMN IF NOT EXISTS `id_prj` INT NULL,
+  ADD COLUMN IF NOT EXISTS `id_situacao_projeto` INT NULL, ADD COLUMN IF NOT EXISTS `sg_situacao_projeto` VARCHAR(20) NULL,
+  ADD COLUMN IF NOT EXISTS `ds_situacao_projeto` VARCHAR(100) NULL, ADD COLUMN IF NOT EXISTS `observacao` TEXT NULL,
+  ADD COLUMN IF NOT EXISTS `dt_situacao` DATETIME NULL, ADD COLUMN IF NOT EXISTS `id_usuario` INT NULL, ADD COLUMN IF NOT EXISTS `ds_usuario` VARCHAR(100) NULL;
 
+-- Copy of an asset into a project (G2): a pole and its project table, whose columns are the project
+-- and movement type, then the pole's own columns in the same order, then the user.
+CREATE TABLE IF NOT EXISTS `poste` (`id` INT AUTO_INCREMENT PRIMARY KEY, `sigla` VARCHAR(20) NULL, `descricao` VARCHAR(100) NULL,
+  `id_usuario` INT NULL, `ds_usuario` VARCHAR(100) NULL);
+CREATE TABLE IF NOT EXISTS `prj_poste` (`id` INT AUTO_INCREMENT PRIMARY KEY, `id_prj` INT NULL, `sg_prj` VARCHAR(20) NULL, `ds_prj` VARCHAR(100) NULL,
+  `id_tipo_prj_movto_item` INT NULL, `sg_tipo_prj_movto_item` VARCHAR(20) NULL, `ds_tipo_prj_movto_item` VARCHAR(100) NULL,
+  `id_poste` INT NULL, `sigla` VARCHAR(20) NULL, `descricao` VARCHAR(100) NULL, `id_usuario` INT NULL, `ds_usuario` VARCHAR(100) NULL);
+CREATE TABLE IF NOT EXISTS `poste_dlo` (`id` INT PRIMARY KEY, `vl_altura` DOUBLE NULL, `id_usuario` INT NULL, `ds_usuario` VARCHAR(100) NULL);
+CREATE TABLE IF NOT EXISTS `prj_poste_dlo` (`id` INT AUTO_INCREMENT PRIMARY KEY, `id_prj` INT NULL, `sg_prj` VARCHAR(20) NULL, `ds_prj` VARCHAR(100) NULL,
+  `id_tipo_prj_movto_item` INT NULL, `sg_tipo_prj_movto_item` VARCHAR(20) NULL, `ds_tipo_prj_movto_item` VARCHAR(100) NULL,
+  `id_poste` INT NULL, `vl_altura` DOUBLE NULL, `id_usuario` INT NULL, `ds_usuario` VARCHAR(100) NULL);
+
+-- Conductors: the warehouse materials of phase and neutral wires (G3, G4).
+CREATE TABLE IF NOT EXISTS `segmento_condutor` (`id` INT AUTO_INCREMENT PRIMARY KEY);
+ALTER TABLE `segmento_condutor` ADD COLUMN IF NOT EXISTS `id_material_almox_fase` BIGINT NULL, ADD COLUMN IF NOT EXISTS `id_material_almox_neutro` BIGINT NULL,
+  ADD COLUMN IF NOT EXISTS `vl_fator_conversao_fase` DOUBLE NULL, ADD COLUMN IF NOT EXISTS `vl_fator_conversao_neutro` DOUBLE NULL;
+
+-- Low-voltage segments carry their conductor materials; their movements feed the removal text (G4).
+CREATE TABLE IF NOT EXISTS `segmento_baixa_tensao` (`id` INT AUTO_INCREMENT PRIMARY KEY);
+ALTER TABLE `segmento_baixa_tensao` ADD COLUMN IF NOT EXISTS `sigla` VARCHAR(20) NULL, ADD COLUMN IF NOT EXISTS `descricao` VARCHAR(100) NULL,
+  ADD COLUMN IF NOT EXISTS `dt_instalacao` DATETIME NULL, ADD COLUMN IF NOT EXISTS `id_regiao` INT NULL, ADD COLUMN IF NOT EXISTS `ds_regiao` VARCHAR(100) NULL,
+  ADD COLUMN IF NOT EXISTS `id_material_almox_fase` BIGINT NULL, ADD COLUMN IF NOT EXISTS `ds_material_almox_fase` VARCHAR(100) NULL,
+  ADD COLUMN IF NOT EXISTS `id_material_almox_neutro` BIGINT NULL, ADD COLUMN IF NOT EXISTS `ds_material_almox_neutro` VARCHAR(100) NULL,
+  COMMENT = 'Cadastro de Segmento de Baixa Tensão';
+CREATE TABLE IF NOT EXISTS `segmento_baixa_tensao_dmv` (`id` INT AUTO_INCREMENT PRIMARY KEY);
+ALTER TABLE `segmento_baixa_tensao_dmv` ADD COLUMN IF NOT EXISTS `dt_movimento` DATETIME NULL, ADD COLUMN IF NOT EXISTS `id_seq_fatd` BIGINT NULL,
+  ADD COLUMN IF NOT EXISTS `id_os_fatd` BIGINT NULL, ADD COLUMN IF NOT EXISTS `id_sub_os_fatd` INT NULL, ADD COLUMN IF NOT EXISTS `ds_pat` VARCHAR(100) NULL,
+  ADD COLUMN IF NOT EXISTS `modelo` VARCHAR(100) NULL, ADD COLUMN IF NOT EXISTS `ordem` VARCHAR(40) NULL, ADD COLUMN IF NOT EXISTS `sub_ordem` VARCHAR(40) NULL;
+CREATE TABLE IF NOT EXISTS `tipo_eq_movimento` (`id` INT AUTO_INCREMENT PRIMARY KEY);
+ALTER TABLE `tipo_eq_movimento` ADD COLUMN IF NOT EXISTS `sigla` VARCHAR(20) NULL, ADD COLUMN IF NOT EXISTS `descricao` VARCHAR(100) NULL;
+INSERT IGNORE INTO `tipo_eq_movimento` (`id`, `sigla`, `descricao`) VALUES (1, 'INS', 'Instalado'), (2, 'RET', 'Retirado'), (3, 'DES', 'Desativado'), (4, 'REP', 'Reparado');
+CREATE TABLE IF NOT EXISTS `tipo_motivo_movimento` (`id` INT AUTO_INCREMENT PRIMARY KEY);
+ALTER TABLE `tipo_motivo_movimento` ADD COLUMN IF NOT EXISTS `sigla` VARCHAR(20) NULL, ADD COLUMN IF NOT EXISTS `descricao` VARCHAR(100) NULL;
+
+-- Patrimony (G5): the patrimony periods and their Vida order details.
+CREATE TABLE IF NOT EXISTS `pat` (`id` INT AUTO_INCREMENT PRIMARY KEY);
+ALTER TABLE `pat` ADD COLUMN IF NOT EXISTS `sigla` VARCHAR(20) NULL, ADD COLUMN IF NOT EXISTS `descricao` VARCHAR(100) NULL,
+  ADD COLUMN IF NOT EXISTS `dt_inicio` DATETIME NULL, ADD COLUMN IF NOT EXISTS `dt_termino` DATETIME NULL,
+  ADD COLUMN IF NOT EXISTS `ativo` TINYINT NOT NULL DEFAULT 1, ADD COLUMN IF NOT EXISTS `id_tipo_patrimonio` INT NULL;
+CREATE TABLE IF NOT EXISTS `pat_det` (`id` INT AUTO_INCREMENT PRIMARY KEY);
+ALTER TABLE `pat_det` ADD COLUMN IF NOT EXISTS `id_pat` INT NULL, ADD COLUMN IF NOT EXISTS `id_regiao` INT NULL,
+  ADD COLUMN IF NOT EXISTS `id_ordem_bd_vida` BIGINT NULL, ADD COLUMN IF NOT EXISTS `modelo_ordem_bd_vida` VARCHAR(100) NULL,
+  ADD COLUMN IF NOT EXISTS `cod_ordem_bd_vida` VARCHAR(40) NULL, ADD COLUMN IF NOT EXISTS `sub_ordem_bd_vida` VARCHAR(40) NULL,
+  ADD COLUMN IF NOT EXISTS `descricao_bd_vida` VARCHAR(100) NULL;
+
+-- Unit headers (G6): transformer and disconnector units with their region, owner, distributor,
+-- electrical set, substation, feeder and type texts.
+CREATE TABLE IF NOT EXISTS `un_transformador` (`id` INT AUTO_INCREMENT PRIMARY KEY);
+ALTER TABLE `un_transformador` ADD COLUMN IF NOT EXISTS `instalacao` VARCHAR(40) NULL, ADD COLUMN IF NOT EXISTS `descricao` VARCHAR(100) NULL,
+  ADD COLUMN IF NOT EXISTS `vl_tap_atual` DOUBLE NULL, ADD COLUMN IF NOT EXISTS `qt_fases` INT NULL, ADD COLUMN IF NOT EXISTS `x1` DOUBLE NULL,
+  ADD COLUMN IF NOT EXISTS `x2` DOUBLE NULL, ADD COLUMN IF NOT EXISTS `x3` DOUBLE NULL,
+  ADD COLUMN IF NOT EXISTS `id_regiao` INT NULL, ADD COLUMN IF NOT EXISTS `sg_regiao` VARCHAR(20) NULL, ADD COLUMN IF NOT EXISTS `ds_regiao` VARCHAR(100) NULL,
+  ADD COLUMN IF NOT EXISTS `id_proprietario` INT NULL, ADD COLUMN IF NOT EXISTS `sg_proprietario` VARCHAR(20) NULL, ADD COLUMN IF NOT EXISTS `ds_proprietario` VARCHAR(100) NULL,
+  ADD COLUMN IF NOT EXISTS `id_distribuidora` INT NULL, ADD COLUMN IF NOT EXISTS `sg_distribuidora` VARCHAR(20) NULL, ADD COLUMN IF NOT EXISTS `ds_distribuidora` VARCHAR(100) NULL,
+  ADD COLUMN IF NOT EXISTS `id_conjunto_eletrico` INT NULL, ADD COLUMN IF NOT EXISTS `sg_conjunto_eletrico` VARCHAR(20) NULL, ADD COLUMN IF NOT EXISTS `ds_conjunto_eletrico` VARCHAR(100) NULL,
+  ADD COLUMN IF NOT EXISTS `id_subestacao` INT NULL, ADD COLUMN IF NOT EXISTS `sg_subestacao` VARCHAR(20) NULL, ADD COLUMN IF NOT EXISTS `ds_subestacao` VARCHAR(100) NULL,
+  ADD COLUMN IF NOT EXISTS `id_alimentador` INT NULL, ADD COLUMN IF NOT EXISTS `sg_alimentador` VARCHAR(20) NULL, ADD COLUMN IF NOT EXISTS `ds_alimentador` VARCHAR(100) NULL,
+  ADD COLUMN IF NOT EXISTS `id_tipo_transformador` INT NULL, ADD COLUMN IF NOT EXISTS `sg_tipo_transformador` VARCHAR(20) NULL, ADD COLUMN IF NOT EXISTS `ds_tipo_transformador` VARCHAR(100) NULL,
+  ADD COLUMN IF NOT EXISTS `id_tipo_ligacao_interna_transformador` INT NULL, ADD COLUMN IF NOT EXISTS `sg_tipo_ligacao_interna_transformador` VARCHAR(20) NULL,
+  ADD COLUMN IF NOT EXISTS `ds_tipo_ligacao_interna_transformador` VARCHAR(100) NULL, ADD COLUMN IF NOT EXISTS `id_tipo_potencia_aparente` INT NULL,
+  ADD COLUMN IF NOT EXISTS `vl_tipo_potencia_aparente` DOUBLE NULL, ADD COLUMN IF NOT EXISTS `ds_tipo_potencia_aparente` VARCHAR(100) NULL,
+  ADD COLUMN IF NOT EXISTS `id_tipo_fase_conexao_primaria` INT NULL, ADD COLUMN IF NOT EXISTS `sg_tipo_fase_conexao_primaria` VARCHAR(20) NULL,
+  ADD COLUMN IF NOT EXISTS `ds_tipo_fase_conexao_primaria` VARCHAR(100) NULL, ADD COLUMN IF NOT EXISTS `id_tipo_fase_conexao_secundaria` INT NULL,
+  ADD COLUMN IF NOT EXISTS `sg_tipo_fase_conexao_secundaria` VARCHAR(20) NULL, ADD COLUMN IF NOT EXISTS `ds_tipo_fase_conexao_secundaria` VARCHAR(100) NULL,
+  ADD COLUMN IF NOT EXISTS `id_tipo_fase_conexao_terciaria` INT NULL, ADD COLUMN IF NOT EXISTS `sg_tipo_fase_conexao_terciaria` VARCHAR(20) NULL,
+  ADD COLUMN IF NOT EXISTS `ds_tipo_fase_conexao_terciaria` VARCHAR(100) NULL;
+CREATE TABLE IF NOT EXISTS `un_seccionador` (`id` INT AUTO_INCREMENT PRIMARY KEY);
+ALTER TABLE `un_seccionador` ADD COLUMN IF NOT EXISTS `instalacao` VARCHAR(40) NULL, ADD COLUMN IF NOT EXISTS `descricao` VARCHAR(100) NULL,
+  ADD COLUMN IF NOT EXISTS `id_tipo_fase_conexao` INT NULL, ADD COLUMN IF NOT EXISTS `sg_tipo_fase_conexao` VARCHAR(20) NULL, ADD COLUMN IF NOT EXISTS `ds_tipo_fase_conexao` VARCHAR(100) NULL,
+  ADD COLUMN IF NOT EXISTS `id_regiao` INT NULL, ADD COLUMN IF NOT EXISTS `sg_regiao` VARCHAR(20) NULL, ADD COLUMN IF NOT EXISTS `ds_regiao` VARCHAR(100) NULL,
+  ADD COLUMN IF NOT EXISTS `id_proprietario` INT NULL, ADD COLUMN IF NOT EXISTS `sg_proprietario` VARCHAR(20) NULL, ADD COLUMN IF NOT EXISTS `ds_proprietario` VARCHAR(100) NULL,
+  ADD COLUMN IF NOT EXISTS `id_distribuidora` INT NULL, ADD COLUMN IF NOT EXISTS `sg_distribuidora` VARCHAR(20) NULL, ADD COLUMN IF NOT EXISTS `ds_distribuidora` VARCHAR(100) NULL,
+  ADD COLUMN IF NOT EXISTS `id_conjunto_eletrico` INT NULL, ADD COLUMN IF NOT EXISTS `sg_conjunto_eletrico` VARCHAR(20) NULL, ADD COLUMN IF NOT EXISTS `ds_conjunto_eletrico` VARCHAR(100) NULL,
+  ADD COLUMN IF NOT EXISTS `id_subestacao` INT NULL, ADD COLUMN IF NOT EXISTS `sg_subestacao` VARCHAR(20) NULL, ADD COLUMN IF NOT EXISTS `ds_subestacao` VARCHAR(100) NULL,
+  ADD COLUMN IF NOT EXISTS `id_alimentador` INT NULL, ADD COLUMN IF NOT EXISTS `sg_alimentador` VARCHAR(20) NULL, ADD COLUMN IF NOT EXISTS `ds_alimentador` VARCHAR(100) NULL;
+
+-- Schemas of the warehouse, commercial and Vida systems, named by these settings (G3, G4, G7).
+INSERT IGNORE INTO `configuracoes` (`chave`, `valor`) VALUES ('integracao.bd.almox', 'almox'), ('integracao.bd.linkcenter', 'linkcenter'),
+  ('integracao.bd.vida', 'vida'), ('tabela.vida.ordem', 'ordem'), ('tabela.vida.campo.id.ordem', '`id_ordem`');
 -- ==== end Projects, warehouse, patrimony (G1-G7): tables and procedures ====
 
 -- ==== Service orders (H1-H8): tables and procedures ====
@@ -295,7 +387,9 @@ CREATE OR REPLACE VIEW `vw_ramal_ligacao` AS SELECT * FROM `ramal_ligacao`;
 -- ==== end Asset movements part 3 (F13-F18): views ====
 
 -- ==== Projects, warehouse, patrimony (G1-G7): views ====
-
+CREATE OR REPLACE VIEW `vw_un_seccionador` AS SELECT * FROM `un_seccionador`;
+CREATE OR REPLACE VIEW `vw_un_transformador` AS SELECT * FROM `un_transformador`;
+CREATE OR REPLACE VIEW `vw_segmento_baixa_tensao` AS SELECT * FROM `segmento_baixa_tensao`;
 -- ==== end Projects, warehouse, patrimony (G1-G7): views ====
 
 -- ==== Service orders (H1-H8): views ====

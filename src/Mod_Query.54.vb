@@ -91,8 +91,8 @@ Partial Public Module Mod_Query
                 End If
 
                 ' Only dates after 1900-01-01 are written, which drops the null placeholder.
-                If IsDate(Data_Out_Requisicao_Almox) Then If Data_Out_Requisicao_Almox.Date > "01/01/1900" Then Call Clas_Objetos.Set_Value_Field_Value_String(Form_Owner, "Txt_" & IIf(Table_Name.Trim.Length > 0, Table_Name & "_", "") & "Data_Requisicao_Almox", Data_Out_Requisicao_Almox)
-                If IsDate(Data_Out_Almox) Then If Data_Out_Almox.Date > "01/01/1900" Then Call Clas_Objetos.Set_Value_Field_Value_String(Form_Owner, "Txt_" & IIf(Table_Name.Trim.Length > 0, Table_Name & "_", "") & "Data_Saida_Almox", Data_Out_Almox)
+                If IsDate(Data_Out_Requisicao_Almox) Then If Data_Out_Requisicao_Almox.Date > "01/01/1900" Then Call Clas_Objetos.Set_Value_Field_Value_String(Form_Owner, "Txt_" & IIf(Table_Name.Trim.Length > 0, Table_Name & "_", "") & "Data_Requisicao_Almox", Format(Data_Out_Requisicao_Almox, "dd/MM/yyyy"))
+                If IsDate(Data_Out_Almox) Then If Data_Out_Almox.Date > "01/01/1900" Then Call Clas_Objetos.Set_Value_Field_Value_String(Form_Owner, "Txt_" & IIf(Table_Name.Trim.Length > 0, Table_Name & "_", "") & "Data_Saida_Almox", Format(Data_Out_Almox, "dd/MM/yyyy"))
 
                 If Ordem_Out_Almox.Trim.Length > 0 Then Call Clas_Objetos.Set_Value_Field_Value_String(Form_Owner, "Txt_" & IIf(Table_Name.Trim.Length > 0, Table_Name & "_", "") & "Ordem_Saida_Almox", Ordem_Out_Almox)
                 If SubOrdem_Out_Almox.Trim.Length > 0 Then Call Clas_Objetos.Set_Value_Field_Value_String(Form_Owner, "Txt_" & IIf(Table_Name.Trim.Length > 0, Table_Name & "_", "") & "Sub_Ordem_Saida_Almox", SubOrdem_Out_Almox)

@@ -164,7 +164,8 @@ Partial Public Module Mod_Query
             ' other characters never reach the SQL.
             Ids.Add(Value.ToString(Globalization.CultureInfo.InvariantCulture))
         Next
-        ' Returns an empty string when Criterion is Nothing, empty or only separators.
+        ' Returns "NULL" when Criterion is Nothing, empty or only separators, so "IN(NULL)" matches no rows.
+        If Ids.Count = 0 Then Return "NULL"
         Return String.Join(", ", Ids)
     End Function
     Public Sub Insert_Pat_Eq_Medidor(ByVal Id_Eq_Medidor As Double, ByVal Id_Pat As Double)

@@ -129,7 +129,7 @@ Partial Public Module Mod_Query
 
             ' Example: "poste_dmv" becomes "poste", so rows are read from "poste" and written to
             ' "prj_poste".
-            Str_Table_Name = Parameters_Prj.Table_Name.Replace("_dmv", "")
+            Str_Table_Name = Parameters_Prj.Table_Name.Replace("_dmv", "").Replace("`", "")
             Str_Columns_Name = Get_Columns_Name("prj_" + Str_Table_Name, "")
             ' The user column name is removed from the source column list. Set_User_Table_Name
             ' then adds a value at the end of the SELECT list.

@@ -388,10 +388,10 @@ Public Module Mod_Warehouse_Report
                         ' date).
                         If .State = 1 Then
                             If .RecordCount > 0 Then
-                                dt_Instalation = IIf(IsDBNull(.Fields("`dt_instalacao`").Value), Nothing, .Fields("`dt_instalacao`").Value)
-                                str_Sigla = IIf(IsDBNull(.Fields("`sigla`").Value), "", .Fields("`sigla`").Value)
-                                str_Desc = IIf(IsDBNull(.Fields("`descricao`").Value), "", .Fields("`descricao`").Value)
-                                str_Region = IIf(IsDBNull(.Fields("`ds_region`").Value), "", .Fields("`ds_region`").Value)
+                                dt_Instalation = IIf(IsDBNull(.Fields("dt_instalacao").Value), Nothing, .Fields("dt_instalacao").Value)
+                                str_Sigla = IIf(IsDBNull(.Fields("sigla").Value), "", .Fields("sigla").Value)
+                                str_Desc = IIf(IsDBNull(.Fields("descricao").Value), "", .Fields("descricao").Value)
+                                str_Region = IIf(IsDBNull(.Fields("ds_regiao").Value), "", .Fields("ds_regiao").Value)
                                 ' A null material id becomes 0, which later drops the neutral part
                                 ' of the text.
                                 dbl_Id_Mtrl_Phase = IIf(IsDBNull(.Fields("id_material_almox_fase").Value), 0, .Fields("id_material_almox_fase").Value)

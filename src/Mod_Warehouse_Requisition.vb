@@ -58,8 +58,7 @@ Public Module Mod_Warehouse_Requisition
                             If Not valid Then Call Mod_Warehouse_Requisition.Set_Message(Mod_Warehouse_Requisition.Message_Code_Phase(str_Table_Name))
                         End If
                         If Id_Material_Neutral > 0 Then
-                            valid = Mod_Warehouse_Requisition.IsValid_Material_Requisition(Id_Material_Neutral, DataGridView_Owner)
-                            If Not valid Then Call Mod_Warehouse_Requisition.Set_Message(Mod_Warehouse_Requisition.Message_Code_Neutral(str_Table_Name))
+                            If Not Mod_Warehouse_Requisition.IsValid_Material_Requisition(Id_Material_Neutral, DataGridView_Owner) Then valid = False : Call Mod_Warehouse_Requisition.Set_Message(Mod_Warehouse_Requisition.Message_Code_Neutral(str_Table_Name))
                         End If
                     End If
                     'se valido, verificar quantidade do fio
@@ -135,12 +134,10 @@ Public Module Mod_Warehouse_Requisition
                             If Not valid Then Call Mod_Warehouse_Requisition.Set_Message(Mod_Warehouse_Requisition.Message_Code_Phase(str_Table_Name))
                         End If
                         If Id_Material_Neutral > 0 Then
-                            valid = Mod_Warehouse_Requisition.IsValid_Material_Requisition(Id_Requisition, Id_Material_Neutral)
-                            If Not valid Then Call Mod_Warehouse_Requisition.Set_Message(Mod_Warehouse_Requisition.Message_Code_Neutral(str_Table_Name))
+                            If Not Mod_Warehouse_Requisition.IsValid_Material_Requisition(Id_Requisition, Id_Material_Neutral) Then valid = False : Call Mod_Warehouse_Requisition.Set_Message(Mod_Warehouse_Requisition.Message_Code_Neutral(str_Table_Name))
                         End If
                     End If
-                    ' As in the grid overload, this depends only on the last lookup result when
-                    ' two different codes were checked.
+                    ' As in the grid overload, the quantities are compared only when every code given was found.
                     If valid Then
                         If Id_Material_Phase = Id_Material_Neutral Then
                             qtde = Get_Quantity_Material_Requisition(Id_Requisition, Id_Material_Phase)
