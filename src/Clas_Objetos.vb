@@ -371,7 +371,7 @@ Partial Public Class Clas_Objetos
                 Captura_Camada = Layer_Index.Layer_Segmento_Baixa_Tensao
             Case "segmento_media_tensao"
                 Captura_Camada = Layer_Index.Layer_Segmento_Media_Tensao
-            Case "un_compensador"
+            Case "un_compensador_reativo"
                 Captura_Camada = Layer_Index.Layer_Un_Compensador
             Case "un_regulador"
                 Captura_Camada = Layer_Index.Layer_Un_Regulador
@@ -382,7 +382,7 @@ Partial Public Class Clas_Objetos
         End Select
     End Sub
     Public Shared Function Get_NoX_NoY_Table_Name(ByVal Table_Name As String, ByVal Type_No As String) As String()
-        Dim Mtx_NoX_NoY As String() = {"f_nox", "f_no_y"}
+        Dim Mtx_NoX_NoY As String() = {"f_nox", "f_noy"}
 
         Select Case Type_No.ToLower
             Case "r"

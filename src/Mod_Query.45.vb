@@ -24,7 +24,7 @@ Partial Public Module Mod_Query
             Cmd = "UPDATE " &
                   "`" & Clas_Main.Integracao.BD_Falcon.Replace("`", "") & "`." & "`" & CO_Table_Un_Seccionador.Replace("`", "") & "`" & " SET " &
                   "`ctrl_upd` = 1" & "," &
-                  "`arquivo_simbologia` = '" & Clas_Main.Set_String_MySql(Get_Simbology_File_Regulator(Id), False) & "'" &
+                  "`arquivo_simbologia` = '" & Clas_Main.Set_String_MySql(Get_Simbology_File_Disconnector(Id), False) & "'" &
                   " " &
                   " WHERE " &
                   "`id` = " & Id_Un_Disconnector
@@ -88,8 +88,8 @@ Partial Public Module Mod_Query
         Try
 
             ' Both lookups use the same id, so they read the same view row.
-            Id_Phases = Mod_Hand.Get_Value_Field_Table("`id_tipo_compensador_reativo`", CO_View_Un_Regulador, "`id` = " & Id_Un_Compensator_Reactive, 0, Clas_Main.Integracao.BD_Falcon, False, False)
-            Id = Mod_Hand.Get_Value_Field_Table("`id_tipo_unidade`", CO_View_Un_Regulador, "`id` = " & Id_Un_Compensator_Reactive, 0, Clas_Main.Integracao.BD_Falcon, False, False)
+            Id_Phases = Mod_Hand.Get_Value_Field_Table("`id_tipo_compensador_reativo`", CO_View_Un_Compensador_Reativo, "`id` = " & Id_Un_Compensator_Reactive, 0, Clas_Main.Integracao.BD_Falcon, False, False)
+            Id = Mod_Hand.Get_Value_Field_Table("`id_tipo_unidade`", CO_View_Un_Compensador_Reativo, "`id` = " & Id_Un_Compensator_Reactive, 0, Clas_Main.Integracao.BD_Falcon, False, False)
 
             Cmd = "UPDATE " &
                   "`" & Clas_Main.Integracao.BD_Falcon.Replace("`", "") & "`." & "`" & CO_Table_Un_Compensador_Reativo.Replace("`", "") & "`" & " SET " &

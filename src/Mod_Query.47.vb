@@ -17,7 +17,7 @@ Partial Public Module Mod_Query
             ' Backticks are stripped from the schema and table names so they cannot close the
             ' quoted identifier. Coordinates are compared with exact equality, so a match needs
             ' the same stored values.
-            _Sql = "SELECT * FROM `" & Clas_Main.Integracao.BD_Falcon.Replace("`", "") & "`.`" & Clas_Objetos.CO_Table_Un_Consumidor.Replace("`", "") & "` " &
+            _Sql = "SELECT * FROM `" & Clas_Main.Integracao.BD_Falcon.Replace("`", "") & "`.`" & Clas_Objetos.CO_Table_Un_Regulador.Replace("`", "") & "` " &
                    "WHERE `f_nox` = " & Clas_Main.Set_Double_MySql(F_NoX) &
                    "   AND `f_noy` = " & Clas_Main.Set_Double_MySql(F_NoY) &
                    "   AND `c_nox` = " & Clas_Main.Set_Double_MySql(C_NoX) &

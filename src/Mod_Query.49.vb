@@ -62,6 +62,7 @@ Partial Public Module Mod_Query
             ' The statement runs inside its own transaction, so a failure before COMMIT leaves
             ' nothing applied once ROLLBACK is sent.
             Adodb_Connection.Execute(_StringBuilder)
+            If User_Table.Id <= 0 Then User_Table.Id = Get_Last_Insert_ID("cnf_user_dsh", Integracao.BD_Falcon)
             Adodb_Connection.Execute("COMMIT")
             'Mensaguem de sucesso...
             MessageBox.Show("Registro salvo com sucesso.", _
@@ -109,25 +110,25 @@ Partial Public Module Mod_Query
             .Na_rose_bordercolor = "White"
             .Na_font_name = "Segoe UI"
             .Na_font_size = 9
-            .Na_font_bold = True
+            .Na_font_bold = 1
             .Na_font_italic = False
             .Na_font_strikeout = False
             .Na_font_underline = False
             .Na_forecolor = "ControlText"
             .Na_style = 6
-            .Na_transparent = True
+            .Na_transparent = 1
 
             .Sc_backcolor = "Black"
             .Sc_dividercolor1 = "White"
             .Sc_dividercolor2 = "Black"
             .Sc_font_name = "Segoe UI"
             .Sc_font_size = 9
-            .Sc_font_bold = True
+            .Sc_font_bold = 1
             .Sc_font_italic = False
             .Sc_font_strikeout = False
             .Sc_font_underline = False
             .Sc_forecolor = "Window"
-            .Sc_transparent = True
+            .Sc_transparent = 1
         End With
     End Sub
 

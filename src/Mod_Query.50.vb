@@ -16,6 +16,7 @@ Partial Public Module Mod_Query
         Dim Rs As New ADODB.Recordset
 
         Try
+            Clas_Objetos.Layer_Rules.Clear() : Clas_Objetos.Layer_Rules_Det.Clear()
             ' Backticks are stripped from the database and table names before they are wrapped in
             ' backticks, so a name cannot end the quoted identifier early. The join to the layer
             ' table only supplies the sort by ordem. Rules without a matching layer row are left
@@ -36,8 +37,7 @@ Partial Public Module Mod_Query
                                 ' of the rules table itself, or the field lookup fails.
                                 _Ds_Cnf_Layer = IIf(IsDBNull(.Fields("ds_cnf_layer").Value), 0, .Fields("ds_cnf_layer").Value)
 
-                                ' Rows are appended and the list is not cleared here, so each call
-                                ' adds another copy of every rule.
+                                ' Rows are appended to the list emptied above.
                                 With Clas_Objetos.Layer_Rules
                                     Dim _Data As New Clas_Layer_Rules
                                     _Data.Id = _Id

@@ -50,6 +50,7 @@ Partial Public Module Mod_Query
         Dim _MRec As New ADODB.Recordset()
 
         Try
+            Layer.Clear() : Layer_Dsh.Clear()
             '## Consultar camadas
             _MQry = "SELECT * FROM `" & Falcon_Sup.Clas_Main.Integracao.BD_Falcon.Replace("`", "") & "`.`" & CO_Table_Cnf_Layer.Replace("`", "") & "` ORDER BY `ordem` ASC"
             If Falcon_Sup.Clas_MySQL.Query_Consult(_MQry, _MRec, True, True) Then
@@ -68,8 +69,8 @@ Partial Public Module Mod_Query
                                 ' A layer with no geometry is treated as "Ponto".
                                 _VTyp_Geom = IIf(IsDBNull(.Fields("geometria").Value), "Ponto", .Fields("geometria").Value)
 
-                                ' Rows are added to the existing Layer list in the "ordem"
-                                ' sequence; this method does not clear the list first.
+                                ' Rows are added to the Layer list, emptied above, in the "ordem"
+                                ' sequence.
                                 Layer.Add(New Clas_Layer With {.Id = _VId_Lay, .Name = _VDs_Lay, .Table_Layer = _VTable_Lay, .Order = _VId_Order, .Geometry = _VTyp_Geom})
 
                                 .MoveNext()
