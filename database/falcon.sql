@@ -210,6 +210,74 @@ ALTER TABLE `segmento_media_tensao` ADD COLUMN IF NOT EXISTS `f_nox` DOUBLE NULL
 -- ==== end Service orders (H1-H8): tables and procedures ====
 
 -- ==== Business rules (K1-K5): tables and procedures ====
+-- Rules (permission value) of each user's access profile (Get_Rule_Acess_Profile).
+CREATE TABLE IF NOT EXISTS `cnf_user_access_profile` (
+  `id` INT AUTO_INCREMENT PRIMARY KEY,
+  `id_user` INT NOT NULL DEFAULT 0,
+  `id_profile` INT NOT NULL DEFAULT 0,
+  `vl_rules` INT NULL
+);
+-- Phase connection types: code, number of phases, neutral flag.
+CREATE TABLE IF NOT EXISTS `tipo_fase_conexao` (`id` INT AUTO_INCREMENT PRIMARY KEY);
+ALTER TABLE `tipo_fase_conexao` ADD COLUMN IF NOT EXISTS `sigla` VARCHAR(10) NULL,
+  ADD COLUMN IF NOT EXISTS `qt_fases` INT NULL, ADD COLUMN IF NOT EXISTS `neutro` TINYINT(1) NOT NULL DEFAULT 0;
+-- Network assets: the columns the business rules and the feeder current flow read.
+CREATE TABLE IF NOT EXISTS `eq_seccionador` (`id` INT AUTO_INCREMENT PRIMARY KEY);
+ALTER TABLE `eq_seccionador` ADD COLUMN IF NOT EXISTS `id_situacao_eq_seccionador` INT NULL,
+  ADD COLUMN IF NOT EXISTS `id_posicao_eq_seccionador` INT NULL;
+CREATE TABLE IF NOT EXISTS `eq_medidor` (`id` INT AUTO_INCREMENT PRIMARY KEY);
+ALTER TABLE `eq_medidor` ADD COLUMN IF NOT EXISTS `id_tipo_fase_conexao` INT NULL,
+  ADD COLUMN IF NOT EXISTS `id_tipo_fases_polos` INT NULL;
+CREATE TABLE IF NOT EXISTS `un_transformador` (`id` INT AUTO_INCREMENT PRIMARY KEY);
+ALTER TABLE `un_transformador` ADD COLUMN IF NOT EXISTS `id_ponto_notavel` INT NULL,
+  ADD COLUMN IF NOT EXISTS `qt_fases` INT NULL, ADD COLUMN IF NOT EXISTS `id_tipo_fase_conexao_secundaria` INT NULL;
+CREATE TABLE IF NOT EXISTS `segmento_baixa_tensao` (`id` INT AUTO_INCREMENT PRIMARY KEY);
+ALTER TABLE `segmento_baixa_tensao` ADD COLUMN IF NOT EXISTS `id_ponto_notavel_1` INT NULL,
+  ADD COLUMN IF NOT EXISTS `id_ponto_notavel_2` INT NULL, ADD COLUMN IF NOT EXISTS `qt_fases` INT NULL;
+CREATE TABLE IF NOT EXISTS `segmento_media_tensao` (`id` INT AUTO_INCREMENT PRIMARY KEY);
+ALTER TABLE `segmento_media_tensao` ADD COLUMN IF NOT EXISTS `id_ponto_notavel_1` INT NULL,
+  ADD COLUMN IF NOT EXISTS `id_ponto_notavel_2` INT NULL, ADD COLUMN IF NOT EXISTS `qt_fases` INT NULL,
+  ADD COLUMN IF NOT EXISTS `id_subestacao` INT NULL, ADD COLUMN IF NOT EXISTS `id_alimentador` INT NULL,
+  ADD COLUMN IF NOT EXISTS `id_un_seccionador` INT NULL;
+CREATE TABLE IF NOT EXISTS `un_seccionador` (`id` INT AUTO_INCREMENT PRIMARY KEY);
+ALTER TABLE `un_seccionador` ADD COLUMN IF NOT EXISTS `id_subestacao` INT NULL, ADD COLUMN IF NOT EXISTS `id_alimentador` INT NULL,
+  ADD COLUMN IF NOT EXISTS `id_ponto_notavel_1` INT NULL, ADD COLUMN IF NOT EXISTS `posicao_1` INT NULL,
+  ADD COLUMN IF NOT EXISTS `id_ponto_notavel_2` INT NULL, ADD COLUMN IF NOT EXISTS `posicao_2` INT NULL;
+CREATE TABLE IF NOT EXISTS `alimentador` (`id` INT AUTO_INCREMENT PRIMARY KEY);
+ALTER TABLE `alimentador` ADD COLUMN IF NOT EXISTS `id_subestacao` INT NULL,
+  ADD COLUMN IF NOT EXISTS `id_un_seccionador` INT NULL, ADD COLUMN IF NOT EXISTS `id_ponto_notavel` INT NULL;
+-- Feeder current flow: disconnector units of each feeder with their sequence (Mod_Current_Flow).
+CREATE TABLE IF NOT EXISTS `flx_uns` (
+  `id` INT AUTO_INCREMENT PRIMARY KEY,
+  `id_subestacao` INT NULL, `id_alimentador` INT NULL, `id_un_seccionador` INT NULL,
+  `id_ponto_notavel_1` INT NULL, `posicao_1` INT NULL, `id_ponto_notavel_2` INT NULL, `posicao_2` INT NULL,
+  `sequencia` INT NULL
+);
+-- Units that follow a parent unit, with their sequence.
+CREATE TABLE IF NOT EXISTS `flx_uns_det` (
+  `id` INT AUTO_INCREMENT PRIMARY KEY, `id_parent` INT NULL, `id_un_seccionador` INT NULL, `sequencia` INT NULL
+);
+-- Every unit fed through a parent unit (Get_Criterion_Flx_Uns_All).
+CREATE TABLE IF NOT EXISTS `flx_uns_all` (
+  `id` INT AUTO_INCREMENT PRIMARY KEY, `id_parent` INT NULL, `id_un_seccionador` INT NULL
+);
+-- Medium-voltage segments of each feeder unit.
+CREATE TABLE IF NOT EXISTS `flx_smt` (
+  `id` INT AUTO_INCREMENT PRIMARY KEY, `id_subestacao` INT NULL, `id_alimentador` INT NULL, `id_un_seccionador` INT NULL
+);
+-- Medium-voltage segments under a parent unit, with their sequence.
+CREATE TABLE IF NOT EXISTS `flx_smt_det` (
+  `id` INT AUTO_INCREMENT PRIMARY KEY,
+  `id_subestacao` INT NULL, `id_alimentador` INT NULL, `id_parent` INT NULL, `id_segmento_media_tensao` INT NULL,
+  `id_ponto_notavel_1` INT NULL, `id_ponto_notavel_2` INT NULL, `sequencia` INT NULL
+);
+-- Segments numbered by the direction-of-flow trial walk (Teste_Flecha_1, Teste_Flecha_2).
+CREATE TABLE IF NOT EXISTS `teste_flecha` (
+  `id` INT AUTO_INCREMENT PRIMARY KEY,
+  `id_segmento_media_tensao` INT NULL, `id_un_seccionador` INT NULL,
+  `id_ponto_notavel_1` INT NULL, `posicao_1` INT NULL, `id_ponto_notavel_2` INT NULL, `posicao_2` INT NULL,
+  `sequencia` INT NULL, `sequencia_det` INT NULL
+);
 
 -- ==== end Business rules (K1-K5): tables and procedures ====
 
@@ -262,5 +330,9 @@ CREATE OR REPLACE VIEW `vw_un_seccionador` AS SELECT `t`.* FROM `un_seccionador`
 -- ==== end Service orders (H1-H8): views ====
 
 -- ==== Business rules (K1-K5): views ====
+-- Segment and meter views the business rules and the current flow read.
+CREATE OR REPLACE VIEW `vw_segmento_baixa_tensao` AS SELECT `t`.* FROM `segmento_baixa_tensao` `t`;
+CREATE OR REPLACE VIEW `vw_segmento_media_tensao` AS SELECT `t`.* FROM `segmento_media_tensao` `t`;
+CREATE OR REPLACE VIEW `vw_eq_medidor` AS SELECT `t`.* FROM `eq_medidor` `t`;
 
 -- ==== end Business rules (K1-K5): views ====

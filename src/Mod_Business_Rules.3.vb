@@ -296,48 +296,48 @@ Partial Public Module Mod_Business_Rules
     End Function
 
     Public Function Get_Criterion_Eq_Disconnector_Position_Warehouse() As String
-        Return "`" + Clas_Objetos.CO_Column_Id_Situacao_Eq_Seccionador.Replace("`", "") + "` = " + CStr(Id_Eq_Disconnector_Position_Warehouse)
+        Return "`" + Clas_Objetos.CO_Column_Id_Posicao_Eq_Seccionador.Replace("`", "") + "` = " + CStr(Id_Eq_Disconnector_Position_Warehouse)
     End Function
 
     Public Function Get_Criterion_Eq_Disconnector_Position_Installation_Preview() As String
-        Return "`" + Clas_Objetos.CO_Column_Id_Situacao_Eq_Seccionador.Replace("`", "") + "` = " + CStr(Id_Eq_Disconnector_Position_Installation_Preview)
+        Return "`" + Clas_Objetos.CO_Column_Id_Posicao_Eq_Seccionador.Replace("`", "") + "` = " + CStr(Id_Eq_Disconnector_Position_Installation_Preview)
     End Function
 
     Public Function Get_Criterion_Eq_Disconnector_Position_Network_Company() As String
-        Return "`" + Clas_Objetos.CO_Column_Id_Situacao_Eq_Seccionador.Replace("`", "") + "` = " + CStr(Id_Eq_Disconnector_Position_Network_Company)
+        Return "`" + Clas_Objetos.CO_Column_Id_Posicao_Eq_Seccionador.Replace("`", "") + "` = " + CStr(Id_Eq_Disconnector_Position_Network_Company)
     End Function
 
     Public Function Get_Criterion_Eq_Disconnector_Position_Network_Private() As String
-        Return "`" + Clas_Objetos.CO_Column_Id_Situacao_Eq_Seccionador.Replace("`", "") + "` = " + CStr(Id_Eq_Disconnector_Position_Network_Private)
+        Return "`" + Clas_Objetos.CO_Column_Id_Posicao_Eq_Seccionador.Replace("`", "") + "` = " + CStr(Id_Eq_Disconnector_Position_Network_Private)
     End Function
 
     Public Function Get_Criterion_Eq_Disconnector_Position_Borrowed_Other_Agents() As String
-        Return "`" + Clas_Objetos.CO_Column_Id_Situacao_Eq_Seccionador.Replace("`", "") + "` = " + CStr(Id_Eq_Disconnector_Position_Borrowed_Other_Agents)
+        Return "`" + Clas_Objetos.CO_Column_Id_Posicao_Eq_Seccionador.Replace("`", "") + "` = " + CStr(Id_Eq_Disconnector_Position_Borrowed_Other_Agents)
     End Function
 
     Public Function Get_Criterion_Eq_Disconnector_Position_Borrowed_Consumer() As String
-        Return "`" + Clas_Objetos.CO_Column_Id_Situacao_Eq_Seccionador.Replace("`", "") + "` = " + CStr(Id_Eq_Disconnector_Position_Borrowed_Consumer)
+        Return "`" + Clas_Objetos.CO_Column_Id_Posicao_Eq_Seccionador.Replace("`", "") + "` = " + CStr(Id_Eq_Disconnector_Position_Borrowed_Consumer)
     End Function
 
     Public Function Get_Criterion_Eq_Disconnector_Position_Repair_In_Region() As String
-        Return "`" + Clas_Objetos.CO_Column_Id_Situacao_Eq_Seccionador.Replace("`", "") + "` = " + CStr(Id_Eq_Disconnector_Position_Repair_In_Region)
+        Return "`" + Clas_Objetos.CO_Column_Id_Posicao_Eq_Seccionador.Replace("`", "") + "` = " + CStr(Id_Eq_Disconnector_Position_Repair_In_Region)
     End Function
 
     'Centro de Manutenção que é responsável por fazer o reparo do equipamento que está na Rede
     Public Function Get_Criterion_Eq_Disconnector_Position_Repair_Maintenance_Center() As String
-        Return "`" + Clas_Objetos.CO_Column_Id_Situacao_Eq_Seccionador.Replace("`", "") + "` = " + CStr(Id_Eq_Disconnector_Position_Repair_Maintenance_Center)
+        Return "`" + Clas_Objetos.CO_Column_Id_Posicao_Eq_Seccionador.Replace("`", "") + "` = " + CStr(Id_Eq_Disconnector_Position_Repair_Maintenance_Center)
     End Function
 
     Public Function Get_Criterion_Eq_Disconnector_Position_Repair_Contractor() As String
-        Return "`" + Clas_Objetos.CO_Column_Id_Situacao_Eq_Seccionador.Replace("`", "") + "` = " + CStr(Id_Eq_Disconnector_Position_Repair_Contractor)
+        Return "`" + Clas_Objetos.CO_Column_Id_Posicao_Eq_Seccionador.Replace("`", "") + "` = " + CStr(Id_Eq_Disconnector_Position_Repair_Contractor)
     End Function
 
     Public Function Get_Criterion_Eq_Disconnector_Position_Scrap() As String
-        Return "`" + Clas_Objetos.CO_Column_Id_Situacao_Eq_Seccionador.Replace("`", "") + "` = " + CStr(Id_Eq_Disconnector_Position_Scrap)
+        Return "`" + Clas_Objetos.CO_Column_Id_Posicao_Eq_Seccionador.Replace("`", "") + "` = " + CStr(Id_Eq_Disconnector_Position_Scrap)
     End Function
 
     Public Function Get_Criterion_Eq_Disconnector_Position_Theft() As String
-        Return "`" + Clas_Objetos.CO_Column_Id_Situacao_Eq_Seccionador.Replace("`", "") + "` = " + CStr(Id_Eq_Disconnector_Position_Theft)
+        Return "`" + Clas_Objetos.CO_Column_Id_Posicao_Eq_Seccionador.Replace("`", "") + "` = " + CStr(Id_Eq_Disconnector_Position_Theft)
     End Function
 
     ''' <summary>

@@ -182,7 +182,7 @@ Partial Public Module Mod_Business_Rules
             ' For the phase-connection table a criterion is built only when Value_Aux is True.
             ' Otherwise the lookup gets no filter.
             If Value_Aux Then
-                Results = "`" + Get_Criterion_Type_Phase_Connection_Not_Neutral()
+                Results = Get_Criterion_Type_Phase_Connection_Not_Neutral()
             End If
 
         End If

@@ -198,16 +198,15 @@ Partial Public Module Mod_Business_Rules
                 ' The message is set whenever this call returns True for the notable point; False
                 ' leaves the result empty.
                 If IsValid_Notable_Point_Not_Segment_Medium_Voltage(Id_Notable_Point, "") Then
-                    value = Message_Rule_Not_Exists_Structure_High_Voltage
+                    value = Message_Rule_Not_Exists_Structure_Medium_Voltage
                 End If
 
             Case Id_Type_Group_Voltage_Lower
 
-                ' OrElse stops at the first True, so the transformer unit check runs only when the
-                ' low voltage segment check returns False. Either call returning True produces the
-                ' low voltage message.
-                If IsValid_Notable_Point_Not_Segment_Low_Voltage(Id_Notable_Point, "") OrElse
-                    IsValid_Notable_Point_Tranformer_Unit(Id_Notable_Point, "") Then
+                ' The low voltage message is given when the point has neither a low voltage segment
+                ' nor a transformer unit.
+                If IsValid_Notable_Point_Not_Segment_Low_Voltage(Id_Notable_Point, "") AndAlso
+                    Not IsValid_Notable_Point_Tranformer_Unit(Id_Notable_Point, "") Then
                     'Não existe ponto notável/Exsiste segmento secundário ou instalação transformadora
                     value = Message_Rule_Not_Exists_Structure_Low_Voltage
                 End If
@@ -267,10 +266,6 @@ Partial Public Module Mod_Business_Rules
         End Get
     End Property
 
-    ''' <summary>
-    ''' This is the text the medium voltage branch of
-    ''' Get_Msg_Valid_Structure_Notable_Point_Connection returns.
-    ''' </summary>
     Public ReadOnly Property Message_Rule_Not_Exists_Structure_High_Voltage As String
         Get
             Return "Verifique a incompatibilidades" & vbNewLine &
@@ -286,8 +281,8 @@ Partial Public Module Mod_Business_Rules
         End Get
     End Property
     ''' <summary>
-    ''' Returned by the low voltage branch when either of its two checks returns True, which is why
-    ''' it lists both structures.
+    ''' Returned by the low voltage branch when the point has neither of the two structures it
+    ''' lists.
     ''' </summary>
     Public ReadOnly Property Message_Rule_Not_Exists_Structure_Low_Voltage As String
         Get

@@ -16,7 +16,7 @@ Public Module Mod_Current_Flow
     ''' With Id_Segment_Mediun_Voltage 0 or less, only the parent unit restricts the row read.
     ''' </summary>
     Private Function Get_Flx_Smt_Sequence(Id_Unity_Disconnector As Double, Id_Segment_Mediun_Voltage As Double) As Integer
-        Return Get_Value_Field_Table("IFNULL(sequencia, 0) sequencia", "flx_smt_det", " AND `id_parent` = " & Id_Unity_Disconnector & IIf(Id_Segment_Mediun_Voltage > 0, " AND `id_segmento_media_tensao` = " & Id_Segment_Mediun_Voltage, ""), 0, Clas_Main.Integracao.BD_Falcon, False, True)
+        Return Get_Value_Field_Table("IFNULL(sequencia, 0) sequencia", "flx_smt_det", "`id_parent` = " & Id_Unity_Disconnector & IIf(Id_Segment_Mediun_Voltage > 0, " AND `id_segmento_media_tensao` = " & Id_Segment_Mediun_Voltage, ""), 0, Clas_Main.Integracao.BD_Falcon, False, True)
     End Function
     ''' <summary>
     ''' Copies the units of one feeder, with their two notable points and positions, from
@@ -85,7 +85,7 @@ Public Module Mod_Current_Flow
             Select_CMD = "UPDATE `flx_smt_det` SET `sequencia` = " & Sequence & vbNewLine &
                             " WHERE `id_subestacao` = " & Id_Substation & vbNewLine &
                             " AND `id_alimentador` = " & Id_Feeder & vbNewLine &
-                            " AND `id_un_seccionador` = " & Id_Unity_Disconnector & " AND `id_segmento_media_tensao` = " & Id_Segment_Mediun_Voltage
+                            " AND `id_parent` = " & Id_Unity_Disconnector & " AND `id_segmento_media_tensao` = " & Id_Segment_Mediun_Voltage
 
             Clas_MySQL.Adodb_Connection.Execute(Select_CMD)
         Catch ex As Exception

@@ -46,9 +46,13 @@ Public Class MapTests
 
         Assert.Equal(1, Clas_Objetos.Layer_Rules.Count)
         Assert.Equal(21, Clas_Layer_Rules.Get_Clas_Layer_Rules_Id(11))
-        Assert.Equal(New String() {"id_situacao", "ativo"}, Clas_Layer_Rules_Det.Get_Clas_Layer_Rules_Det_Columns(11, 21))
-        Assert.Equal("=", Clas_Layer_Rules_Det.Get_Clas_Layer_Rules_Det_Math_Operator(11, 21))
-        Assert.Equal(3.0, Clas_Layer_Rules_Det.Get_Clas_Layer_Rules_Det_Id_Column_Name(11, 21))
+        Dim Columns As String() = Clas_Layer_Rules_Det.Get_Clas_Layer_Rules_Det_Columns(11, 21)
+        Assert.Equal(New String() {"ativo", "id_situacao"}, Columns.OrderBy(Function(C) C).ToArray())
+        ' Lines of one rule come in no set order; operator and column id come from the same first line.
+        Dim First As String = Clas_Layer_Rules_Det.Get_Clas_Layer_Rules_Det_Column_Name(11, 21)
+        Assert.Equal(Columns(0), First)
+        Assert.Equal(If(First = "ativo", "<>", "="), Clas_Layer_Rules_Det.Get_Clas_Layer_Rules_Det_Math_Operator(11, 21))
+        Assert.Equal(If(First = "ativo", 4.0, 3.0), Clas_Layer_Rules_Det.Get_Clas_Layer_Rules_Det_Id_Column_Name(11, 21))
     End Sub
 
     ' E1: lookups of what is not loaded
