@@ -22,10 +22,10 @@ Partial Public Module Mod_Query
         Try
             ' All lookups run before the transaction starts, so a failed lookup leaves nothing to
             ' roll back.
-            Id_Tipo_Ponto_Notavel = Get_Value_Field_Table(Clas_Objetos.CO_Column_Id_Tipo_Ponto_Notavel, Clas_Objetos.CO_Table_Ponto_Notavel, "`id` = " & Id_Notable_Point, "", Integracao.BD_Falcon, False, False)
-            Id_Caracteristica = Get_Value_Field_Table(Clas_Objetos.CO_Column_Id_Caracteristica, Clas_Objetos.CO_Table_Ponto_Notavel, "`id` = " & Id_Notable_Point, "", Integracao.BD_Falcon, False, False)
-            Id_Estrutura_Tipo = Get_Value_Field_Table(Clas_Objetos.CO_Column_Id_Estrutura_Tipo, Clas_Objetos.CO_Table_Caracteristica, "`id` = " & Id_Caracteristica, "", Integracao.BD_Falcon, False, False)
-            Id_Estrutura_Material = Get_Value_Field_Table(Clas_Objetos.CO_Column_Id_Estrutura_Material, Clas_Objetos.CO_Table_Caracteristica, "`id` = " & Id_Caracteristica, "", Integracao.BD_Falcon, False, False)
+            Id_Tipo_Ponto_Notavel = Get_Value_Field_Table(Clas_Objetos.CO_Column_Id_Tipo_Ponto_Notavel, Clas_Objetos.CO_Table_Ponto_Notavel, "`id` = " & Id_Notable_Point, 0, Integracao.BD_Falcon, False, False)
+            Id_Caracteristica = Get_Value_Field_Table(Clas_Objetos.CO_Column_Id_Caracteristica, Clas_Objetos.CO_Table_Ponto_Notavel, "`id` = " & Id_Notable_Point, 0, Integracao.BD_Falcon, False, False)
+            Id_Estrutura_Tipo = Get_Value_Field_Table(Clas_Objetos.CO_Column_Id_Estrutura_Tipo, Clas_Objetos.CO_Table_Caracteristica, "`id` = " & Id_Caracteristica, 0, Integracao.BD_Falcon, False, False)
+            Id_Estrutura_Material = Get_Value_Field_Table(Clas_Objetos.CO_Column_Id_Estrutura_Material, Clas_Objetos.CO_Table_Caracteristica, "`id` = " & Id_Caracteristica, 0, Integracao.BD_Falcon, False, False)
             ' The symbol depends on point type, structure type and material, and on the symbol
             ' kind that the new situation maps to.
             Simbologia = Get_Simbology_File_Notable_Point(Id_Tipo_Ponto_Notavel, Id_Estrutura_Tipo, Id_Estrutura_Material, Clas_Objetos.Get_Type_Simbology_Notable_Point(Id_Situation))

@@ -129,7 +129,7 @@ Partial Public Module Mod_Query
                                 sql_pre_job &= ", `ds_tipo_pnt_mov_clas` = " + Set_String_MySql_Id(id_notable_point_movement_class, .Cells("ds_tipo_pnt_mov_clas").Value, True) + vbCrLf
                                 sql_pre_job &= ", `id_tipo_pnt_causas` = " & IIf(id_tipo_pnt_causas > 0, id_tipo_pnt_causas, "NULL") & vbCrLf
                                 sql_pre_job &= ", `sg_tipo_pnt_causas` = " + Set_String_MySql_Id(id_tipo_pnt_causas, .Cells("sg_tipo_pnt_causas").Value, True) + vbCrLf
-                                sql_pre_job &= ", `ds_tipo_pnt_causas` = " + Set_String_MySql_Id(id_tipo_pnt_causas, .Cells("ds_tipo_pnt_mov_clas").Value, True) + vbCrLf
+                                sql_pre_job &= ", `ds_tipo_pnt_causas` = " + Set_String_MySql_Id(id_tipo_pnt_causas, .Cells("ds_tipo_pnt_causas").Value, True) + vbCrLf
                                 sql_pre_job &= ", `id_prj` = " & IIf(id_prj > 0, id_prj, "NULL") & vbCrLf
                                 sql_pre_job &= ", `sg_prj` = " + Set_String_MySql_Id(id_prj, row.Cells("sg_prj").Value.ToString, True) + vbCrLf
                                 sql_pre_job &= ", `ds_prj` = " + Set_String_MySql_Id(id_prj, .Cells("ds_prj").Value, True) + vbCrLf
@@ -318,7 +318,7 @@ Partial Public Module Mod_Query
                                 sql_pre_job &= ", `ds_tipo_pnt_mov_clas` = " + Set_String_MySql_Id(id_notable_point_movement_class, .Cells("ds_tipo_pnt_mov_clas").Value, True) + vbCrLf
                                 sql_pre_job &= ", `id_tipo_pnt_causas` = " & IIf(id_tipo_pnt_causas > 0, id_tipo_pnt_causas, "NULL") & vbCrLf
                                 sql_pre_job &= ", `sg_tipo_pnt_causas` = " + Set_String_MySql_Id(id_tipo_pnt_causas, .Cells("sg_tipo_pnt_causas").Value, True) + vbCrLf
-                                sql_pre_job &= ", `ds_tipo_pnt_causas` = " + Set_String_MySql_Id(id_tipo_pnt_causas, .Cells("ds_tipo_pnt_mov_clas").Value, True) + vbCrLf
+                                sql_pre_job &= ", `ds_tipo_pnt_causas` = " + Set_String_MySql_Id(id_tipo_pnt_causas, .Cells("ds_tipo_pnt_causas").Value, True) + vbCrLf
                                 sql_pre_job &= ", `id_prj` = " & IIf(id_prj > 0, id_prj, "NULL") & vbCrLf
                                 sql_pre_job &= ", `sg_prj` = " + Set_String_MySql_Id(id_prj, .Cells("sg_prj").Value, True) + vbCrLf
                                 sql_pre_job &= ", `ds_prj` = " + Set_String_MySql_Id(id_prj, .Cells("ds_prj").Value, True) + vbCrLf

@@ -91,8 +91,8 @@ Partial Public Module Mod_Query
             ' call. They are always written, unlike the optional network links above.
             Notable_Point_Acronym_New = Get_Value_Field_Table("`sigla`", CO_Table_Ponto_Notavel, "`id` = " & Id_Notable_Point_New, "", Integracao.BD_Falcon, False, False)
             Notable_Point_Description_New = Get_Value_Field_Table("`descricao`", CO_Table_Ponto_Notavel, "`id` = " & Id_Notable_Point_New, "", Integracao.BD_Falcon, False, False)
-            Notable_Point_Nox_New = Get_Value_Field_Table("`r_nox`", CO_Table_Ponto_Notavel, "`id` = " & Id_Notable_Point_New, "", Integracao.BD_Falcon, False, False)
-            Notable_Point_Noy_New = Get_Value_Field_Table("`r_noy`", CO_Table_Ponto_Notavel, "`id` = " & Id_Notable_Point_New, "", Integracao.BD_Falcon, False, False)
+            Notable_Point_Nox_New = Get_Value_Field_Table("`r_nox`", CO_Table_Ponto_Notavel, "`id` = " & Id_Notable_Point_New, 0, Integracao.BD_Falcon, False, False)
+            Notable_Point_Noy_New = Get_Value_Field_Table("`r_noy`", CO_Table_Ponto_Notavel, "`id` = " & Id_Notable_Point_New, 0, Integracao.BD_Falcon, False, False)
 
             ' Single multi-table UPDATE joining the unit row t1 to its `_dlo` companion t3 on
             ' equal id. Coordinates go to t1 and names and ids go to t3, so both change
@@ -187,7 +187,7 @@ Partial Public Module Mod_Query
 
                     Ln_Sql = Ln_Sql & ", `t1`.`dt_retirado` = '" & Set_Date_MySql(Date_Value, True) & "'"
 
-                Case Id_Eq_Meterage_Situation_Deactive
+                Case Id_Notable_Point_Situation_Deactive
 
                     Ln_Sql = Ln_Sql & ", `t1`.`dt_retirado` = '" & Set_Date_MySql(Date_Value, True) & "'"
 
@@ -252,7 +252,7 @@ Partial Public Module Mod_Query
 
                     Ln_Sql = Ln_Sql & ", `t1`.`dt_retirado` = '" & Set_Date_MySql(Date_Value, True) & "'"
 
-                Case Id_Eq_Meterage_Situation_Deactive
+                Case Id_Notable_Point_Situation_Deactive
 
                     Ln_Sql = Ln_Sql & ", `t1`.`dt_retirado` = '" & Set_Date_MySql(Date_Value, True) & "'"
 
@@ -317,7 +317,7 @@ Partial Public Module Mod_Query
 
                     Ln_Sql = Ln_Sql & ", `t1`.`dt_retirado` = '" & Set_Date_MySql(Date_Value, True) & "'"
 
-                Case Id_Eq_Meterage_Situation_Deactive
+                Case Id_Notable_Point_Situation_Deactive
 
                     Ln_Sql = Ln_Sql & ", `t1`.`dt_retirado` = '" & Set_Date_MySql(Date_Value, True) & "'"
 

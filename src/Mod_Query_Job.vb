@@ -50,7 +50,7 @@ Partial Public Module Mod_Query
 
                 ' Deactivation also writes dt_retirado, the same as retirement, and adds
                 ' dt_desativacao on the _pat row.
-                Case Id_Eq_Meterage_Situation_Deactive
+                Case Id_Notable_Point_Situation_Deactive
                     _Ret = _Ret &
                            Space(5) & ", `t1`.`dt_retirado` = '" & Set_Date_MySql(Date_Value, False) & "'" & vbCrLf & _
                            Space(5) & ", `t2`.`dt_desativacao` = '" & Set_Date_MySql(Date_Value, False) & "'" & vbCrLf & _
@@ -88,7 +88,7 @@ Partial Public Module Mod_Query
                            Space(5) & ", `t1`.`dt_retirado` = '" & Set_Date_MySql(Date_Value, True) & "'" & vbCrLf & _
                            Space(5) & ", `t1`.`dt_movimentacao` = '" & Set_Date_MySql(Date_Value, False) & "'" & vbCrLf
 
-                Case Id_Eq_Meterage_Situation_Deactive
+                Case Id_Notable_Point_Situation_Deactive
                     _Ret = _Ret &
                            Space(5) & ", `t1`.`dt_retirado` = '" & Set_Date_MySql(Date_Value, True) & "'" & vbCrLf & _
                            Space(5) & ", `t1`.`dt_movimentacao` = '" & Set_Date_MySql(Date_Value, False) & "'" & vbCrLf
@@ -116,7 +116,7 @@ Partial Public Module Mod_Query
                     _Ret = _Ret &
                            Space(5) & ", `t1`.`dt_retirado` = '" & Set_Date_MySql(Date_Value, True) & "'" & vbCrLf
 
-                Case Id_Eq_Meterage_Situation_Deactive
+                Case Id_Notable_Point_Situation_Deactive
                     _Ret = _Ret &
                            Space(5) & ", `t1`.`dt_retirado` = '" & Set_Date_MySql(Date_Value, True) & "'" & vbCrLf
             End Select
@@ -144,7 +144,7 @@ Partial Public Module Mod_Query
                     _Ret = _Ret & _
                            Space(5) & ", `t1`.`dt_retirado` = '" & Set_Date_MySql(Date_Value, True) & "'" & vbCrLf
 
-                Case Id_Eq_Meterage_Situation_Deactive
+                Case Id_Notable_Point_Situation_Deactive
                     _Ret = _Ret & _
                            Space(5) & ", `t1`.`dt_retirado` = '" & Set_Date_MySql(Date_Value, True) & "'" & vbCrLf
             End Select

@@ -1,0 +1,178 @@
+''' <summary>Asset movements part 1 (F1-F6): notable points, transfers, transformer, disconnector, regulator and compensator equipment.</summary>
+Public Class MovementPart1Tests
+
+    Private Shared ReadOnly Day As New Date(2024, 5, 6)
+
+    Public Sub New()
+        Db.Open()
+        For Each T As String In {"ponto_notavel", "ponto_notavel_pat", "ponto_notavel_protecoes", "ponto_notavel_estruturas", "ponto_notavel_usuo_mutuo",
+                                 "un_consumidor", "un_consumidor_dlo", "ponto_iluminacao", "ponto_iluminacao_del", "ponto_iluminacao_dlo", "un_transformador_dlo", "un_transformador_del", "un_transformador"}
+            Db.Exec("DELETE FROM `falcon`.`" & T & "` WHERE `id` BETWEEN 10000 AND 10999")
+        Next
+        Db.Exec("DELETE FROM `falcon`.`ponto_notavel_dmv` WHERE `id_ponto_notavel` BETWEEN 10000 AND 10999")
+        Db.Exec("INSERT INTO `falcon`.`ponto_notavel` (`id`, `sigla`, `descricao`, `id_tipo_ponto_notavel`, `id_situacao_ponto_notavel`, `r_nox`, `r_noy`, `id_regiao`, `sg_regiao`, `ds_regiao`, `dt_instalacao`) VALUES " &
+                "(10001, 'P1', 'Poste um', 1, 1, 10.5, 20.5, 4, 'R4', 'Regiao 4', '2020-01-02'), (10002, 'P2', 'Poste dois', 1, 5, 30.25, 40.75, NULL, NULL, NULL, NULL)")
+        Db.Exec("INSERT INTO `falcon`.`ponto_notavel_pat` (`id`) VALUES (10001), (10002)")
+        Db.Exec("INSERT INTO `falcon`.`ponto_notavel_protecoes` (`id`, `id_ponto_notavel`) VALUES (10001, 10001)")
+        Db.Exec("INSERT INTO `falcon`.`ponto_notavel_estruturas` (`id`, `id_ponto_notavel`) VALUES (10001, 10001)")
+        Db.Exec("INSERT INTO `falcon`.`ponto_notavel_usuo_mutuo` (`id`, `id_ponto_notavel`) VALUES (10001, 10001)")
+        Db.Exec("DELETE FROM `falcon`.`cnf_user_obj_pnt` WHERE `id_tipo_ponto_notavel` = 1")
+        Db.Exec("INSERT INTO `falcon`.`cnf_user_obj_pnt` (`id_tipo_ponto_notavel`, `arq_simb_atv`, `arq_simb_dst`, `arq_simb_prj`) VALUES (1, 'ativo.svg', 'desativado.svg', 'projeto.svg')")
+    End Sub
+
+    <Fact>
+    Public Sub F1_Upd_Notable_Point_Situation_Deactivates_A_Point_Without_Characteristic()
+        Dim Ok As Boolean
+        Ui.Run_Answering(Sub() Ok = Mod_Query.Upd_Notable_Point_Situation(10001, 3, Day))
+        Assert.True(Ok, String.Join(" | ", Ui.Messages))
+        Assert.Equal("DES", Str("SELECT `sg_situacao_ponto_notavel` FROM `falcon`.`ponto_notavel` WHERE `id` = 10001"))
+        Assert.Equal("2024-05-06", Str("SELECT DATE_FORMAT(`dt_retirado`, '%Y-%m-%d') FROM `falcon`.`ponto_notavel` WHERE `id` = 10001"))
+        Assert.Equal("2024-05-06", Str("SELECT DATE_FORMAT(`dt_desativacao`, '%Y-%m-%d') FROM `falcon`.`ponto_notavel_pat` WHERE `id` = 10001"))
+        Assert.Equal("desativado.svg", Str("SELECT `arquivo_simbologia` FROM `falcon`.`ponto_notavel` WHERE `id` = 10001"))
+    End Sub
+
+    <Fact>
+    Public Sub F1_Movements_Of_Protections_Structures_And_Shared_Uses_Stamp_Removal_Only_When_Deactivated()
+        Ui.Run_Answering(Sub()
+                             Assert.True(Mod_Query.Upd_Notable_Point_Protected_Movement(10001, 3, Day))
+                             Assert.True(Mod_Query.Upd_Notable_Point_Structure_Movement(10001, 3, Day))
+                             Assert.True(Mod_Query.Upd_Notable_Point_Mutual_Use_Movement(10001, 3, Day))
+                         End Sub)
+        For Each T As String In {"ponto_notavel_protecoes", "ponto_notavel_estruturas", "ponto_notavel_usuo_mutuo"}
+            Assert.Equal("2024-05-06", Str("SELECT DATE_FORMAT(`dt_retirado`, '%Y-%m-%d') FROM `falcon`.`" & T & "` WHERE `id` = 10001"))
+        Next
+        Db.Exec("UPDATE `falcon`.`ponto_notavel_protecoes` SET `dt_retirado` = NULL WHERE `id` = 10001")
+        Ui.Run_Answering(Sub() Assert.True(Mod_Query.Upd_Notable_Point_Protected_Movement(10001, 5, Day)))
+        Assert.Null(Str("SELECT `dt_retirado` FROM `falcon`.`ponto_notavel_protecoes` WHERE `id` = 10001"))
+    End Sub
+
+    Private Shared ReadOnly Point_Columns As String() = {
+        "id_ponto_notavel", "sg_ponto_notavel", "ds_ponto_notavel", "dt_movimento", "id_tipo_eq_movimento", "sg_tipo_eq_movimento", "ds_tipo_eq_movimento",
+        "id_tipo_pnt_movimento", "sg_tipo_pnt_movimento", "ds_tipo_pnt_movimento", "id_tipo_pnt_mov_clas", "sg_tipo_pnt_mov_clas", "ds_tipo_pnt_mov_clas",
+        "id_tipo_pnt_causas", "sg_tipo_pnt_causas", "ds_tipo_pnt_causas", "id_material_almox", "ds_material_almox", "id_prj", "sg_prj", "ds_prj",
+        "id_pat", "ds_pat", "id_pat_det", "modelo", "ordem", "sub_ordem", "id_seq_fatd", "id_os_fatd", "id_sub_os_fatd", "id_regiao", "sg_regiao", "ds_regiao",
+        "id_tipo_situacao_dmv", "sg_tipo_situacao_dmv", "ds_tipo_situacao_dmv", "id_situacao_ponto_notavel", "sg_situacao_ponto_notavel", "ds_situacao_ponto_notavel",
+        "id_caracteristica", "sg_caracteristica", "ds_caracteristica", "dt_instalacao", "dt_retirado", "desativa", "observacao", "validacao", "quantidade"}
+
+    <Fact>
+    Public Sub F1_Add_Notable_Point_Dmv_Replaces_A_Point_And_Its_Job_Moves_The_Links()
+        Dim Old_Grid = Grid(Point_Columns, "id_ponto_notavel", 10001, "sg_ponto_notavel", "P1", "ds_ponto_notavel", "Poste um", "dt_movimento", Day,
+                            "id_tipo_pnt_causas", 7, "sg_tipo_pnt_causas", "AB", "ds_tipo_pnt_causas", "Abalroamento", "id_tipo_pnt_mov_clas", 2,
+                            "sg_tipo_pnt_mov_clas", "MC", "ds_tipo_pnt_mov_clas", "Classe", "desativa", 1)
+        Dim New_Grid = Grid(Point_Columns, "id_ponto_notavel", 10002, "sg_ponto_notavel", "P2", "ds_ponto_notavel", "Poste dois", "dt_movimento", Day, "desativa", 0)
+        Dim Report = Grid({"id_laudo_almox", "id_material_origem", "id_prj", "sg_prj", "ds_prj", "ds_laudo_almox", "descr_material_origem", "unidade_origem",
+                           "quantidade_origem", "almox_origem", "destino", "unidade_destino", "quantidade_destino", "almox_destino"})
+        Dim Out = Grid({"id_saida_almox", "id_material", "id_prj", "sg_prj", "ds_prj", "ds_saida_almox", "descricao", "unidade",
+                        "quantidade_requisitada", "quantidade_saida", "quantidade_devolvida"}, "id_saida_almox", 9, "id_material", 8, "quantidade_saida", 2)
+        Dim Call_Form As New Clas_Forms.Call_Forms With {.Rule_Mov = Clas_Objetos.CO_Rule_Mov_Eq_Replace}
+        Dim Ok As Boolean
+        Ui.Run_Answering(Sub() Ok = Mod_Query.Add_Notable_Point_Dmv(New_Grid, Old_Grid, Report, Out, Call_Form))
+        Assert.True(Ok, String.Join(" | ", Ui.Messages))
+        Dim Parent As String = Str("SELECT `id` FROM `falcon`.`ponto_notavel_dmv` WHERE `id_ponto_notavel` = 10001")
+        Assert.Equal("Abalroamento", Str("SELECT `ds_tipo_pnt_causas` FROM `falcon`.`ponto_notavel_dmv` WHERE `id` = " & Parent))
+        Assert.Equal(Parent, Str("SELECT `id_parent` FROM `falcon`.`ponto_notavel_dmv` WHERE `id_ponto_notavel` = 10002"))
+        Assert.Equal(Parent, Str("SELECT MAX(`id_parent`) FROM `falcon`.`ponto_notavel_saida_dmv` WHERE `id_saida_almox` = 9"))
+        Assert.Equal("10002", Wait_For("SELECT `id_ponto_notavel` FROM `falcon`.`ponto_notavel_protecoes` WHERE `id` = 10001", "10002"))
+        Assert.Equal("2024-05-06", Wait_For("SELECT DATE_FORMAT(`dt_retirado`, '%Y-%m-%d') FROM `falcon`.`ponto_notavel` WHERE `id` = 10001", "2024-05-06"))
+        Assert.Equal("3", Str("SELECT `id_situacao_ponto_notavel` FROM `falcon`.`ponto_notavel` WHERE `id` = 10001"))
+        Assert.Equal("2024-05-06", Str("SELECT DATE_FORMAT(`dt_desativacao`, '%Y-%m-%d') FROM `falcon`.`ponto_notavel_pat` WHERE `id` = 10001"))
+        Assert.Equal("ativo.svg", Wait_For("SELECT `arquivo_simbologia` FROM `falcon`.`ponto_notavel` WHERE `id` = 10002", "ativo.svg"))
+    End Sub
+
+    <Fact>
+    Public Sub F1_Set_Dmv_And_FromTo_Fill_The_Form_And_The_Nickname_Job_Runs()
+        Dim F = Form_With("Txt_Sg_Ponto_Notavel", "Txt_Ds_Ponto_Notavel", "Txt_Id_Regiao", "Txt_Sg_Regiao", "Txt_Dt_Instalacao",
+                          "Txt_Id_Ponto_Notavel_Origem", "Txt_Sg_Ponto_Notavel_Origem", "Txt_Ds_Regiao_Origem")
+        Dim Found As Boolean
+        Ui.Run_Answering(Sub()
+                             Found = Mod_Query.Set_Dmv_Notable_Point(F, 10001)
+                             Mod_Query.Set_FromTo_Notable_Point(F, 10001, "Origem")
+                         End Sub)
+        Assert.True(Found, String.Join(" | ", Ui.Messages))
+        Assert.Equal("Poste um", Text_Of(F, "Txt_Ds_Ponto_Notavel"))
+        Assert.Equal("R4", Text_Of(F, "Txt_Sg_Regiao"))
+        Assert.Equal("02/01/2020", Text_Of(F, "Txt_Dt_Instalacao"))
+        Assert.Equal("10001", Text_Of(F, "Txt_Id_Ponto_Notavel_Origem"))
+        Assert.Equal("Regiao 4", Text_Of(F, "Txt_Ds_Regiao_Origem"))
+        Mod_Query.Create_Job_Notable_Point(10001)
+        Assert.Equal("P1 - Poste um", Wait_For("SELECT `apelido` FROM `falcon`.`ponto_notavel` WHERE `id` = 10001", "P1 - Poste um"))
+    End Sub
+
+    <Fact>
+    Public Sub F2_Transfers_Move_A_Consumer_Unit_And_A_Lighting_Point_To_The_New_Point()
+        Db.Exec("INSERT INTO `falcon`.`un_consumidor` (`id`) VALUES (10001)")
+        Db.Exec("INSERT INTO `falcon`.`un_consumidor_dlo` (`id`, `id_ponto_notavel`) VALUES (10001, 10001)")
+        Db.Exec("INSERT INTO `falcon`.`un_transformador` (`id`, `instalacao`, `descricao`) VALUES (10001, 'T-1', 'Trafo um')")
+        Db.Exec("INSERT INTO `falcon`.`ponto_iluminacao` (`id`) VALUES (10001)")
+        Db.Exec("INSERT INTO `falcon`.`ponto_iluminacao_del` (`id`) VALUES (10001)")
+        Db.Exec("INSERT INTO `falcon`.`ponto_iluminacao_dlo` (`id`, `id_ponto_notavel`) VALUES (10001, 10001)")
+        Ui.Run_Answering(Sub()
+                             Assert.True(Mod_Query.Trf_Notable_Point_Consumer_Unit(10001, 10002, 10001, 0, 0, 0, 10001))
+                             Assert.True(Mod_Query.Trf_Notable_Point_Lighting_Point(10001, 10002, 10001, 0, 0, 10001))
+                         End Sub)
+        Assert.Equal("10002", Str("SELECT `id_ponto_notavel` FROM `falcon`.`un_consumidor_dlo` WHERE `id` = 10001"))
+        Assert.Equal("T-1", Str("SELECT `in_un_transformador` FROM `falcon`.`un_consumidor_dlo` WHERE `id` = 10001"))
+        Assert.Equal("30.25", Str("SELECT `f_nox` FROM `falcon`.`un_consumidor` WHERE `id` = 10001"))
+        Assert.Equal("P2", Str("SELECT `sg_ponto_notavel` FROM `falcon`.`ponto_iluminacao_dlo` WHERE `id` = 10001"))
+        Assert.Equal("40.75", Str("SELECT `f_noy` FROM `falcon`.`ponto_iluminacao` WHERE `id` = 10001"))
+    End Sub
+
+    <Fact>
+    Public Sub F2_A_Consumer_Unit_Moves_To_A_Point_Without_Coordinates()
+        Db.Exec("UPDATE `falcon`.`ponto_notavel` SET `r_nox` = NULL, `r_noy` = NULL WHERE `id` = 10002")
+        Db.Exec("INSERT INTO `falcon`.`un_consumidor` (`id`) VALUES (10001)")
+        Db.Exec("INSERT INTO `falcon`.`un_consumidor_dlo` (`id`, `id_ponto_notavel`) VALUES (10001, 10001)")
+        Dim Ok As Boolean
+        Ui.Run_Answering(Sub() Ok = Mod_Query.Trf_Notable_Point_Consumer_Unit(10001, 10002, 10001, 0, 0, 0, 0))
+        Assert.True(Ok, String.Join(" | ", Ui.Messages))
+        Assert.Equal("10002", Str("SELECT `id_ponto_notavel` FROM `falcon`.`un_consumidor_dlo` WHERE `id` = 10001"))
+    End Sub
+
+End Class
+''' <summary>Shared helpers of the asset-movement tests (Movement*Tests): grids, forms and the wait for a server event.</summary>
+Public Module MovementKit
+
+    ''' <summary>A grid with the named columns and one row; cells not given hold "".</summary>
+    Public Function Grid(ByVal Columns As String(), ParamArray Values As Object()) As DataGridView
+        Dim G As New DataGridView With {.AllowUserToAddRows = False}
+        For Each C As String In Columns : G.Columns.Add(C, C) : Next
+        If Values.Length > 0 Then
+            Dim Row(Columns.Length - 1) As Object
+            For I As Integer = 0 To Row.Length - 1 : Row(I) = "" : Next
+            For I As Integer = 0 To Values.Length - 2 Step 2
+                Row(Array.IndexOf(Columns, CStr(Values(I)))) = Values(I + 1)
+            Next
+            G.Rows.Add(Row)
+        End If
+        Return G
+    End Function
+
+    ''' <summary>A form holding a TextBox for each name.</summary>
+    Public Function Form_With(ParamArray Names As String()) As Form
+        Dim F As New Form
+        For Each N As String In Names : F.Controls.Add(New TextBox With {.Name = N}) : Next
+        Return F
+    End Function
+
+    Public Function Text_Of(ByVal F As Form, ByVal Name As String) As String
+        Return F.Controls.Find(Name, True)(0).Text
+    End Function
+
+    ''' <summary>Polls a scalar query until it gives the expected text, for up to 15 s; returns its last value.</summary>
+    Public Function Wait_For(ByVal Sql As String, ByVal Expected As String) As String
+        Dim Last As String = Nothing
+        For I As Integer = 1 To 60
+            Dim V As Object = Db.Scalar(Sql)
+            Last = If(V Is Nothing OrElse IsDBNull(V), Nothing, CStr(V))
+            If Last = Expected Then Exit For
+            Threading.Thread.Sleep(250)
+        Next
+        Return Last
+    End Function
+
+    Public Function Str(ByVal Sql As String) As String
+        Dim V As Object = Db.Scalar(Sql)
+        Return If(V Is Nothing OrElse IsDBNull(V), Nothing, CStr(V))
+    End Function
+
+End Module
