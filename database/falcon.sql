@@ -1090,6 +1090,21 @@ ALTER TABLE `un_seccionador_dlo`
   ADD COLUMN IF NOT EXISTS `ds_ponto_notavel_1` VARCHAR(255) NULL,
   ADD COLUMN IF NOT EXISTS `id_usuario` INT NULL,
   ADD COLUMN IF NOT EXISTS `ds_usuario` VARCHAR(255) NULL;
+CREATE TABLE IF NOT EXISTS `eq_compensador_reativo` (`id` INT AUTO_INCREMENT PRIMARY KEY);
+ALTER TABLE `eq_compensador_reativo`
+  ADD COLUMN IF NOT EXISTS `id_tipo_compensador_reativo` INT NULL,
+  ADD COLUMN IF NOT EXISTS `sg_tipo_compensador_reativo` VARCHAR(255) NULL,
+  ADD COLUMN IF NOT EXISTS `ds_tipo_compensador_reativo` VARCHAR(255) NULL,
+  ADD COLUMN IF NOT EXISTS `id_tipo_potencia_aparente` INT NULL,
+  ADD COLUMN IF NOT EXISTS `vl_tipo_potencia_aparente` DOUBLE NULL,
+  ADD COLUMN IF NOT EXISTS `ds_tipo_potencia_aparente` VARCHAR(255) NULL,
+  ADD COLUMN IF NOT EXISTS `id_tipo_capacidade_elo_fusivel` INT NULL,
+  ADD COLUMN IF NOT EXISTS `vl_tipo_capacidade_elo_fusivel` DOUBLE NULL,
+  ADD COLUMN IF NOT EXISTS `sg_tipo_capacidade_elo_fusivel` VARCHAR(255) NULL,
+  ADD COLUMN IF NOT EXISTS `ds_tipo_capacidade_elo_fusivel` VARCHAR(255) NULL,
+  ADD COLUMN IF NOT EXISTS `id_usuario` INT NULL,
+  ADD COLUMN IF NOT EXISTS `ds_usuario` VARCHAR(255) NULL,
+  ADD COLUMN IF NOT EXISTS `dt_cadastro` DATETIME NULL;
 
 INSERT IGNORE INTO `situacao_ponto_notavel` (`id`, `sigla`, `descricao`) VALUES
   (1, 'INS', 'Instalado'), (2, 'RET', 'Retirado'), (3, 'DES', 'Desativado'), (4, 'CON', 'Construção'), (5, 'PRJ', 'Projeto');

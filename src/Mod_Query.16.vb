@@ -252,15 +252,15 @@ Public Module Mod_Query
                 End If
 
                 If Id_Tipo_Capacidade_Elo_Fusivel > 0 Then
-                    Clas_Objetos.Set_Value_Field_Id(Form_Owner, "Txt_Id_Tipo_Capacidade_Elo_FFusivel" & IIf(Alias_Value.Trim.Length > 0, "_" & Alias_Value, ""), Id_Tipo_Capacidade_Elo_Fusivel)
+                    Clas_Objetos.Set_Value_Field_Id(Form_Owner, "Txt_Id_Tipo_Capacidade_Elo_Fusivel" & IIf(Alias_Value.Trim.Length > 0, "_" & Alias_Value, ""), Id_Tipo_Capacidade_Elo_Fusivel)
                 End If
 
                 If Id_Tipo_Capacidade_Elo_Fusivel > 0 Then
-                    Clas_Objetos.Set_Value_Field_Value_String(Form_Owner, "Txt_Sg_Tipo_Capacidade_Elo_FFusivel" & IIf(Alias_Value.Trim.Length > 0, "_" & Alias_Value, ""), Sg_Tipo_Capacidade_Elo_Fusivel)
+                    Clas_Objetos.Set_Value_Field_Value_String(Form_Owner, "Txt_Sg_Tipo_Capacidade_Elo_Fusivel" & IIf(Alias_Value.Trim.Length > 0, "_" & Alias_Value, ""), Sg_Tipo_Capacidade_Elo_Fusivel)
                 End If
 
                 If Id_Tipo_Capacidade_Elo_Fusivel > 0 Then
-                    Clas_Objetos.Set_Value_Field_Value_String(Form_Owner, "Txt_Ds_Tipo_Capacidade_Elo_FFusivel" & IIf(Alias_Value.Trim.Length > 0, "_" & Alias_Value, ""), Ds_Tipo_Capacidade_Elo_Fusivel)
+                    Clas_Objetos.Set_Value_Field_Value_String(Form_Owner, "Txt_Ds_Tipo_Capacidade_Elo_Fusivel" & IIf(Alias_Value.Trim.Length > 0, "_" & Alias_Value, ""), Ds_Tipo_Capacidade_Elo_Fusivel)
                 End If
 
                 If Id_Material_Almox > 0 Then

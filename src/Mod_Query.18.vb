@@ -78,18 +78,18 @@ Partial Public Module Mod_Query
                 Sigla_Region = Get_Value_Field_Table("`sigla`", CO_Table_Regiao, "`id` = " & Id_Region, "", Integracao.BD_Falcon)
                 Desc_Region = Get_Value_Field_Table("`descricao`", CO_Table_Regiao, "`id` = " & Id_Region, "", Integracao.BD_Falcon)
                 'situacao
-                Id_Sit_Eq = Get_Value_Field_Table(CO_Column_Id_Situacao_Eq_Regulador, CO_View_Eq_Regulador, "`id` = " & Id_Eq_Regulator, "", Integracao.BD_Falcon)
+                Id_Sit_Eq = Get_Value_Field_Table(CO_Column_Id_Situacao_Eq_Regulador, CO_View_Eq_Regulador, "`id` = " & Id_Eq_Regulator, 0, Integracao.BD_Falcon)
                 Sigla_Sit_Eq = Get_Value_Field_Table("`sigla`", CO_Table_Situacao_Eq_Regulador, "`id` = " & Id_Sit_Eq, "", Integracao.BD_Falcon)
                 Desc_Sit_Eq = Get_Value_Field_Table("`descricao`", CO_Table_Situacao_Eq_Regulador, "`id` = " & Id_Sit_Eq, "", Integracao.BD_Falcon)
                 'posicao
-                Id_Pos_Eq = Get_Value_Field_Table(CO_Column_Id_Posicao_Eq_Regulador, CO_View_Eq_Regulador, "`id` = " & Id_Eq_Regulator, "", Integracao.BD_Falcon)
+                Id_Pos_Eq = Get_Value_Field_Table(CO_Column_Id_Posicao_Eq_Regulador, CO_View_Eq_Regulador, "`id` = " & Id_Eq_Regulator, 0, Integracao.BD_Falcon)
                 Sigla_Pos_Eq = Get_Value_Field_Table("`sigla`", CO_Table_Posicao_Eq_Regulador, "`id` = " & Id_Pos_Eq, "", Integracao.BD_Falcon)
                 Desc_Pos_Eq = Get_Value_Field_Table("`descricao`", CO_Table_Posicao_Eq_Regulador, "`id` = " & Id_Pos_Eq, "", Integracao.BD_Falcon)
                 'campos de controle
-                Date_Value_Install_Eq = Get_Value_Field_Table("`dt_instalacao`", CO_View_Eq_Regulador, "`id` = " & Id_Eq_Regulator, "", Integracao.BD_Falcon)
+                Date_Value_Install_Eq = Get_Value_Field_Table("`dt_instalacao`", CO_View_Eq_Regulador, "`id` = " & Id_Eq_Regulator, Nothing, Integracao.BD_Falcon)
                 ' These control dates are copied onto the history row only when they fall after
                 ' 1900-01-01; otherwise the column is left to its table default.
-                Date_Value_Remove_Eq = Get_Value_Field_Table("`dt_retirado`", CO_View_Eq_Regulador, "`id` = " & Id_Eq_Regulator, "", Integracao.BD_Falcon)
+                Date_Value_Remove_Eq = Get_Value_Field_Table("`dt_retirado`", CO_View_Eq_Regulador, "`id` = " & Id_Eq_Regulator, Nothing, Integracao.BD_Falcon)
             End If
             'pego os dados do eqr matriz
             If Id_Eq_Regulator_Old > 0 Then
@@ -100,18 +100,18 @@ Partial Public Module Mod_Query
                 Sigla_Region_Old = Get_Value_Field_Table("`sigla`", CO_Table_Regiao, "`id` = " & Id_Region_Old, "", Integracao.BD_Falcon)
                 Desc_Region_Old = Get_Value_Field_Table("`descricao`", CO_Table_Regiao, "`id` = " & Id_Region_Old, "", Integracao.BD_Falcon)
                 'situacao
-                Id_Sit_Eq_Old = Get_Value_Field_Table(CO_Column_Id_Situacao_Eq_Regulador, CO_View_Eq_Regulador, "`id` = " & Id_Eq_Regulator_Old, "", Integracao.BD_Falcon)
+                Id_Sit_Eq_Old = Get_Value_Field_Table(CO_Column_Id_Situacao_Eq_Regulador, CO_View_Eq_Regulador, "`id` = " & Id_Eq_Regulator_Old, 0, Integracao.BD_Falcon)
                 Sigla_Sit_Eq_Old = Get_Value_Field_Table("`sigla`", CO_Table_Situacao_Eq_Regulador, "`id` = " & Id_Sit_Eq_Old, "", Integracao.BD_Falcon)
                 Desc_Sit_Eq_Old = Get_Value_Field_Table("`descricao`", CO_Table_Situacao_Eq_Regulador, "`id` = " & Id_Sit_Eq_Old, "", Integracao.BD_Falcon)
                 'posicao
-                Id_Pos_Eq_Old = Get_Value_Field_Table(CO_Column_Id_Posicao_Eq_Regulador, CO_View_Eq_Regulador, "`id` = " & Id_Eq_Regulator_Old, "", Integracao.BD_Falcon)
+                Id_Pos_Eq_Old = Get_Value_Field_Table(CO_Column_Id_Posicao_Eq_Regulador, CO_View_Eq_Regulador, "`id` = " & Id_Eq_Regulator_Old, 0, Integracao.BD_Falcon)
                 Sigla_Pos_Eq_Old = Get_Value_Field_Table("`sigla`", CO_Table_Posicao_Eq_Regulador, "`id` = " & Id_Pos_Eq_Old, "", Integracao.BD_Falcon)
                 Desc_Pos_Eq_Old = Get_Value_Field_Table("`descricao`", CO_Table_Posicao_Eq_Regulador, "`id` = " & Id_Pos_Eq_Old, "", Integracao.BD_Falcon)
                 'campos de controle
-                Date_Value_Install_Eq_Old = Get_Value_Field_Table("`dt_instalacao`", CO_View_Eq_Regulador, "`id` = " & Id_Eq_Regulator_Old, "", Integracao.BD_Falcon)
+                Date_Value_Install_Eq_Old = Get_Value_Field_Table("`dt_instalacao`", CO_View_Eq_Regulador, "`id` = " & Id_Eq_Regulator_Old, Nothing, Integracao.BD_Falcon)
                 ' Dates read here default to DateTime's year-1 value when no value is found, and
                 ' the inserts below drop any date not after 1900-01-01.
-                Date_Value_Remove_Eq_Old = Get_Value_Field_Table("`dt_retirado`", CO_View_Eq_Regulador, "`id` = " & Id_Eq_Regulator_Old, "", Integracao.BD_Falcon)
+                Date_Value_Remove_Eq_Old = Get_Value_Field_Table("`dt_retirado`", CO_View_Eq_Regulador, "`id` = " & Id_Eq_Regulator_Old, Nothing, Integracao.BD_Falcon)
                 'pega novos campos
                 Id_User = Get_Value_Field_Table("`id`", CO_Table_Colaborador, "`id_user` = " & Usuario.Id, 0, Integracao.BD_Falcon)
                 ' Feeds the removal report as its only material line, and is read before the old
@@ -458,7 +458,7 @@ Partial Public Module Mod_Query
                     ' so both rows keep the status and position read before the movement.
                     ctrl = Upd_Eq_Regulator_Situation(Id_Eq_Regulator_Old,
                                                       0,
-                                                      Id_Situation,
+                                                      CO_Rule_Mov_Eq_Remove,
                                                       IIf(Deactive = True, Id_Eq_Regulator_Situation_In_Liquidated, Id_Eq_Regulator_Situation_In_Reserve),
                                                       IIf(Deactive = True, IIf(Id_Type_Reason_Movement = 6, Id_Eq_Regulator_Position_Theft, Id_Eq_Regulator_Position_Scrap), Id_Eq_Regulator_Position_Warehouse),
                                                       Date_value_Remove)
@@ -470,7 +470,7 @@ Partial Public Module Mod_Query
 
                     ' Runs after the old equipment's update, and its result overwrites ctrl, so a
                     ' replacement returns only this last update's result.
-                    ctrl = Upd_Eq_Regulator_Situation(Id_Eq_Regulator, Id_Un_Regulator, Id_Situation, Id_Eq_Regulator_Situation_In_Network, IIf(Id_Proprietario = 1, Id_Eq_Regulator_Position_Network_Company, Id_Eq_Regulator_Position_Network_Private), Date_Value_Install)
+                    ctrl = Upd_Eq_Regulator_Situation(Id_Eq_Regulator, Id_Un_Regulator, CO_Rule_Mov_Eq_Install, Id_Eq_Regulator_Situation_In_Network, IIf(Id_Proprietario = 1, Id_Eq_Regulator_Position_Network_Company, Id_Eq_Regulator_Position_Network_Private), Date_Value_Install)
 
             End Select
 

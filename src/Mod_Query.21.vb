@@ -100,6 +100,12 @@ Partial Public Module Mod_Query
             'Buscar Campo Descricao Situação
             Ds_Sit_Dmv = Get_Value_Field_Table("`descricao`", CO_Table_Tipo_Situacao_Dmv, "`id` = " & Id_Type_Movement_Situation_Include, "", Integracao.BD_Falcon, False, False)
 
+            'Buscar Campo Sigla Motivo Movimento
+            Sg_Old_Tipo_Motivo_Movimento = Get_Value_Field_Table("`sigla`", CO_Table_Tipo_Motivo_Movimento, "`id` = " & Id_Type_Reason_Movement, "", Integracao.BD_Falcon, False, False)
+
+            'Buscar Campo Descricao Motivo Movimento
+            Ds_Old_Tipo_Motivo_Movimento = Get_Value_Field_Table("`descricao`", CO_Table_Tipo_Motivo_Movimento, "`id` = " & Id_Type_Reason_Movement, "", Integracao.BD_Falcon, False, False)
+
             'Filtra Eq Compensador Reativo
             If Id_Eq_Compensator_Reactive > 0 Then
 
@@ -109,12 +115,6 @@ Partial Public Module Mod_Query
                 'Buscar Campo Descricao
                 Ds_Eq_Compensador_Reativo = Get_Value_Field_Table("`descricao`", CO_Table_Eq_Compensador_Reativo, "`id` = " & Id_Eq_Compensator_Reactive, "", Integracao.BD_Falcon, False, False)
 
-                'Buscar Campo Sigla Motivo Movimento
-                Sg_Old_Tipo_Motivo_Movimento = Get_Value_Field_Table("`sigla`", CO_Table_Tipo_Motivo_Movimento, "`id` = " & Id_Type_Reason_Movement, "", Integracao.BD_Falcon, False, False)
-
-                'Buscar Campo Descricao Motivo Movimento
-                Ds_Old_Tipo_Motivo_Movimento = Get_Value_Field_Table("`descricao`", CO_Table_Tipo_Motivo_Movimento, "`id` = " & Id_Type_Reason_Movement, "", Integracao.BD_Falcon, False, False)
-
                 'Buscar Campo Sigla ID_Região do Eq Compensador Reativo
                 Sg_Regiao = Get_Value_Field_Table("`sigla`", CO_Table_Regiao, "`id` = " & Id_Region, "", Integracao.BD_Falcon, False, False)
 
@@ -122,7 +122,7 @@ Partial Public Module Mod_Query
                 Ds_Regiao = Get_Value_Field_Table("`descricao`", CO_Table_Regiao, "`id` = " & Id_Region, "", Integracao.BD_Falcon, False, False)
 
                 'Buscar Campo ID_Situação do Eq Compensador Reativo
-                Id_Situacao_Eq_Compensador_Reativo = Get_Value_Field_Table(CO_Column_Id_Situacao_Eq_Compensador_Reativo, CO_View_Eq_Compensador_Reativo, "`id` = " & Id_Eq_Compensator_Reactive, "", Integracao.BD_Falcon, False, False)
+                Id_Situacao_Eq_Compensador_Reativo = Get_Value_Field_Table(CO_Column_Id_Situacao_Eq_Compensador_Reativo, CO_View_Eq_Compensador_Reativo, "`id` = " & Id_Eq_Compensator_Reactive, 0, Integracao.BD_Falcon, False, False)
 
                 'Buscar Campo Sigla ID_Situação do Eq Compensador Reativo
                 Sg_Situacao_Eq_Compensador_Reativo = Get_Value_Field_Table("`sigla`", CO_Table_Situacao_Eq_Compensador_Reativo, "`id` = " & Id_Situacao_Eq_Compensador_Reativo, "", Integracao.BD_Falcon, False, False)
@@ -131,7 +131,7 @@ Partial Public Module Mod_Query
                 Ds_Situacao_Eq_Compensador_Reativo = Get_Value_Field_Table("`descricao`", CO_Table_Situacao_Eq_Compensador_Reativo, "`id` = " & Id_Situacao_Eq_Compensador_Reativo, "", Integracao.BD_Falcon, False, False)
 
                 'Buscar Campo ID_Posição do Eq Compensador Reativo
-                Id_Posicao_Eq_Compensador_Reativo = Get_Value_Field_Table(CO_Column_Id_Posicao_Eq_Compensador_Reativo, CO_View_Eq_Compensador_Reativo, "`id` = " & Id_Eq_Compensator_Reactive, "", Integracao.BD_Falcon, False, False)
+                Id_Posicao_Eq_Compensador_Reativo = Get_Value_Field_Table(CO_Column_Id_Posicao_Eq_Compensador_Reativo, CO_View_Eq_Compensador_Reativo, "`id` = " & Id_Eq_Compensator_Reactive, 0, Integracao.BD_Falcon, False, False)
 
                 'Buscar Campo Sigla ID_Posição do Eq Compensador Reativo
                 Sg_Posicao_Eq_Compensador_Reativo = Get_Value_Field_Table("`sigla`", CO_Table_Posicao_Eq_Compensador_Reativo, "`id` = " & Id_Posicao_Eq_Compensador_Reativo, "", Integracao.BD_Falcon, False, False)
@@ -140,10 +140,10 @@ Partial Public Module Mod_Query
                 Ds_Posicao_Eq_Compensador_Reativo = Get_Value_Field_Table("`descricao`", CO_Table_Posicao_Eq_Compensador_Reativo, "`id` = " & Id_Posicao_Eq_Compensador_Reativo, "", Integracao.BD_Falcon, False, False)
 
                 'Buscar Campo Dt_instalacao do Eq Compensador Reativo
-                Dt_Instalacao = Get_Value_Field_Table("`dt_instalacao`", CO_View_Eq_Compensador_Reativo, "`id` = " & Id_Eq_Compensator_Reactive, "", Integracao.BD_Falcon, False, False)
+                Dt_Instalacao = Get_Value_Field_Table("`dt_instalacao`", CO_View_Eq_Compensador_Reativo, "`id` = " & Id_Eq_Compensator_Reactive, Nothing, Integracao.BD_Falcon, False, False)
 
                 'Buscar Campo Dt_retirado do Eq Compensador Reativo
-                Dt_Retirado = Get_Value_Field_Table("`dt_retirado`", CO_View_Eq_Compensador_Reativo, "`id` = " & Id_Eq_Compensator_Reactive, "", Integracao.BD_Falcon, False, False)
+                Dt_Retirado = Get_Value_Field_Table("`dt_retirado`", CO_View_Eq_Compensador_Reativo, "`id` = " & Id_Eq_Compensator_Reactive, Nothing, Integracao.BD_Falcon, False, False)
 
             End If
 
@@ -169,7 +169,7 @@ Partial Public Module Mod_Query
                 Ds_Regiao_Old = Get_Value_Field_Table("`descricao`", CO_Table_Regiao, "`id` = " & Id_Region_Old, "", Integracao.BD_Falcon, False, False)
 
                 'Buscar Campo ID_Situação do Eq Compensador Reativo
-                Id_Situacao_Eq_Compensador_Reativo_Old = Get_Value_Field_Table(CO_Column_Id_Situacao_Eq_Compensador_Reativo, CO_View_Eq_Compensador_Reativo, "`id` = " & Id_Eq_Compensator_Reactive_Old, "", Integracao.BD_Falcon, False, False)
+                Id_Situacao_Eq_Compensador_Reativo_Old = Get_Value_Field_Table(CO_Column_Id_Situacao_Eq_Compensador_Reativo, CO_View_Eq_Compensador_Reativo, "`id` = " & Id_Eq_Compensator_Reactive_Old, 0, Integracao.BD_Falcon, False, False)
 
                 'Buscar Campo Sigla ID_Situação do Eq Compensador Reativo
                 Sg_Situacao_Eq_Compensador_Reativo_Old = Get_Value_Field_Table("`sigla`", CO_Table_Situacao_Eq_Compensador_Reativo, "`id` = " & Id_Situacao_Eq_Compensador_Reativo_Old, "", Integracao.BD_Falcon, False, False)
@@ -178,7 +178,7 @@ Partial Public Module Mod_Query
                 Ds_Situacao_Eq_Compensador_Reativo_Old = Get_Value_Field_Table("`descricao`", CO_Table_Situacao_Eq_Compensador_Reativo, "`id` = " & Id_Situacao_Eq_Compensador_Reativo_Old, "", Integracao.BD_Falcon, False, False)
 
                 'Buscar Campo ID_Posição do Eq Compensador Reativo
-                Id_Posicao_Eq_Compensador_Reativo_Old = Get_Value_Field_Table(CO_Column_Id_Posicao_Eq_Compensador_Reativo, CO_View_Eq_Compensador_Reativo, "`id` = " & Id_Eq_Compensator_Reactive_Old, "", Integracao.BD_Falcon, False, False)
+                Id_Posicao_Eq_Compensador_Reativo_Old = Get_Value_Field_Table(CO_Column_Id_Posicao_Eq_Compensador_Reativo, CO_View_Eq_Compensador_Reativo, "`id` = " & Id_Eq_Compensator_Reactive_Old, 0, Integracao.BD_Falcon, False, False)
 
                 'Buscar Campo Sigla ID_Posição do Eq Compensador Reativo
                 Sg_Posicao_Eq_Compensador_Reativo_Old = Get_Value_Field_Table("`sigla`", CO_Table_Posicao_Eq_Compensador_Reativo, "`id` = " & Id_Posicao_Eq_Compensador_Reativo_Old, "", Integracao.BD_Falcon, False, False)
@@ -187,10 +187,10 @@ Partial Public Module Mod_Query
                 Ds_Posicao_Eq_Compensador_Reativo_Old = Get_Value_Field_Table("`descricao`", CO_Table_Posicao_Eq_Compensador_Reativo, "`id` = " & Id_Posicao_Eq_Compensador_Reativo_Old, "", Integracao.BD_Falcon, False, False)
 
                 'Buscar Campo Dt_instalacao do Eq Compensador Reativo
-                Dt_Instalacao_Old = Get_Value_Field_Table("`dt_instalacao`", CO_View_Eq_Compensador_Reativo, "`id` = " & Id_Eq_Compensator_Reactive_Old, "", Integracao.BD_Falcon, False, False)
+                Dt_Instalacao_Old = Get_Value_Field_Table("`dt_instalacao`", CO_View_Eq_Compensador_Reativo, "`id` = " & Id_Eq_Compensator_Reactive_Old, Nothing, Integracao.BD_Falcon, False, False)
 
                 'Buscar Campo Dt_retirado do Eq Compensador Reativo
-                Dt_Retirado_Old = Get_Value_Field_Table("`dt_retirado`", CO_View_Eq_Compensador_Reativo, "`id` = " & Id_Eq_Compensator_Reactive_Old, "", Integracao.BD_Falcon, False, False)
+                Dt_Retirado_Old = Get_Value_Field_Table("`dt_retirado`", CO_View_Eq_Compensador_Reativo, "`id` = " & Id_Eq_Compensator_Reactive_Old, Nothing, Integracao.BD_Falcon, False, False)
 
                 'Buscar Campo ID Colaborador
                 Id_Colaborador = Get_Value_Field_Table("`id`", CO_Table_Colaborador, "`id_user` = " & Usuario.Id, 0, Integracao.BD_Falcon, False, False)
@@ -558,14 +558,14 @@ Partial Public Module Mod_Query
 
                     'Atualiza equipamento anterior para setar a nova situação e posição
                     'Update de Situacao Eq Compensador Reativo
-                    Reg_Ok = Upd_Eq_Compensator_Reactive_Situation(Id_Eq_Compensator_Reactive_Old, 0, Id_Situation, IIf(Deactive, Id_Eq_Compensator_Reactive_Situation_In_Liquidated, Id_Eq_Compensator_Reactive_Situation_In_Reserve), IIf(Deactive, IIf(Id_Type_Reason_Movement = 6, Id_Eq_Compensator_Reactive_Position_Theft, Id_Eq_Compensator_Reactive_Position_Scrap), Id_Eq_Compensator_Reactive_Position_Warehouse), Date_value_Remove)
+                    Reg_Ok = Upd_Eq_Compensator_Reactive_Situation(Id_Eq_Compensator_Reactive_Old, 0, CO_Rule_Mov_Eq_Remove, IIf(Deactive, Id_Eq_Compensator_Reactive_Situation_In_Liquidated, Id_Eq_Compensator_Reactive_Situation_In_Reserve), IIf(Deactive, IIf(Id_Type_Reason_Movement = 6, Id_Eq_Compensator_Reactive_Position_Theft, Id_Eq_Compensator_Reactive_Position_Scrap), Id_Eq_Compensator_Reactive_Position_Warehouse), Date_value_Remove)
 
                     'Add Laudo
                     Add_Laudo(CO_Table_Eq_Compensador_Reativo_Dmv, Id_Dmv_Parent, Date_value_Remove, Id_Laudo_Almox, Ds_Laudo_Almox, Parecer, Validacao, {Id_Modelo_Old}, {Ds_Modelo_Old}, IIf(Id_Tipo_Eq_Movimento_Dmv = 3, 2, 1), 0, 0, 0, 0, 0, 0, Sg_Eq_Compensador_Reativo_Old, Validacao.Trim.Length > 0)
 
                     'Update de Situacao Eq Compensador Reativo
                     'Atualiza o equipamento N1 para setar a nova situacao 
-                    Reg_Ok = Upd_Eq_Compensator_Reactive_Situation(Id_Eq_Compensator_Reactive, Id_Un_Compensator_Reactive, Id_Situation, Id_Eq_Compensator_Reactive_Situation_In_Network, IIf(Id_Owner = 1, Id_Eq_Compensator_Reactive_Position_Network_Company, Id_Eq_Compensator_Reactive_Position_Network_Private), Date_Value_Install)
+                    Reg_Ok = Upd_Eq_Compensator_Reactive_Situation(Id_Eq_Compensator_Reactive, Id_Un_Compensator_Reactive, CO_Rule_Mov_Eq_Install, Id_Eq_Compensator_Reactive_Situation_In_Network, IIf(Id_Owner = 1, Id_Eq_Compensator_Reactive_Position_Network_Company, Id_Eq_Compensator_Reactive_Position_Network_Private), Date_Value_Install)
 
             End Select
 

@@ -45,7 +45,7 @@ Partial Public Module Mod_Query
                 ", `id_tipo_potencia_aparente`, `vl_tipo_potencia_aparente`, `ds_tipo_potencia_aparente`" & vbCrLf &
                 ", `id_tipo_capacidade_elo_fusivel`, `vl_tipo_capacidade_elo_fusivel`, `ds_tipo_capacidade_elo_fusivel`" & vbCrLf &
                 ", `id_material_almox`, `ds_material_almox`" & vbCrLf &
-                "FROM `" & Integracao.BD_Falcon.Replace("`", "") & "`.`" & Clas_Objetos.CO_View_Eq_Regulador.Replace("`", "") & "` " & vbCrLf &
+                "FROM `" & Integracao.BD_Falcon.Replace("`", "") & "`.`" & Clas_Objetos.CO_View_Eq_Compensador_Reativo.Replace("`", "") & "` " & vbCrLf &
                 "WHERE `id` = " & Id
         '
         If Query_Consult(Query, Rst, True, True) Then

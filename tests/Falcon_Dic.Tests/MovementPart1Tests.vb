@@ -128,6 +128,115 @@ Public Class MovementPart1Tests
         Assert.Equal("10002", Str("SELECT `id_ponto_notavel` FROM `falcon`.`un_consumidor_dlo` WHERE `id` = 10001"))
     End Sub
 
+    ''' <summary>An equipment row (with _del, _dlo, _pat) and a unit whose location is notable point 10001.</summary>
+    Private Shared Sub Equipment(ByVal Kind As String, ByVal Point_Column As String)
+        For Each T As String In {"eq_" & Kind, "eq_" & Kind & "_del", "eq_" & Kind & "_dlo", "eq_" & Kind & "_pat", "un_" & Kind, "un_" & Kind & "_dlo"}
+            Db.Exec("DELETE FROM `falcon`.`" & T & "` WHERE `id` BETWEEN 10000 AND 10999")
+        Next
+        If Kind = "regulador" OrElse Kind = "compensador_reativo" Then Db.Exec("DELETE FROM `falcon`.`eq_" & Kind & "_dmv` WHERE `id_eq_" & Kind & "` BETWEEN 10000 AND 10999")
+        Db.Exec("INSERT INTO `falcon`.`eq_" & Kind & "` (`id`, `nr_serie`, `descricao`) VALUES (10001, 'S-1', 'Novo'), (10002, 'S-2', 'Antigo')")
+        For Each Suffix As String In {"_del", "_dlo", "_pat"}
+            Db.Exec("INSERT INTO `falcon`.`eq_" & Kind & Suffix & "` (`id`) VALUES (10001), (10002)")
+        Next
+        Db.Exec("INSERT INTO `falcon`.`un_" & Kind & "` (`id`, `instalacao`, `descricao`) VALUES (10001, 'U-1', 'Unidade um')")
+        Db.Exec("INSERT INTO `falcon`.`un_" & Kind & "_dlo` (`id`, `" & Point_Column & "`) VALUES (10001, 10001)")
+        For Each T As String In {"situacao_eq_" & Kind, "posicao_eq_" & Kind}
+            Db.Exec("INSERT IGNORE INTO `falcon`.`" & T & "` (`id`, `sigla`, `descricao`) VALUES (1, 'RES', 'Reserva'), (2, 'RED', 'Rede'), (3, 'EMP', 'Empresa'), (4, 'LIQ', 'Liquidado'), (5, 'ALM', 'Almoxarifado'), (6, 'PAR', 'Particular')")
+        Next
+        Db.Exec("INSERT IGNORE INTO `falcon`.`tipo_motivo_movimento` (`id`, `sigla`, `descricao`) VALUES (2, 'QB', 'Queima'), (3, 'MN', 'Manutencao')")
+        Db.Exec("INSERT IGNORE INTO `falcon`.`tipo_eq_movimento` (`id`, `sigla`, `descricao`) VALUES (1, 'I', 'Instalacao'), (2, 'R', 'Retirada'), (3, 'D', 'Desativacao')")
+        Db.Exec("INSERT IGNORE INTO `falcon`.`tipo_situacao_dmv` (`id`, `sigla`, `descricao`) VALUES (1, 'INC', 'Inclusao')")
+    End Sub
+
+    <Fact>
+    Public Sub F3_Transformer_Install_Fills_The_Form_And_Its_Job_Locates_It()
+        Equipment("transformador", "id_ponto_notavel")
+        Db.Exec("UPDATE `falcon`.`un_transformador` SET `x1` = 'h1' WHERE `id` = 10001")
+        Dim Ok As Boolean
+        Ui.Run_Answering(Sub() Ok = Mod_Query.Upd_Eq_Transformer_Situation(10001, 10001, Clas_Objetos.CO_Rule_Mov_Eq_Install, 2, 3, Day))
+        Assert.True(Ok, String.Join(" | ", Ui.Messages))
+        Assert.Equal("U-1", Str("SELECT `in_un_transformador` FROM `falcon`.`eq_transformador` WHERE `id` = 10001"))
+        Assert.Equal("H1", Str("SELECT `x1` FROM `falcon`.`eq_transformador_del` WHERE `id` = 10001"))
+        Assert.Equal("2024-05-06", Str("SELECT DATE_FORMAT(`dt_imobilizacao`, '%Y-%m-%d') FROM `falcon`.`eq_transformador_pat` WHERE `id` = 10001"))
+        Dim F = Form_With("Txt_Nr_Serie", "Txt_Ds_Situacao_Eq_Transformador", "Txt_Sg_Posicao_Eq_Transformador", "Txt_Dt_Instalacao")
+        Ui.Run_Answering(Sub() Ok = Mod_Query.Set_Dmv_Eq_Transformer(F, 10001))
+        Assert.True(Ok, String.Join(" | ", Ui.Messages))
+        Assert.Equal("S-1", Text_Of(F, "Txt_Nr_Serie"))
+        Assert.Equal("Rede", Text_Of(F, "Txt_Ds_Situacao_Eq_Transformador"))
+        Assert.Equal("06/05/2024", Text_Of(F, "Txt_Dt_Instalacao"))
+        Mod_Query.Create_Job_Upd_Eq_Transformer(10001)
+        Assert.Equal("10001", Wait_For("SELECT `id_ponto_notavel` FROM `falcon`.`eq_transformador_dlo` WHERE `id` = 10001", "10001"))
+        Assert.Equal("R", Wait_For("SELECT `tipo_instalacao` FROM `falcon`.`eq_transformador` WHERE `id` = 10001", "R"))
+    End Sub
+
+    <Fact>
+    Public Sub F4_Disconnector_Removal_Fills_The_Form_With_The_Fuse_And_Its_Job_Runs()
+        Equipment("seccionador", "id_ponto_notavel_1")
+        Db.Exec("UPDATE `falcon`.`eq_seccionador` SET `id_un_seccionador` = 10001, `id_tipo_capacidade_elo_fusivel` = 4, `sg_tipo_capacidade_elo_fusivel` = '10K', `ds_tipo_capacidade_elo_fusivel` = 'Elo 10K' WHERE `id` = 10001")
+        Dim Ok As Boolean
+        Ui.Run_Answering(Sub() Ok = Mod_Query.Upd_Eq_Disconnector_Situation(10001, 0, 0, 0, 0, Clas_Objetos.CO_Rule_Mov_Eq_Remove, 1, 5, Day))
+        Assert.True(Ok, String.Join(" | ", Ui.Messages))
+        Assert.Null(Str("SELECT `id_un_seccionador` FROM `falcon`.`eq_seccionador` WHERE `id` = 10001"))
+        Assert.Equal("2024-05-06", Str("SELECT DATE_FORMAT(`dt_retirado`, '%Y-%m-%d') FROM `falcon`.`eq_seccionador_dlo` WHERE `id` = 10001"))
+        Dim F = Form_With("Txt_Nr_Serie", "Txt_Sg_Posicao_Eq_Seccionador", "Txt_Id_Tipo_Capacidade_Elo_Fusivel", "Txt_Sg_Tipo_Capacidade_Elo_Fusivel", "Txt_Ds_Tipo_Capacidade_Elo_Fusivel")
+        Ui.Run_Answering(Sub() Ok = Mod_Query.Set_Dmv_Eq_Disconnector(F, 10001))
+        Assert.True(Ok, String.Join(" | ", Ui.Messages))
+        Assert.Equal("ALM", Text_Of(F, "Txt_Sg_Posicao_Eq_Seccionador"))
+        Assert.Equal("4", Text_Of(F, "Txt_Id_Tipo_Capacidade_Elo_Fusivel"))
+        Assert.Equal("Elo 10K", Text_Of(F, "Txt_Ds_Tipo_Capacidade_Elo_Fusivel"))
+        Mod_Query.Create_Job_Upd_Eq_Disconnector(10001)
+        Assert.Equal("A", Wait_For("SELECT `tipo_instalacao` FROM `falcon`.`eq_seccionador` WHERE `id` = 10001", "A"))
+    End Sub
+
+    <Fact>
+    Public Sub F5_Regulator_Replacement_Removes_The_Old_Installs_The_New_And_Its_Job_Runs()
+        Equipment("regulador", "id_ponto_notavel_1")
+        Db.Exec("UPDATE `falcon`.`eq_regulador` SET `id_un_regulador` = 10001, `id_situacao_eq_regulador` = 2 WHERE `id` = 10002")
+        Db.Exec("UPDATE `falcon`.`eq_regulador_dlo` SET `dt_instalacao` = '2020-01-01' WHERE `id` = 10002")
+        Dim Ok As Boolean
+        Ui.Run_Answering(Sub() Ok = Mod_Query.Add_Eq_Regulator_Dmv(10001, 10002, 10001, Day, Day, Clas_Objetos.CO_Rule_Mov_Eq_Replace, 2, 3, False, 0, 0))
+        Assert.True(Ok, String.Join(" | ", Ui.Messages))
+        Assert.Equal("10001", Str("SELECT `id_un_regulador` FROM `falcon`.`eq_regulador` WHERE `id` = 10001"))
+        Assert.Equal("2024-05-06", Str("SELECT DATE_FORMAT(`dt_instalacao`, '%Y-%m-%d') FROM `falcon`.`eq_regulador_dlo` WHERE `id` = 10001"))
+        Assert.Null(Str("SELECT `id_un_regulador` FROM `falcon`.`eq_regulador` WHERE `id` = 10002"))
+        Assert.Equal("2024-05-06", Str("SELECT DATE_FORMAT(`dt_retirado`, '%Y-%m-%d') FROM `falcon`.`eq_regulador_dlo` WHERE `id` = 10002"))
+        Assert.Equal("RES", Str("SELECT `sg_situacao_eq_regulador` FROM `falcon`.`eq_regulador` WHERE `id` = 10002"))
+        Assert.Equal("2", Str("SELECT COUNT(*) FROM `falcon`.`eq_regulador_dmv` WHERE `id_eq_regulador` IN (10001, 10002)"))
+        Dim F = Form_With("Txt_Nr_Serie")
+        Ui.Run_Answering(Sub() Mod_Query.Set_Dmv_Eq_Regulator(F, 10001))
+        Assert.Equal("S-1", Text_Of(F, "Txt_Nr_Serie"))
+        Mod_Query.Create_Job_Upd_Eq_Regulator(10001)
+        Assert.Equal("10001", Wait_For("SELECT `id_ponto_notavel` FROM `falcon`.`eq_regulador_dlo` WHERE `id` = 10001", "10001"))
+    End Sub
+
+    <Fact>
+    Public Sub F6_Compensator_Replacement_Removes_The_Old_Installs_The_New_And_Its_Job_Runs()
+        Equipment("compensador_reativo", "id_ponto_notavel")
+        Db.Exec("UPDATE `falcon`.`eq_compensador_reativo` SET `id_un_compensador_reativo` = 10001 WHERE `id` = 10002")
+        Db.Exec("UPDATE `falcon`.`eq_compensador_reativo` SET `id_tipo_compensador_reativo` = 7, `sg_tipo_compensador_reativo` = 'BC' WHERE `id` = 10001")
+        Dim Ok As Boolean
+        Ui.Run_Answering(Sub() Ok = Mod_Query.Add_Eq_Compensator_Reactive_Dmv(10001, 10002, 10001, Day, Day, Clas_Objetos.CO_Rule_Mov_Eq_Replace, 2, 3, False, 0, 0))
+        Assert.True(Ok, String.Join(" | ", Ui.Messages))
+        Assert.Equal("U-1", Str("SELECT `in_un_compensador_reativo` FROM `falcon`.`eq_compensador_reativo` WHERE `id` = 10001"))
+        Assert.Null(Str("SELECT `id_un_compensador_reativo` FROM `falcon`.`eq_compensador_reativo` WHERE `id` = 10002"))
+        Assert.Equal("2024-05-06", Str("SELECT DATE_FORMAT(`dt_retirado`, '%Y-%m-%d') FROM `falcon`.`eq_compensador_reativo_dlo` WHERE `id` = 10002"))
+        Dim F = Form_With("Txt_Nr_Serie", "Txt_Id_Tipo_Compensador_Reativo")
+        Ui.Run_Answering(Sub() Mod_Query.Set_Dmv_Eq_Compensator_Reactive(F, 10001))
+        Assert.Equal("7", Text_Of(F, "Txt_Id_Tipo_Compensador_Reativo"))
+        Mod_Query.Create_Job_Upd_Eq_Compensator_Reactive(10001)
+        Assert.Equal("10001", Wait_For("SELECT `id_ponto_notavel` FROM `falcon`.`eq_compensador_reativo_dlo` WHERE `id` = 10001", "10001"))
+    End Sub
+
+    <Fact>
+    Public Sub F6_Compensator_Removal_Alone_Writes_The_Reason_Labels()
+        Equipment("compensador_reativo", "id_ponto_notavel")
+        Db.Exec("UPDATE `falcon`.`eq_compensador_reativo` SET `id_un_compensador_reativo` = 10001 WHERE `id` = 10002")
+        Dim Ok As Boolean
+        Ui.Run_Answering(Sub() Ok = Mod_Query.Add_Eq_Compensator_Reactive_Dmv(0, 10002, 10001, Day, Day, Clas_Objetos.CO_Rule_Mov_Eq_Remove, 2, 2, False, 0, 0))
+        Assert.True(Ok, String.Join(" | ", Ui.Messages))
+        Assert.Equal("Queima", Str("SELECT `ds_tipo_motivo_movimento` FROM `falcon`.`eq_compensador_reativo_dmv` WHERE `id_eq_compensador_reativo` = 10002"))
+    End Sub
+
 End Class
 ''' <summary>Shared helpers of the asset-movement tests (Movement*Tests): grids, forms and the wait for a server event.</summary>
 Public Module MovementKit
