@@ -1236,6 +1236,173 @@ DELIMITER ;
 
 -- ==== Asset movements part 2 (F7-F12): tables and procedures ====
 
+CREATE TABLE IF NOT EXISTS `conjunto_medicao` (`id` INT AUTO_INCREMENT PRIMARY KEY);
+ALTER TABLE `conjunto_medicao`
+  ADD COLUMN IF NOT EXISTS `descricao` VARCHAR(255) NULL,
+  ADD COLUMN IF NOT EXISTS `ds_situacao_conjunto_medicao` VARCHAR(255) NULL,
+  ADD COLUMN IF NOT EXISTS `id_situacao_conjunto_medicao` INT NULL,
+  ADD COLUMN IF NOT EXISTS `nr_serie` VARCHAR(255) NULL,
+  ADD COLUMN IF NOT EXISTS `sg_situacao_conjunto_medicao` VARCHAR(255) NULL,
+  ADD COLUMN IF NOT EXISTS `sigla` VARCHAR(255) NULL,
+  ADD COLUMN IF NOT EXISTS `id_usuario` INT NULL,
+  ADD COLUMN IF NOT EXISTS `ds_usuario` VARCHAR(255) NULL,
+  ADD COLUMN IF NOT EXISTS `dt_cadastro` DATETIME NULL;
+CREATE TABLE IF NOT EXISTS `conjunto_medicao_del` (`id` INT NOT NULL PRIMARY KEY);
+ALTER TABLE `conjunto_medicao_del`
+  ADD COLUMN IF NOT EXISTS `id_usuario` INT NULL,
+  ADD COLUMN IF NOT EXISTS `ds_usuario` VARCHAR(255) NULL;
+CREATE TABLE IF NOT EXISTS `conjunto_medicao_dlo` (`id` INT NOT NULL PRIMARY KEY);
+ALTER TABLE `conjunto_medicao_dlo`
+  ADD COLUMN IF NOT EXISTS `dt_instalacao` DATETIME NULL,
+  ADD COLUMN IF NOT EXISTS `dt_movimentacao` DATETIME NULL,
+  ADD COLUMN IF NOT EXISTS `dt_retirado` DATETIME NULL,
+  ADD COLUMN IF NOT EXISTS `id_usuario` INT NULL,
+  ADD COLUMN IF NOT EXISTS `ds_usuario` VARCHAR(255) NULL;
+CREATE TABLE IF NOT EXISTS `conjunto_medicao_dmv` (`id` INT AUTO_INCREMENT PRIMARY KEY);
+ALTER TABLE `conjunto_medicao_dmv`
+  ADD COLUMN IF NOT EXISTS `ativo` TINYINT NOT NULL DEFAULT 1,
+  ADD COLUMN IF NOT EXISTS `ctrl_par` TINYINT NOT NULL DEFAULT 0,
+  ADD COLUMN IF NOT EXISTS `ds_conjunto_medicao` VARCHAR(255) NULL,
+  ADD COLUMN IF NOT EXISTS `ds_laudo_almox` VARCHAR(255) NULL,
+  ADD COLUMN IF NOT EXISTS `ds_pat` VARCHAR(255) NULL,
+  ADD COLUMN IF NOT EXISTS `ds_regiao` VARCHAR(255) NULL,
+  ADD COLUMN IF NOT EXISTS `ds_saida_almox` VARCHAR(255) NULL,
+  ADD COLUMN IF NOT EXISTS `ds_situacao_conjunto_medicao` VARCHAR(255) NULL,
+  ADD COLUMN IF NOT EXISTS `ds_tipo_eq_movimento` VARCHAR(255) NULL,
+  ADD COLUMN IF NOT EXISTS `ds_tipo_motivo_movimento` VARCHAR(255) NULL,
+  ADD COLUMN IF NOT EXISTS `ds_tipo_situacao_dmv` VARCHAR(255) NULL,
+  ADD COLUMN IF NOT EXISTS `dt_cadastro` DATETIME NULL,
+  ADD COLUMN IF NOT EXISTS `dt_instalacao` DATETIME NULL,
+  ADD COLUMN IF NOT EXISTS `dt_movimento` DATETIME NULL,
+  ADD COLUMN IF NOT EXISTS `dt_retirado` DATETIME NULL,
+  ADD COLUMN IF NOT EXISTS `id_conjunto_medicao` INT NULL,
+  ADD COLUMN IF NOT EXISTS `id_laudo_almox` INT NULL,
+  ADD COLUMN IF NOT EXISTS `id_os_fatd` INT NULL,
+  ADD COLUMN IF NOT EXISTS `id_parent` INT NULL,
+  ADD COLUMN IF NOT EXISTS `id_pat` INT NULL,
+  ADD COLUMN IF NOT EXISTS `id_pat_det` INT NULL,
+  ADD COLUMN IF NOT EXISTS `id_regiao` INT NULL,
+  ADD COLUMN IF NOT EXISTS `id_saida_almox` INT NULL,
+  ADD COLUMN IF NOT EXISTS `id_seq_fatd` INT NULL,
+  ADD COLUMN IF NOT EXISTS `id_situacao_conjunto_medicao` INT NULL,
+  ADD COLUMN IF NOT EXISTS `id_sub_os_fatd` INT NULL,
+  ADD COLUMN IF NOT EXISTS `id_tipo_eq_movimento` INT NULL,
+  ADD COLUMN IF NOT EXISTS `id_tipo_motivo_movimento` INT NULL,
+  ADD COLUMN IF NOT EXISTS `id_tipo_situacao_dmv` INT NULL,
+  ADD COLUMN IF NOT EXISTS `id_un_consumidor` INT NULL,
+  ADD COLUMN IF NOT EXISTS `modelo` VARCHAR(255) NULL,
+  ADD COLUMN IF NOT EXISTS `observacao` TEXT NULL,
+  ADD COLUMN IF NOT EXISTS `ordem` VARCHAR(255) NULL,
+  ADD COLUMN IF NOT EXISTS `padrao` TINYINT NOT NULL DEFAULT 0,
+  ADD COLUMN IF NOT EXISTS `sg_conjunto_medicao` VARCHAR(255) NULL,
+  ADD COLUMN IF NOT EXISTS `sg_regiao` VARCHAR(255) NULL,
+  ADD COLUMN IF NOT EXISTS `sg_situacao_conjunto_medicao` VARCHAR(255) NULL,
+  ADD COLUMN IF NOT EXISTS `sg_tipo_eq_movimento` VARCHAR(255) NULL,
+  ADD COLUMN IF NOT EXISTS `sg_tipo_motivo_movimento` VARCHAR(255) NULL,
+  ADD COLUMN IF NOT EXISTS `sg_tipo_situacao_dmv` VARCHAR(255) NULL,
+  ADD COLUMN IF NOT EXISTS `sub_ordem` VARCHAR(255) NULL,
+  ADD COLUMN IF NOT EXISTS `validacao` TEXT NULL,
+  ADD COLUMN IF NOT EXISTS `id_usuario` INT NULL,
+  ADD COLUMN IF NOT EXISTS `ds_usuario` VARCHAR(255) NULL;
+CREATE TABLE IF NOT EXISTS `conjunto_medicao_pat` (`id` INT NOT NULL PRIMARY KEY);
+ALTER TABLE `conjunto_medicao_pat`
+  ADD COLUMN IF NOT EXISTS `dt_desativacao` DATETIME NULL,
+  ADD COLUMN IF NOT EXISTS `dt_imobilizacao` DATETIME NULL,
+  ADD COLUMN IF NOT EXISTS `id_usuario` INT NULL,
+  ADD COLUMN IF NOT EXISTS `ds_usuario` VARCHAR(255) NULL;
+CREATE TABLE IF NOT EXISTS `posicao_conjunto_medicao` (`id` INT AUTO_INCREMENT PRIMARY KEY);
+ALTER TABLE `posicao_conjunto_medicao`
+  ADD COLUMN IF NOT EXISTS `descricao` VARCHAR(255) NULL,
+  ADD COLUMN IF NOT EXISTS `sigla` VARCHAR(255) NULL,
+  ADD COLUMN IF NOT EXISTS `id_usuario` INT NULL,
+  ADD COLUMN IF NOT EXISTS `ds_usuario` VARCHAR(255) NULL,
+  ADD COLUMN IF NOT EXISTS `dt_cadastro` DATETIME NULL;
+CREATE TABLE IF NOT EXISTS `un_consumidor_dlo` (`id` INT NOT NULL PRIMARY KEY);
+ALTER TABLE `un_consumidor_dlo`
+  ADD COLUMN IF NOT EXISTS `ds_conjunto_medicao` VARCHAR(255) NULL,
+  ADD COLUMN IF NOT EXISTS `id_conjunto_medicao` INT NULL,
+  ADD COLUMN IF NOT EXISTS `sg_conjunto_medicao` VARCHAR(255) NULL,
+  ADD COLUMN IF NOT EXISTS `id_usuario` INT NULL,
+  ADD COLUMN IF NOT EXISTS `ds_usuario` VARCHAR(255) NULL;
+CREATE TABLE IF NOT EXISTS `situacao_conjunto_medicao` (`id` INT AUTO_INCREMENT PRIMARY KEY);
+ALTER TABLE `situacao_conjunto_medicao`
+  ADD COLUMN IF NOT EXISTS `sigla` VARCHAR(255) NULL,
+  ADD COLUMN IF NOT EXISTS `descricao` VARCHAR(255) NULL,
+  ADD COLUMN IF NOT EXISTS `id_usuario` INT NULL,
+  ADD COLUMN IF NOT EXISTS `ds_usuario` VARCHAR(255) NULL,
+  ADD COLUMN IF NOT EXISTS `dt_cadastro` DATETIME NULL;
+CREATE TABLE IF NOT EXISTS `conjunto_medicao` (`id` INT AUTO_INCREMENT PRIMARY KEY);
+ALTER TABLE `conjunto_medicao`
+  ADD COLUMN IF NOT EXISTS `id_tipo_conjunto_medicao` INT NULL,
+  ADD COLUMN IF NOT EXISTS `sg_tipo_conjunto_medicao` VARCHAR(255) NULL,
+  ADD COLUMN IF NOT EXISTS `ds_tipo_conjunto_medicao` VARCHAR(255) NULL,
+  ADD COLUMN IF NOT EXISTS `id_relacao_corrente` INT NULL,
+  ADD COLUMN IF NOT EXISTS `ds_relacao_corrente` VARCHAR(255) NULL,
+  ADD COLUMN IF NOT EXISTS `id_fabricante` INT NULL,
+  ADD COLUMN IF NOT EXISTS `sg_fabricante` VARCHAR(255) NULL,
+  ADD COLUMN IF NOT EXISTS `ds_fabricante` VARCHAR(255) NULL,
+  ADD COLUMN IF NOT EXISTS `id_material_almox` INT NULL,
+  ADD COLUMN IF NOT EXISTS `ds_material_almox` VARCHAR(255) NULL,
+  ADD COLUMN IF NOT EXISTS `id_regiao` INT NULL,
+  ADD COLUMN IF NOT EXISTS `tipo_instalacao` VARCHAR(255) NULL,
+  ADD COLUMN IF NOT EXISTS `id_usuario` INT NULL,
+  ADD COLUMN IF NOT EXISTS `ds_usuario` VARCHAR(255) NULL,
+  ADD COLUMN IF NOT EXISTS `dt_cadastro` DATETIME NULL;
+CREATE TABLE IF NOT EXISTS `conjunto_medicao_dmv` (`id` INT AUTO_INCREMENT PRIMARY KEY);
+ALTER TABLE `conjunto_medicao_dmv`
+  ADD COLUMN IF NOT EXISTS `id_laudo` INT NULL,
+  ADD COLUMN IF NOT EXISTS `id_usuario` INT NULL,
+  ADD COLUMN IF NOT EXISTS `ds_usuario` VARCHAR(255) NULL,
+  ADD COLUMN IF NOT EXISTS `dt_cadastro` DATETIME NULL;
+CREATE TABLE IF NOT EXISTS `tipo_motivo_movimento` (`id` INT AUTO_INCREMENT PRIMARY KEY);
+ALTER TABLE `tipo_motivo_movimento`
+  ADD COLUMN IF NOT EXISTS `sigla` VARCHAR(255) NULL,
+  ADD COLUMN IF NOT EXISTS `descricao` VARCHAR(255) NULL,
+  ADD COLUMN IF NOT EXISTS `id_usuario` INT NULL,
+  ADD COLUMN IF NOT EXISTS `ds_usuario` VARCHAR(255) NULL,
+  ADD COLUMN IF NOT EXISTS `dt_cadastro` DATETIME NULL;
+CREATE TABLE IF NOT EXISTS `tipo_eq_movimento` (`id` INT AUTO_INCREMENT PRIMARY KEY);
+ALTER TABLE `tipo_eq_movimento`
+  ADD COLUMN IF NOT EXISTS `sigla` VARCHAR(255) NULL,
+  ADD COLUMN IF NOT EXISTS `descricao` VARCHAR(255) NULL,
+  ADD COLUMN IF NOT EXISTS `id_usuario` INT NULL,
+  ADD COLUMN IF NOT EXISTS `ds_usuario` VARCHAR(255) NULL,
+  ADD COLUMN IF NOT EXISTS `dt_cadastro` DATETIME NULL;
+CREATE TABLE IF NOT EXISTS `tipo_situacao_dmv` (`id` INT AUTO_INCREMENT PRIMARY KEY);
+ALTER TABLE `tipo_situacao_dmv`
+  ADD COLUMN IF NOT EXISTS `sigla` VARCHAR(255) NULL,
+  ADD COLUMN IF NOT EXISTS `descricao` VARCHAR(255) NULL,
+  ADD COLUMN IF NOT EXISTS `id_usuario` INT NULL,
+  ADD COLUMN IF NOT EXISTS `ds_usuario` VARCHAR(255) NULL,
+  ADD COLUMN IF NOT EXISTS `dt_cadastro` DATETIME NULL;
+CREATE TABLE IF NOT EXISTS `regiao` (`id` INT AUTO_INCREMENT PRIMARY KEY);
+ALTER TABLE `regiao`
+  ADD COLUMN IF NOT EXISTS `sigla` VARCHAR(255) NULL,
+  ADD COLUMN IF NOT EXISTS `descricao` VARCHAR(255) NULL,
+  ADD COLUMN IF NOT EXISTS `id_usuario` INT NULL,
+  ADD COLUMN IF NOT EXISTS `ds_usuario` VARCHAR(255) NULL,
+  ADD COLUMN IF NOT EXISTS `dt_cadastro` DATETIME NULL;
+CREATE TABLE IF NOT EXISTS `colaborador` (`id` INT AUTO_INCREMENT PRIMARY KEY);
+ALTER TABLE `colaborador`
+  ADD COLUMN IF NOT EXISTS `id_user` INT NULL,
+  ADD COLUMN IF NOT EXISTS `sigla` VARCHAR(255) NULL,
+  ADD COLUMN IF NOT EXISTS `descricao` VARCHAR(255) NULL,
+  ADD COLUMN IF NOT EXISTS `id_usuario` INT NULL,
+  ADD COLUMN IF NOT EXISTS `ds_usuario` VARCHAR(255) NULL,
+  ADD COLUMN IF NOT EXISTS `dt_cadastro` DATETIME NULL;
+
+INSERT IGNORE INTO `situacao_conjunto_medicao` (`id`, `sigla`, `descricao`) VALUES
+  (1, 'INS', 'Instalado'), (2, 'RET', 'Retirado'), (3, 'DES', 'Desativado');
+
+-- Sets every metering set's installation type: 'R' (in the network) when its situation is installed, 'A' (warehouse) otherwise.
+DROP PROCEDURE IF EXISTS `upd_conjunto_medicao_tipo_instalacao`;
+DELIMITER //
+CREATE PROCEDURE `upd_conjunto_medicao_tipo_instalacao`()
+BEGIN
+  UPDATE `conjunto_medicao` SET `tipo_instalacao` = IF(`id_situacao_conjunto_medicao` = 1, 'R', 'A');
+END //
+DELIMITER ;
+
 -- ==== end Asset movements part 2 (F7-F12): tables and procedures ====
 
 -- ==== Asset movements part 3 (F13-F18): tables and procedures ====
@@ -1301,6 +1468,9 @@ CREATE OR REPLACE VIEW `vw_ponto_iluminacao` AS
 -- ==== end Asset movements part 1 (F1-F6): views ====
 
 -- ==== Asset movements part 2 (F7-F12): views ====
+
+CREATE OR REPLACE VIEW `vw_conjunto_medicao` AS
+  SELECT `t1`.*, `t3`.`dt_instalacao`, `t3`.`dt_retirado` FROM `conjunto_medicao` `t1` LEFT JOIN `conjunto_medicao_dlo` `t3` ON `t3`.`id` = `t1`.`id`;
 
 -- ==== end Asset movements part 2 (F7-F12): views ====
 

@@ -115,10 +115,7 @@ Partial Public Class Clas_Objetos
     End Property
     Public Shared ReadOnly Property CO_Table_Situacao_Conjunto_Medicao As String
         Get
-            ' This returns conjunto_medicao, without the situacao_ prefix that its neighbours
-            ' carry. Callers of this property reach that table. Editing the value to fit the
-            ' property name would point them at a different table.
-            Return "conjunto_medicao"
+            Return "situacao_conjunto_medicao"
         End Get
     End Property
     Public Shared ReadOnly Property CO_Table_Situacao_Eq_Compensador_Reativo As String

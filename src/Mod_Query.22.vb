@@ -142,11 +142,11 @@ Trata_Erro:
                 ' Installing stamps the install, movement and capitalization dates. The two
                 ' removal statuses below stamp the same removal, movement and deactivation dates.
                 ' Any other status changes only the status columns.
-                Case Mod_Business_Rules.Id_Eq_Meterage_Situation_Installed
+                Case Mod_Business_Rules.Id_Conjunct_Meterage_Situation_Installed
                     Query &= ", `t3`.`dt_instalacao` = '" & Set_Date_MySql(Date_Value, False) & "', `t3`.`dt_movimentacao` = '" & Set_Date_MySql(Date_Value, False) & "', `t4`.`dt_imobilizacao` = '" & Set_Date_MySql(Date_Value, False) & "'"
-                Case Mod_Business_Rules.Id_Eq_Meterage_Situation_In_Warehouse
+                Case Mod_Business_Rules.Id_Conjunct_Meterage_Situation_Retired
                     Query &= ", `t3`.`dt_retirado` = '" & Set_Date_MySql(Date_Value, False) & "', `t3`.`dt_movimentacao` = '" & Set_Date_MySql(Date_Value, False) & "', `t4`.`dt_desativacao` = '" & Set_Date_MySql(Date_Value, False) & "'"
-                Case Mod_Business_Rules.Id_Eq_Meterage_Situation_Deactive
+                Case Mod_Business_Rules.Id_Conjunct_Meterage_Situation_Deactive
                     Query &= ", `t3`.`dt_retirado` = '" & Set_Date_MySql(Date_Value, False) & "', `t3`.`dt_movimentacao` = '" & Set_Date_MySql(Date_Value, False) & "', `t4`.`dt_desativacao` = '" & Set_Date_MySql(Date_Value, False) & "'"
             End Select
             '

@@ -125,7 +125,7 @@ Partial Public Module Mod_Query
 
                 ' The situation is read before any status update in this function. The history row
                 ' therefore records the set's situation as it was before this movement.
-                Id_Situation_Conjunct_Meterage = Get_Value_Field_Table(CO_Column_Id_Situacao_Conjunto_Medicao, CO_View_Conjunto_Medicao, "`id` = " & Id_Conjunct_Meterage, "", Integracao.BD_Falcon, False, False)
+                Id_Situation_Conjunct_Meterage = Get_Value_Field_Table(CO_Column_Id_Situacao_Conjunto_Medicao, CO_View_Conjunto_Medicao, "`id` = " & Id_Conjunct_Meterage, 0, Integracao.BD_Falcon, False, False)
 
                 Sg_Conjunct_Meterage_Situation = Get_Value_Field_Table("`sigla`", CO_Table_Situacao_Conjunto_Medicao, "`id` = " & Id_Situation_Conjunct_Meterage, "", Integracao.BD_Falcon, False, False)
                 Ds_Conjunct_Meterage_Situation = Get_Value_Field_Table("`descricao`", CO_Table_Situacao_Conjunto_Medicao, "`id` = " & Id_Situation_Conjunct_Meterage, "", Integracao.BD_Falcon, False, False)
@@ -149,13 +149,13 @@ Partial Public Module Mod_Query
                 Sg_Region_Old = Get_Value_Field_Table("`sigla`", CO_Table_Regiao, "`id` = " & Id_Region_Old, "", Integracao.BD_Falcon, False, False)
                 Ds_Region_Old = Get_Value_Field_Table("`descricao`", CO_Table_Regiao, "`id` = " & Id_Region_Old, "", Integracao.BD_Falcon, False, False)
 
-                Id_Situation_Conjunct_Meterage_Old = Get_Value_Field_Table(CO_Column_Id_Situacao_Conjunto_Medicao, CO_View_Conjunto_Medicao, "`id` = " & Id_Conjunct_Meterage_Old, "", Integracao.BD_Falcon, False, False)
+                Id_Situation_Conjunct_Meterage_Old = Get_Value_Field_Table(CO_Column_Id_Situacao_Conjunto_Medicao, CO_View_Conjunto_Medicao, "`id` = " & Id_Conjunct_Meterage_Old, 0, Integracao.BD_Falcon, False, False)
 
                 Sg_Conjunct_Meterage_Situation_Old = Get_Value_Field_Table("`sigla`", CO_Table_Situacao_Conjunto_Medicao, "`id` = " & Id_Situation_Conjunct_Meterage_Old, "", Integracao.BD_Falcon, False, False)
                 Ds_Conjunct_Meterage_Situation_Old = Get_Value_Field_Table("`descricao`", CO_Table_Situacao_Conjunto_Medicao, "`id` = " & Id_Situation_Conjunct_Meterage_Old, "", Integracao.BD_Falcon, False, False)
 
-                Ds_Conjunct_Meterage_Dt_Install_Old = Get_Value_Field_Table("`dt_instalacao`", CO_View_Conjunto_Medicao, "`id` = " & Id_Conjunct_Meterage_Old, "", Integracao.BD_Falcon, False, False)
-                Ds_Conjunct_Meterage_Dt_Remove_Old = Get_Value_Field_Table("`dt_retirado`", CO_View_Conjunto_Medicao, "`id` = " & Id_Conjunct_Meterage_Old, "", Integracao.BD_Falcon, False, False)
+                Ds_Conjunct_Meterage_Dt_Install_Old = Get_Value_Field_Table("`dt_instalacao`", CO_View_Conjunto_Medicao, "`id` = " & Id_Conjunct_Meterage_Old, Nothing, Integracao.BD_Falcon, False, False)
+                Ds_Conjunct_Meterage_Dt_Remove_Old = Get_Value_Field_Table("`dt_retirado`", CO_View_Conjunto_Medicao, "`id` = " & Id_Conjunct_Meterage_Old, Nothing, Integracao.BD_Falcon, False, False)
 
                 Id_Colaborator = Get_Value_Field_Table("`id`", CO_Table_Colaborador, "`id_user` = " & Usuario.Id, 0, Integracao.BD_Falcon, False, False)
 

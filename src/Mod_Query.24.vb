@@ -139,13 +139,13 @@ Partial Public Module Mod_Query
             ' Ids of zero or less return before any query. The Finally block still runs.
             If Id <= 0 Then Exit Sub
 
-            ' Reads a single row by id from the view named by CO_View_Eq_Transformador.
+            ' Reads a single row by id from the view named by CO_View_Conjunto_Medicao.
             Str = "SELECT `id`, `nr_serie`" & vbNewLine &
-                  ", `id_tipo_tipo_conjunto_medicao`, `sg_tipo_tipo_conjunto_medicao`, `ds_tipo_tipo_conjunto_medicao`" & vbNewLine &
+                  ", `id_tipo_conjunto_medicao`, `sg_tipo_conjunto_medicao`, `ds_tipo_conjunto_medicao`" & vbNewLine &
                   ", `id_relacao_corrente`, `ds_relacao_corrente`" & vbNewLine &
                   ", `id_fabricante`, `sg_fabricante`, `ds_fabricante`" & vbNewLine &
                   ", `id_material_almox`, `ds_material_almox`" & vbNewLine &
-                  "FROM `" & Clas_Main.Integracao.BD_Falcon.Replace("`", "") & "`.`" & Clas_Objetos.CO_View_Eq_Transformador.Replace("`", "") & "` " & vbNewLine &
+                  "FROM `" & Clas_Main.Integracao.BD_Falcon.Replace("`", "") & "`.`" & Clas_Objetos.CO_View_Conjunto_Medicao.Replace("`", "") & "` " & vbNewLine &
                   "WHERE `id` = " & Id
 
             If Clas_MySQL.Query_Consult(Str, Adoq, True, True) Then
