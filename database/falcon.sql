@@ -51,10 +51,7 @@ CREATE TABLE `search_setting` (
 -- Settings of the linked schemas the registration lookups read (Clas_Config.Initialize_Schema_Name_Integration).
 INSERT IGNORE INTO `configuracoes` (`chave`, `valor`) VALUES
   ('integracao.bd.mcpse_nss', 'mcpse'),
-  ('integracao.bd.dda_nss', 'dda'),
-  ('layer.conjunto', '0'),
-  ('codigo.grupo_tipo_unidade.unidade_transformadora', '4'),
-  ('tabela.material.almox', 'material');
+  ('integracao.bd.dda_nss', 'dda');
 
 -- Users of the system; the host program signs one in and copies its row into Clas_Main.Usuario.
 CREATE TABLE IF NOT EXISTS `usuario` (

@@ -260,6 +260,7 @@ Partial Public Class Clas_Objetos
         ' Controls are reported in the order they are passed. Each control name is normalized to a
         ' column name and checked against the schema. A txt_id holding "0" is excluded so a new
         ' record's id is never reported as missing.
+        If Ctrl_Fields_Control_Required Is Nothing Then Return Col_Fields_Requerid
         For Each control As Control In Ctrl_Fields_Control_Required
             'Padronizando a string do controle
             Column_Name = Normalize_Column_Name(control.Name.ToString)

@@ -133,9 +133,9 @@ Partial Public Class Clas_Pad_Pesq
                             End If
 
 
-                            ' Controls from index 3 onward are filled only when the array has five
-                            ' or more elements. With exactly four, pCampos(3) is left untouched.
-                            If UBound(pCampos) > 3 Then
+                            ' Controls from index 3 onward are filled when the array has four or
+                            ' more elements.
+                            If UBound(pCampos) >= 3 Then
 
                                 For xLoop As Integer = 3 To UBound(pCampos)
 
@@ -181,7 +181,7 @@ Partial Public Class Clas_Pad_Pesq
 
                                 Next
 
-                            End If   'If UBound(pCampos) > 3 Then
+                            End If   'If UBound(pCampos) >= 3 Then
                             '---------------------------------- Fim Preenchimento ----------------------------------
 
                         Else
@@ -208,14 +208,14 @@ Partial Public Class Clas_Pad_Pesq
                                         CType(pCampos(2), TextBox).Clear()
                                     End If
 
-                                    If UBound(pCampos) > 3 Then
+                                    If UBound(pCampos) >= 3 Then
                                         For xLoop As Integer = 3 To UBound(pCampos)
                                             ' Every control from index 3 is cast to TextBox here,
                                             ' so a CheckBox at these indexes makes the cast throw.
                                             CType(pCampos(xLoop), TextBox).Clear()
                                         Next
 
-                                    End If   'If UBound(pCampos) > 3 Then
+                                    End If   'If UBound(pCampos) >= 3 Then
 
                                     CType(pCampos(0), TextBox).Focus()
                                 End If

@@ -1,4 +1,4 @@
-Module Mod_Equipe_Colaborador
+Public Module Mod_Equipe_Colaborador
 
     '/// Data_Tables
     Public Dados_Equipe_Colaborador As New List(Of Clas_Equipe_Colaborador)

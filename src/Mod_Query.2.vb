@@ -95,6 +95,7 @@ Partial Public Module Mod_Query
             '============================VALID==============================
             'Compoe um sql para validar se o registro já foi alterado por outro usuário
             ''Valida ID
+            If Microsoft.VisualBasic.Left(Criterion_Save.Trim, 5) = "WHERE" Then Criterion_Save = Criterion_Save.Replace("WHERE", "AND")
             Lock_Regitry = Falcon_Sup.Mod_Hand.Valid_Registry_Table("`id`", Table_Name, "`id` = " & Id & " " & Criterion_Save & " AND `ativo` = 1", Schema_Name) Or Id = 0
 
             If Lock_Regitry Then
@@ -392,7 +393,7 @@ Partial Public Module Mod_Query
 
                 ''Controla os Valor Default da Coluna
                 ''Controla a Coluna de Id normalmente a primeira dos campos, incrementada pelo AI para cada registro salvo
-                _Column_Name = Normalize_Column_Name(x.Name.ToString)
+                _Column_Name = Normalize_Column_Name(x.Name.ToString).Replace("_cep_", "_")
 
                 ''Lista os Tipos
                 _Type_Name = Mod_Structure_Table.Get_Type(Mod_Structure_Table.Get_Data_Type(Table_Name.Replace("`", ""), _Column_Name, Schema_Name))

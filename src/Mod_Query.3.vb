@@ -81,6 +81,7 @@ Partial Public Module Mod_Query
                                                                                               Schema_Fk, _
                                                                                               False, _
                                                                                               False)
+                    End If
 
                         Sql_Parameter &= IIf(Sql_Parameter.Trim <> "", ", ", "") & _
                                        "`id_" & Campo.ToLower.Replace("id_", "") & "` = " & _
@@ -108,7 +109,6 @@ Partial Public Module Mod_Query
                                               Str_Fk_descircao,
                                               False)
 
-                    End If
 
                 End If
 

@@ -65,6 +65,8 @@ Partial Public Module Mod_Query
                     Case Else
                         If Valid_Column_Exists(IIf(Sub_View_Name.Trim.Length = 0, Table_Name_Default, Sub_View_Name), Fiedl_Sigla, Schema_Name) Then
                             Fields_List &= IIf(Fields_List.Trim.Length > 0, ",", "") & Fiedl_Sigla
+                        Else
+                            Fields_List &= IIf(Fields_List.Trim.Length > 0, ",", "") & "NULL"
                         End If
 
                 End Select

@@ -1294,11 +1294,11 @@ Public Module Mod_Structure_Table
             'Atribuir nome esquema
             Schema_Name = Clas_Main.Integracao.BD_Cep_Nss
 
-        ElseIf Schema_Name.Contains(Clas_Main.Integracao.BD_Medicao) Then
+        ElseIf Clas_Main.Integracao.BD_Medicao <> "" AndAlso Schema_Name.Contains(Clas_Main.Integracao.BD_Medicao) Then
             'Ajustar lista para Medicao
             List_Table_Structure = Table_Meterage_Structure
 
-        ElseIf Schema_Name.Contains(Clas_Main.Integracao.BD_Vida) Then
+        ElseIf Clas_Main.Integracao.BD_Vida <> "" AndAlso Schema_Name.Contains(Clas_Main.Integracao.BD_Vida) Then
             'Ajustar lista para Vida
             List_Table_Structure = Table_Life_Structure
 
