@@ -194,8 +194,7 @@ ALTER TABLE `cnf_pat_cm`
 
 -- Schemas the registration helpers read (B10 address cascade, B12 patrimony codes).
 INSERT IGNORE INTO `configuracoes` (`chave`, `valor`) VALUES
-  ('integracao.bd.cep_nss', 'falcon_cep'),
-  ('integracao.bd.mcpse_nss', 'falcon_mcpse');
+  ('integracao.bd.cep_nss', 'falcon_cep');
 
 -- Notable points carry a copy of their address (MQ.Copy_Address_Notable_Point).
 CREATE TABLE IF NOT EXISTS `ponto_notavel` (

@@ -6,15 +6,15 @@ Public Class RegistrationHelpersPatrimonyTests
 
     Public Sub New()
         Db.Open()
-        Clas_Main.Integracao.BD_Mcpse_Nss = "falcon_mcpse"
+        Clas_Main.Integracao.BD_Mcpse_Nss = "mcpse"
         Db.Exec("CREATE TABLE IF NOT EXISTS `falcon`.`t_b12_ramal` (`id` INT PRIMARY KEY, `id_tipo_transformador` INT, `tuc_fase` VARCHAR(3), `ds_tuc_fase` VARCHAR(100), `tuc_neutro` VARCHAR(3), `ds_tuc_neutro` VARCHAR(100))")
         For Each Table As String In {"tuc", "uar", "ti", "atributo"}
-            Db.Exec("DELETE FROM `falcon_mcpse`.`" & Table & "` WHERE `id` IN (10, 20, 30, 40)")
+            Db.Exec("DELETE FROM `mcpse`.`" & Table & "` WHERE `id` IN (10, 20, 30, 40)")
         Next
-        Db.Exec("INSERT INTO `falcon_mcpse`.`tuc` (`id`, `id_aneel`, `descricao`) VALUES (10, '345', 'Transformador de distribuição')")
-        Db.Exec("INSERT INTO `falcon_mcpse`.`uar` (`id`, `id_tuc`, `id_aneel`, `descricao`) VALUES (20, 10, '12', 'Trifásico')")
-        Db.Exec("INSERT INTO `falcon_mcpse`.`ti` (`id`, `id_aneel`, `descricao`) VALUES (30, '7', 'Aéreo')")
-        Db.Exec("INSERT INTO `falcon_mcpse`.`atributo` (`id`, `id_aneel`, `descricao`) VALUES (40, '3', '15 kV')")
+        Db.Exec("INSERT INTO `mcpse`.`tuc` (`id`, `id_aneel`, `descricao`) VALUES (10, '345', 'Transformador de distribuição')")
+        Db.Exec("INSERT INTO `mcpse`.`uar` (`id`, `id_tuc`, `id_aneel`, `descricao`) VALUES (20, 10, '12', 'Trifásico')")
+        Db.Exec("INSERT INTO `mcpse`.`ti` (`id`, `id_aneel`, `descricao`) VALUES (30, '7', 'Aéreo')")
+        Db.Exec("INSERT INTO `mcpse`.`atributo` (`id`, `id_aneel`, `descricao`) VALUES (40, '3', '15 kV')")
         For Each Table As String In {"tuc", "tuc_det", "uar", "uar_det", "ti", "atr", "atr_det", "cm"}
             Db.Exec("DELETE FROM `falcon`.`cnf_pat_" & Table & "` WHERE `table_name` IN ('un_transformador', 'tipo_transformador', 't_b12_ramal')")
         Next
