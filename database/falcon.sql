@@ -59,6 +59,48 @@ CREATE TABLE `search_setting` (
 -- ==== end Search (C1-C5): tables and procedures ====
 
 -- ==== Grids, lists, spreadsheets (D1-D8): tables and procedures ====
+-- Per-user column order of the grids (Mod_Cnf_User_Display_Index): form and grid names are stored through Clas_Main.Crypt.
+CREATE TABLE IF NOT EXISTS `cnf_user_display_index` (
+  `id` INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  `id_user` INT NOT NULL DEFAULT 0,
+  `ds_user` VARCHAR(100) NULL,
+  `fr_name` VARCHAR(100) NOT NULL DEFAULT '',
+  `ob_name` VARCHAR(100) NOT NULL DEFAULT '',
+  `cl_user` INT NOT NULL DEFAULT 0,
+  `dp_user` INT NOT NULL DEFAULT 0,
+  `ativo` TINYINT(1) NOT NULL DEFAULT 1,
+  `id_usuario` INT NULL,
+  `ds_usuario` VARCHAR(100) NULL,
+  KEY `ix_cnf_user_display_index_user` (`id_user`, `fr_name`, `ob_name`)
+);
+
+-- Per-user window size (Mod_Cnf_User_Frm): the form name is stored through Clas_Main.Crypt.
+CREATE TABLE IF NOT EXISTS `cnf_user_frm` (
+  `id` INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  `id_user` INT NOT NULL DEFAULT 0,
+  `ds_user` VARCHAR(100) NULL,
+  `fr_name` VARCHAR(100) NOT NULL DEFAULT '',
+  `fr_height` INT NOT NULL DEFAULT 600,
+  `fr_width` INT NOT NULL DEFAULT 800,
+  `ativo` TINYINT(1) NOT NULL DEFAULT 1,
+  `id_usuario` INT NULL,
+  `ds_usuario` VARCHAR(100) NULL,
+  KEY `ix_cnf_user_frm_user` (`id_user`, `fr_name`)
+);
+
+-- Owners of the network assets: the default row's sigla is the distributor of the quick filters (Clas_Objetos.CO_Filter_Value_Acronym_Property).
+CREATE TABLE IF NOT EXISTS `proprietario` (`id` INT NOT NULL AUTO_INCREMENT PRIMARY KEY);
+ALTER TABLE `proprietario` ADD COLUMN IF NOT EXISTS `sigla` VARCHAR(10) NULL;
+ALTER TABLE `proprietario` ADD COLUMN IF NOT EXISTS `descricao` VARCHAR(100) NULL;
+ALTER TABLE `proprietario` ADD COLUMN IF NOT EXISTS `ativo` TINYINT(1) NOT NULL DEFAULT 1;
+ALTER TABLE `proprietario` ADD COLUMN IF NOT EXISTS `padrao` TINYINT(1) NOT NULL DEFAULT 0;
+
+-- Collaborators with their photo (ListView and ImageList of Mod_Query, Clas_Pad_Pesq, Mod_Services_Order).
+CREATE TABLE IF NOT EXISTS `colaborador` (`id` INT NOT NULL AUTO_INCREMENT PRIMARY KEY);
+ALTER TABLE `colaborador` ADD COLUMN IF NOT EXISTS `sigla` VARCHAR(20) NULL;
+ALTER TABLE `colaborador` ADD COLUMN IF NOT EXISTS `descricao` VARCHAR(100) NULL;
+ALTER TABLE `colaborador` ADD COLUMN IF NOT EXISTS `ativo` TINYINT(1) NOT NULL DEFAULT 1;
+ALTER TABLE `colaborador` ADD COLUMN IF NOT EXISTS `imagem_colaborador` LONGBLOB NULL;
 
 -- ==== end Grids, lists, spreadsheets (D1-D8): tables and procedures ====
 

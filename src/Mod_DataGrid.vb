@@ -1,4 +1,4 @@
-Module Mod_DataGrid
+Public Module Mod_DataGrid
     Private istr_Data_Base As String = ""
     Private istr_Nome_Tabela As String = ""
     Private Istr_Nome_Amigavel_Colunas(,) As String = Nothing
@@ -286,18 +286,18 @@ Module Mod_DataGrid
 
                     If Istr_Search.Trim.Length > 0 Then
 
-                        Criterion_Owner = String.Empty
+                        Dim Criterion_Word As String = String.Empty
 
                         '*p Para filtrar, as colunas devem estar na schema como filtro
                         For Each Istr_Column_Filter In Istr_Columns_Filter
 
-                            Criterion_Owner = Criterion_Owner & CStr(IIf(Criterion_Owner.Trim.Length > 0, " OR ", "")) & _
+                            Criterion_Word = Criterion_Word & CStr(IIf(Criterion_Word.Trim.Length > 0, " OR ", "")) & _
                                 "`" & Istr_Column_Filter.Replace("`", "") & "` LIKE('%" & _
                                 Falcon_Sup.Clas_Main.Set_String_MySql(Istr_Search, True) & "%') "
 
                         Next
 
-                        Criterion_Owner = "(" & Criterion_Owner & ")"
+                        Criterion_Owner = Criterion_Owner & CStr(IIf(Criterion_Owner.Length > 0, " AND ", "")) & "(" & Criterion_Word & ")"
 
                     End If
 
@@ -310,7 +310,7 @@ Module Mod_DataGrid
         '*p Query de extração do conteúdo do datagrid
         Istr_Query_Select = "SELECT " & Istr_Query & " FROM " & CStr(IIf(Schema_Name.Trim.Length > 0, "`" & Schema_Name & "`.", "")) & "`" & Table_Name.Replace("`", "") & _
             "` `pri` " & CStr(IIf(Criterion_Owner.Trim.Length > 0, _
-                                 " WHERE " & CStr(IIf(Left(Criterion_Owner.Trim, 3) = "AND", Criterion_Owner.Replace("AND", "").Trim, Criterion_Owner.Trim)), _
+                                 " WHERE " & CStr(IIf(Left(Criterion_Owner.Trim, 3) = "AND", Mid(Criterion_Owner.Trim, 4).Trim, Criterion_Owner.Trim)), _
                                  ""))
 
         If Falcon_Sup.Clas_MySQL.Query_Consult(Istr_Query_Select, Ors_Rst, True, True) Then
@@ -362,7 +362,7 @@ Module Mod_DataGrid
 
                                     Case GetType(System.DateTime)
 
-                                        rowArquivo(Ors_Rst.Fields(Index_Coluna).Name) = Format$(IIf(IsDBNull(Ors_Rst.Fields(Index_Coluna).Value), CDate("01/01/1900"), Ors_Rst.Fields(Index_Coluna).Value), "dd/MM/yyyy HH:mm:ss")
+                                        rowArquivo(Ors_Rst.Fields(Index_Coluna).Name) = IIf(IsDBNull(Ors_Rst.Fields(Index_Coluna).Value), New Date(1900, 1, 1), Ors_Rst.Fields(Index_Coluna).Value)
 
                                     Case Else
 
@@ -1237,7 +1237,6 @@ Module Mod_DataGrid
 
         '*v Local
         Dim ado_RS As New ADODB.Recordset
-        Dim ado_da As New System.Data.OleDb.OleDbDataAdapter
         Dim ds_data_set = New System.Data.DataSet("Pesquisa")
 
         Try
@@ -1246,7 +1245,9 @@ Module Mod_DataGrid
 
                 If ado_RS.State = ADODB.ObjectStateEnum.adStateOpen Then
 
-                    ado_da.Fill(ds_data_set, ado_RS, "Tabela")
+                    ds_data_set.Tables.Add("Tabela")
+                    For Each Field_Rs As ADODB.Field In ado_RS.Fields : ds_data_set.Tables("Tabela").Columns.Add(Field_Rs.Name, GetType(Object)) : Next
+                    Do Until ado_RS.EOF : ds_data_set.Tables("Tabela").Rows.Add(ado_RS.Fields.Cast(Of ADODB.Field).Select(Function(Field_Rs) Field_Rs.Value).ToArray()) : ado_RS.MoveNext() : Loop
 
                     With DataGridView_Owner
 
@@ -1502,7 +1503,7 @@ Module Mod_DataGrid
         Dim pDataGridView As New System.Windows.Forms.DataGridView
         pDataGridView = pData_Grid_View
 
-        If Clas_Pesquisa.Assemble_Columns_Search_Setting(pTable_Name, pstr_Nome_Amigavel_Colunas, pstr_Nome_Colunas_Tabela, pstr_Nome_Colunas_Filtros, CStr(IIf(pData_Base_Table.Contains(Falcon_Sup.Clas_Main.Tables_Prefix), Falcon_Sup.Clas_Main.Tables_Prefix, pData_Base_Table)), Mod_Search_Setting.SS_Visible_Grid, True, True, Nothing, False, True) Then
+        If Clas_Pesquisa.Assemble_Columns_Search_Setting(pTable_Name, pstr_Nome_Amigavel_Colunas, pstr_Nome_Colunas_Tabela, pstr_Nome_Colunas_Filtros, CStr(IIf(pData_Base_Table.Contains(Falcon_Sup.Clas_Main.Tables_Prefix), Falcon_Sup.Clas_Main.Tables_Prefix, pData_Base_Table)), Mod_Search_Setting.SS_Visible_Grid, False, False, Nothing, False, False) Then
 
             '*p Antes de iniciar o preenchimento do datagrid é necessário que carregue com nenhuma linha e coluna, assim não havendo conflito com a carga anterior
             With pDataGridView
@@ -1596,7 +1597,7 @@ Module Mod_DataGrid
         Dim pstr_Nome_Colunas_Filtros() As String = Nothing
         Dim pstr_Table As String = pTable_Name
 
-        If Clas_Pesquisa.Assemble_Columns_Search_Setting(pstr_Table, pstr_Nome_Amigavel_Colunas, pstr_Nome_Colunas_Tabela, pstr_Nome_Colunas_Filtros, CStr(IIf(pData_Base_Table.Contains(Falcon_Sup.Clas_Main.Tables_Prefix), Falcon_Sup.Clas_Main.Tables_Prefix, pData_Base_Table)), Mod_Search_Setting.SS_Visible_Grid, True, True, Nothing, False, True) Then
+        If Clas_Pesquisa.Assemble_Columns_Search_Setting(pstr_Table, pstr_Nome_Amigavel_Colunas, pstr_Nome_Colunas_Tabela, pstr_Nome_Colunas_Filtros, CStr(IIf(pData_Base_Table.Contains(Falcon_Sup.Clas_Main.Tables_Prefix), Falcon_Sup.Clas_Main.Tables_Prefix, pData_Base_Table)), Mod_Search_Setting.SS_Visible_Grid, False, False, Nothing, False, False) Then
 
             '*p Carrega os dados no datagrid
             Call Carrega_DataGriView(pData_Grid_View, pTable_Name, pCriterio, _
@@ -1704,6 +1705,10 @@ Module Mod_DataGrid
 
                                 .Add(pstr_Nome_Coluna, GetType(System.DateTime))
 
+                            Case Else
+
+                                .Add(pstr_Nome_Coluna, GetType(System.String))
+
                         End Select
 
                     Next
@@ -1803,7 +1808,7 @@ Module Mod_DataGrid
 
                             For Loop_Count_Campos = 0 To rs.Fields.Count - 1
 
-                                rowArquivo(rs.Fields(Loop_Count_Campos).Name) = IIf(IsDBNull(rs.Fields(Loop_Count_Campos).Value), "", rs.Fields(Loop_Count_Campos).Value)
+                                rowArquivo(rs.Fields(Loop_Count_Campos).Name) = rs.Fields(Loop_Count_Campos).Value
 
                             Next
 
@@ -1849,11 +1854,12 @@ Module Mod_DataGrid
 
         Try
 
-            Dim da As New System.Data.OleDb.OleDbDataAdapter
             Dim ds = New System.Data.DataSet("Pesquisa")
 
             If Falcon_Sup.Clas_MySQL.Query_Consult(astrSql, ado_RS, True, True) Then
-                da.Fill(ds, ado_RS, "Tabela")
+                ds.Tables.Add("Tabela")
+                For Each Field_Rs As ADODB.Field In ado_RS.Fields : ds.Tables("Tabela").Columns.Add(Field_Rs.Name, GetType(Object)) : Next
+                Do Until ado_RS.EOF : ds.Tables("Tabela").Rows.Add(ado_RS.Fields.Cast(Of ADODB.Field).Select(Function(Field_Rs) Field_Rs.Value).ToArray()) : ado_RS.MoveNext() : Loop
 
                 With adtgDados
                     .DataSource = ds

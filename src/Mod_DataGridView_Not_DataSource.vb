@@ -1,4 +1,4 @@
-Module Mod_DataGridView_Not_DataSource
+Public Module Mod_DataGridView_Not_DataSource
 
     Public Sub Load_Tables_DataGridView_Not_DataSource(ByRef DataGridView_Owner As DataGridView, ByVal Table_Name As String, ByVal View As Boolean, Optional Schema_Name As String = "", Optional Type_Valid As Integer = -1)
 
@@ -14,7 +14,7 @@ Module Mod_DataGridView_Not_DataSource
         Schema_Name = CStr(IIf(Schema_Name.Trim.Length = 0, Falcon_Sup.Clas_MySQL.MySql_Schema_Name, Schema_Name))
 
         ' Settings are read from the view when View is True, e.g. "clientes" becomes
-        ' "vw_clientes". The visibility lookup still uses the bare Table_Name.
+        ' "vw_clientes".
         Dim TableV As String = CStr(IIf(View, "vw_" & Table_Name, Table_Name))
 
 
@@ -24,7 +24,7 @@ Module Mod_DataGridView_Not_DataSource
 
             ' Arguments bind by position: the 2-D name array fills Columns_Friend_Alignment,
             ' Columns_Type fills Columns_Name and Columns_Key fills Columns_Filter.
-            Call Initialize_DataGridView(DataGridView_Owner, Table_Name, Schema_Name, Columns_Name, Columns_Type, Columns_Key)
+            Call Initialize_DataGridView(DataGridView_Owner, TableV, Schema_Name, Columns_Name, Columns_Type, Columns_Key)
 
         End If
 
@@ -71,6 +71,7 @@ Module Mod_DataGridView_Not_DataSource
                     .HeaderText = Columns_Friend_Alignment(I_Column, 0)
 
                     '/// ValueType
+                    ColumnType = Mod_Structure_Table.Get_Data_Type(Table_Name, ColumnName_Real, Schema_Name)
                     Select Case ColumnType.ToString.ToLower()
 
                         Case "varchar", "char", "longtext", "text", "enum", "mediumtext", "set", "varbinary"

@@ -1,6 +1,6 @@
 Imports GemBox.Spreadsheet
 
-Module Mod_GemBox
+Public Module Mod_GemBox
 
     ''' <summary>
     ''' One workbook is shared by every Importa_Xls call and stays loaded between calls.
