@@ -435,6 +435,7 @@ Public Module Mod_DataGrid
         Dim Index_Subtables_Filter As Int32 = 0
         Dim Istr_Criterio_Regiao As String = String.Empty
         Dim Istr_Criterio_Proprietario As String = String.Empty
+        Dim Istr_Criterio_Tensao As String = String.Empty
         Dim Istr_Schema_Name As String = String.Empty
         Dim bdg_DataBinding As New System.Windows.Forms.BindingSource
         Dim lng_Loop_Count_Schema_Name_Error As Int32 = 0
@@ -484,13 +485,13 @@ Public Module Mod_DataGrid
 
                     ElseIf DirectCast(Item_Owner, System.Windows.Forms.ToolStripButton).Name.ToLower.Contains(Clas_Objetos.CO_Filter_ToolStripButton_Medium_Tensao_Group) Then
 
-                        Istr_Criterio_Proprietario = Istr_Criterio_Proprietario & _
-                            CStr(IIf(Istr_Criterio_Proprietario.Trim.Length > 0, " or ", "")) & Clas_Objetos.CO_Filter_Value_Medium_Tensao_Group
+                        Istr_Criterio_Tensao = Istr_Criterio_Tensao & _
+                            CStr(IIf(Istr_Criterio_Tensao.Trim.Length > 0, " or ", "")) & Clas_Objetos.CO_Filter_Value_Medium_Tensao_Group
 
                     ElseIf DirectCast(Item_Owner, System.Windows.Forms.ToolStripButton).Name.ToLower.Contains(Clas_Objetos.CO_Filter_ToolStripButton_Lower_Tensao_Group) Then
 
-                        Istr_Criterio_Proprietario = Istr_Criterio_Proprietario & _
-                            CStr(IIf(Istr_Criterio_Proprietario.Trim.Length > 0, " or ", "")) & Clas_Objetos.CO_Filter_Value_Lower_Tensao_Group
+                        Istr_Criterio_Tensao = Istr_Criterio_Tensao & _
+                            CStr(IIf(Istr_Criterio_Tensao.Trim.Length > 0, " or ", "")) & Clas_Objetos.CO_Filter_Value_Lower_Tensao_Group
 
                     End If
 
@@ -502,7 +503,7 @@ Public Module Mod_DataGrid
 
         With bdg_DataBinding
             .DataSource = DataGridView_Owner(Index_Subtables_Filter).DataSource
-            .Filter = Istr_Criterio_Regiao & CStr(IIf((Istr_Criterio_Proprietario.Trim.Length > 0 And Istr_Criterio_Regiao.Trim.Length > 0), " and ", "")) & Istr_Criterio_Proprietario
+            .Filter = String.Join(" and ", New String() {Istr_Criterio_Regiao, Istr_Criterio_Proprietario, Istr_Criterio_Tensao}.Where(Function(Criterio) Criterio.Trim.Length > 0).Select(Function(Criterio) "(" & Criterio & ")"))
 
         End With
 
@@ -609,7 +610,7 @@ Public Module Mod_DataGrid
                 For Index_Row = 0 To .Rows.Count - 1
 
                     '*p Pega o comprimento, esta medida sai em metro
-                    If Array.IndexOf(Istr_Array_Cells_Names, Clas_Objetos.CO_Field_Value_Wire_Length, 0) >= 0 Then
+                    If Int_Factor_Divide = 1000 AndAlso Array.IndexOf(Istr_Array_Cells_Names, Clas_Objetos.CO_Field_Value_Wire_Length, 0) >= 0 Then
 
                         Value_Km = CDbl(IIf(IsNumeric(.Rows(Index_Row).Cells(Clas_Objetos.CO_Field_Value_Wire_Length).Value), .Rows(Index_Row).Cells(Clas_Objetos.CO_Field_Value_Wire_Length).Value, 0))
 
@@ -1926,6 +1927,7 @@ Public Module Mod_DataGrid
         Dim bnd_Bind_Source As New BindingSource
         Dim str_Criterio_Regiao As String = ""
         Dim str_Criterio_Proprietario As String = ""
+        Dim str_Criterio_Tensao As String = ""
         Dim int_Index_Filtro_Urbano As Integer = 0
         Dim int_Index_Filtro_Rural As Integer = 0
         Dim int_Index_Filtro_Distribuidora As Integer = 0
@@ -2039,7 +2041,7 @@ Public Module Mod_DataGrid
 
                 End If
 
-                str_Criterio_Proprietario = "sg_tipo_grupo_tensao= 'MT'"
+                str_Criterio_Tensao = "sg_tipo_grupo_tensao= 'MT'"
 
             End If
 
@@ -2056,7 +2058,7 @@ Public Module Mod_DataGrid
 
                 End If
 
-                str_Criterio_Proprietario = "sg_tipo_grupo_tensao = 'BT'"
+                str_Criterio_Tensao = "sg_tipo_grupo_tensao = 'BT'"
 
             End If
 
@@ -2065,7 +2067,7 @@ Public Module Mod_DataGrid
 
         With bnd_Bind_Source
             .DataSource = pData_Grid_View.DataSource
-            .Filter = str_Criterio_Regiao & CStr(IIf(str_Criterio_Proprietario.Trim <> "" And str_Criterio_Regiao.Trim <> "", " and ", "")) & str_Criterio_Proprietario
+            .Filter = String.Join(" and ", New String() {str_Criterio_Regiao, str_Criterio_Proprietario, str_Criterio_Tensao}.Where(Function(Criterio) Criterio.Trim <> ""))
 
         End With
 
