@@ -854,7 +854,7 @@ Public Module Mod_DataGrid
 
                 If Sfd_Save.FilterIndex = 1 Or Sfd_Save.FilterIndex = 2 Then
 
-                    With .Worksheets(Istr_DataGridView_Name)
+                    For Each Worksheet_Owner As GemBox.Spreadsheet.ExcelWorksheet In .Worksheets : With Worksheet_Owner
 
                         For Index_Column As Int32 = 0 To .CalculateMaxUsedColumns - 1
 
@@ -862,7 +862,7 @@ Public Module Mod_DataGrid
 
                         Next
 
-                    End With
+                    End With : Next
 
                 End If
 
