@@ -100,7 +100,7 @@ Partial Public Class Clas_Pad_Pesq
                     pImageList.Images.Item(pKey).Save(w_ms_Imagem, System.Drawing.Imaging.ImageFormat.Png)
 
                     '-- carrega o Memostream para o Byte
-                    w_b_Imagem_Array = w_ms_Imagem.GetBuffer()
+                    w_b_Imagem_Array = w_ms_Imagem.ToArray()
 
                     '-- Fecha o Memory Stream
                     w_ms_Imagem.Close()
@@ -185,7 +185,7 @@ Partial Public Class Clas_Pad_Pesq
                     pPictureBox.Image.Save(w_ms_Imagem, pPictureBox.Image.RawFormat)
 
                     '-- carrega o Memostream para o Byte
-                    w_b_Imagem_Array = w_ms_Imagem.GetBuffer()
+                    w_b_Imagem_Array = w_ms_Imagem.ToArray()
 
                     '-- Fecha o Memory Stream
                     w_ms_Imagem.Close()

@@ -277,8 +277,6 @@ Public Module Mod_Cnf_User_Display_Index
 
             'inicia transacao
             Adodb_Connection.Execute("START TRANSACTION")
-            Ssql = "DELETE FROM `" & Integracao.BD_Falcon.Replace("`", "") & "`.`cnf_user_display_index` WHERE `id` = " & Id & " AND `fr_name` = '" & Set_String_MySql(Fr_Name_Crypt, False) & "' AND `ob_name` = '" & Set_String_MySql(Ob_Name_Crypt, False) & "';"
-            Adodb_Connection.Execute(Ssql)
             ' INSERT and UPDATE share the MySQL SET form, so one field list serves both
             ' statements.
             Ssql = (IIf(Id > 0, "UPDATE ", "INSERT INTO ") & "`" & Integracao.BD_Falcon.Replace("`", "") & "`.`cnf_user_display_index` SET " _

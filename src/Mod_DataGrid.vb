@@ -1441,7 +1441,7 @@ Public Module Mod_DataGrid
 
         For Each Column As System.Windows.Forms.DataGridViewColumn In DataGridView_Owner.Columns
 
-            Call Mod_Cnf_User_Display_Index.Save_Cnf_User_Display_Index(DataGridView_Owner.Parent.Name, DataGridView_Owner.Name, Column.Index, Column.DisplayIndex)
+            Call Mod_Cnf_User_Display_Index.Save_Cnf_User_Display_Index(DataGridView_Owner.FindForm.Name, DataGridView_Owner.Name, Column.Index, Column.DisplayIndex)
 
         Next
 
