@@ -1,4 +1,4 @@
-Module Mod_DataGrid
+Public Module Mod_DataGrid
     Private istr_Data_Base As String = ""
     Private istr_Nome_Tabela As String = ""
     Private Istr_Nome_Amigavel_Colunas(,) As String = Nothing
@@ -286,18 +286,18 @@ Module Mod_DataGrid
 
                     If Istr_Search.Trim.Length > 0 Then
 
-                        Criterion_Owner = String.Empty
+                        Dim Criterion_Word As String = String.Empty
 
                         '*p Para filtrar, as colunas devem estar na schema como filtro
                         For Each Istr_Column_Filter In Istr_Columns_Filter
 
-                            Criterion_Owner = Criterion_Owner & CStr(IIf(Criterion_Owner.Trim.Length > 0, " OR ", "")) & _
+                            Criterion_Word = Criterion_Word & CStr(IIf(Criterion_Word.Trim.Length > 0, " OR ", "")) & _
                                 "`" & Istr_Column_Filter.Replace("`", "") & "` LIKE('%" & _
                                 Falcon_Sup.Clas_Main.Set_String_MySql(Istr_Search, True) & "%') "
 
                         Next
 
-                        Criterion_Owner = "(" & Criterion_Owner & ")"
+                        Criterion_Owner = Criterion_Owner & CStr(IIf(Criterion_Owner.Length > 0, " AND ", "")) & "(" & Criterion_Word & ")"
 
                     End If
 
@@ -310,7 +310,7 @@ Module Mod_DataGrid
         '*p Query de extração do conteúdo do datagrid
         Istr_Query_Select = "SELECT " & Istr_Query & " FROM " & CStr(IIf(Schema_Name.Trim.Length > 0, "`" & Schema_Name & "`.", "")) & "`" & Table_Name.Replace("`", "") & _
             "` `pri` " & CStr(IIf(Criterion_Owner.Trim.Length > 0, _
-                                 " WHERE " & CStr(IIf(Left(Criterion_Owner.Trim, 3) = "AND", Criterion_Owner.Replace("AND", "").Trim, Criterion_Owner.Trim)), _
+                                 " WHERE " & CStr(IIf(Left(Criterion_Owner.Trim, 3) = "AND", Mid(Criterion_Owner.Trim, 4).Trim, Criterion_Owner.Trim)), _
                                  ""))
 
         If Falcon_Sup.Clas_MySQL.Query_Consult(Istr_Query_Select, Ors_Rst, True, True) Then
@@ -362,7 +362,7 @@ Module Mod_DataGrid
 
                                     Case GetType(System.DateTime)
 
-                                        rowArquivo(Ors_Rst.Fields(Index_Coluna).Name) = Format$(IIf(IsDBNull(Ors_Rst.Fields(Index_Coluna).Value), CDate("01/01/1900"), Ors_Rst.Fields(Index_Coluna).Value), "dd/MM/yyyy HH:mm:ss")
+                                        rowArquivo(Ors_Rst.Fields(Index_Coluna).Name) = IIf(IsDBNull(Ors_Rst.Fields(Index_Coluna).Value), New Date(1900, 1, 1), Ors_Rst.Fields(Index_Coluna).Value)
 
                                     Case Else
 
@@ -435,6 +435,7 @@ Module Mod_DataGrid
         Dim Index_Subtables_Filter As Int32 = 0
         Dim Istr_Criterio_Regiao As String = String.Empty
         Dim Istr_Criterio_Proprietario As String = String.Empty
+        Dim Istr_Criterio_Tensao As String = String.Empty
         Dim Istr_Schema_Name As String = String.Empty
         Dim bdg_DataBinding As New System.Windows.Forms.BindingSource
         Dim lng_Loop_Count_Schema_Name_Error As Int32 = 0
@@ -484,13 +485,13 @@ Module Mod_DataGrid
 
                     ElseIf DirectCast(Item_Owner, System.Windows.Forms.ToolStripButton).Name.ToLower.Contains(Clas_Objetos.CO_Filter_ToolStripButton_Medium_Tensao_Group) Then
 
-                        Istr_Criterio_Proprietario = Istr_Criterio_Proprietario & _
-                            CStr(IIf(Istr_Criterio_Proprietario.Trim.Length > 0, " or ", "")) & Clas_Objetos.CO_Filter_Value_Medium_Tensao_Group
+                        Istr_Criterio_Tensao = Istr_Criterio_Tensao & _
+                            CStr(IIf(Istr_Criterio_Tensao.Trim.Length > 0, " or ", "")) & Clas_Objetos.CO_Filter_Value_Medium_Tensao_Group
 
                     ElseIf DirectCast(Item_Owner, System.Windows.Forms.ToolStripButton).Name.ToLower.Contains(Clas_Objetos.CO_Filter_ToolStripButton_Lower_Tensao_Group) Then
 
-                        Istr_Criterio_Proprietario = Istr_Criterio_Proprietario & _
-                            CStr(IIf(Istr_Criterio_Proprietario.Trim.Length > 0, " or ", "")) & Clas_Objetos.CO_Filter_Value_Lower_Tensao_Group
+                        Istr_Criterio_Tensao = Istr_Criterio_Tensao & _
+                            CStr(IIf(Istr_Criterio_Tensao.Trim.Length > 0, " or ", "")) & Clas_Objetos.CO_Filter_Value_Lower_Tensao_Group
 
                     End If
 
@@ -502,7 +503,7 @@ Module Mod_DataGrid
 
         With bdg_DataBinding
             .DataSource = DataGridView_Owner(Index_Subtables_Filter).DataSource
-            .Filter = Istr_Criterio_Regiao & CStr(IIf((Istr_Criterio_Proprietario.Trim.Length > 0 And Istr_Criterio_Regiao.Trim.Length > 0), " and ", "")) & Istr_Criterio_Proprietario
+            .Filter = String.Join(" and ", New String() {Istr_Criterio_Regiao, Istr_Criterio_Proprietario, Istr_Criterio_Tensao}.Where(Function(Criterio) Criterio.Trim.Length > 0).Select(Function(Criterio) "(" & Criterio & ")"))
 
         End With
 
@@ -609,7 +610,7 @@ Module Mod_DataGrid
                 For Index_Row = 0 To .Rows.Count - 1
 
                     '*p Pega o comprimento, esta medida sai em metro
-                    If Array.IndexOf(Istr_Array_Cells_Names, Clas_Objetos.CO_Field_Value_Wire_Length, 0) >= 0 Then
+                    If Int_Factor_Divide = 1000 AndAlso Array.IndexOf(Istr_Array_Cells_Names, Clas_Objetos.CO_Field_Value_Wire_Length, 0) >= 0 Then
 
                         Value_Km = CDbl(IIf(IsNumeric(.Rows(Index_Row).Cells(Clas_Objetos.CO_Field_Value_Wire_Length).Value), .Rows(Index_Row).Cells(Clas_Objetos.CO_Field_Value_Wire_Length).Value, 0))
 
@@ -853,7 +854,7 @@ Module Mod_DataGrid
 
                 If Sfd_Save.FilterIndex = 1 Or Sfd_Save.FilterIndex = 2 Then
 
-                    With .Worksheets(Istr_DataGridView_Name)
+                    For Each Worksheet_Owner As GemBox.Spreadsheet.ExcelWorksheet In .Worksheets : With Worksheet_Owner
 
                         For Index_Column As Int32 = 0 To .CalculateMaxUsedColumns - 1
 
@@ -861,7 +862,7 @@ Module Mod_DataGrid
 
                         Next
 
-                    End With
+                    End With : Next
 
                 End If
 
@@ -1237,7 +1238,6 @@ Module Mod_DataGrid
 
         '*v Local
         Dim ado_RS As New ADODB.Recordset
-        Dim ado_da As New System.Data.OleDb.OleDbDataAdapter
         Dim ds_data_set = New System.Data.DataSet("Pesquisa")
 
         Try
@@ -1246,7 +1246,9 @@ Module Mod_DataGrid
 
                 If ado_RS.State = ADODB.ObjectStateEnum.adStateOpen Then
 
-                    ado_da.Fill(ds_data_set, ado_RS, "Tabela")
+                    ds_data_set.Tables.Add("Tabela")
+                    For Each Field_Rs As ADODB.Field In ado_RS.Fields : ds_data_set.Tables("Tabela").Columns.Add(Field_Rs.Name, GetType(Object)) : Next
+                    Do Until ado_RS.EOF : ds_data_set.Tables("Tabela").Rows.Add(ado_RS.Fields.Cast(Of ADODB.Field).Select(Function(Field_Rs) Field_Rs.Value).ToArray()) : ado_RS.MoveNext() : Loop
 
                     With DataGridView_Owner
 
@@ -1439,7 +1441,7 @@ Module Mod_DataGrid
 
         For Each Column As System.Windows.Forms.DataGridViewColumn In DataGridView_Owner.Columns
 
-            Call Mod_Cnf_User_Display_Index.Save_Cnf_User_Display_Index(DataGridView_Owner.Parent.Name, DataGridView_Owner.Name, Column.Index, Column.DisplayIndex)
+            Call Mod_Cnf_User_Display_Index.Save_Cnf_User_Display_Index(DataGridView_Owner.FindForm.Name, DataGridView_Owner.Name, Column.Index, Column.DisplayIndex)
 
         Next
 
@@ -1502,7 +1504,7 @@ Module Mod_DataGrid
         Dim pDataGridView As New System.Windows.Forms.DataGridView
         pDataGridView = pData_Grid_View
 
-        If Clas_Pesquisa.Assemble_Columns_Search_Setting(pTable_Name, pstr_Nome_Amigavel_Colunas, pstr_Nome_Colunas_Tabela, pstr_Nome_Colunas_Filtros, CStr(IIf(pData_Base_Table.Contains(Falcon_Sup.Clas_Main.Tables_Prefix), Falcon_Sup.Clas_Main.Tables_Prefix, pData_Base_Table)), Mod_Search_Setting.SS_Visible_Grid, False, True, Nothing, False, True) Then
+        If Clas_Pesquisa.Assemble_Columns_Search_Setting(pTable_Name, pstr_Nome_Amigavel_Colunas, pstr_Nome_Colunas_Tabela, pstr_Nome_Colunas_Filtros, CStr(IIf(pData_Base_Table.Contains(Falcon_Sup.Clas_Main.Tables_Prefix), Falcon_Sup.Clas_Main.Tables_Prefix, pData_Base_Table)), Mod_Search_Setting.SS_Visible_Grid, False, False, Nothing, False, False) Then
 
             '*p Antes de iniciar o preenchimento do datagrid é necessário que carregue com nenhuma linha e coluna, assim não havendo conflito com a carga anterior
             With pDataGridView
@@ -1596,7 +1598,7 @@ Module Mod_DataGrid
         Dim pstr_Nome_Colunas_Filtros() As String = Nothing
         Dim pstr_Table As String = pTable_Name
 
-        If Clas_Pesquisa.Assemble_Columns_Search_Setting(pstr_Table, pstr_Nome_Amigavel_Colunas, pstr_Nome_Colunas_Tabela, pstr_Nome_Colunas_Filtros, CStr(IIf(pData_Base_Table.Contains(Falcon_Sup.Clas_Main.Tables_Prefix), Falcon_Sup.Clas_Main.Tables_Prefix, pData_Base_Table)), Mod_Search_Setting.SS_Visible_Grid, True, True, Nothing, False, True) Then
+        If Clas_Pesquisa.Assemble_Columns_Search_Setting(pstr_Table, pstr_Nome_Amigavel_Colunas, pstr_Nome_Colunas_Tabela, pstr_Nome_Colunas_Filtros, CStr(IIf(pData_Base_Table.Contains(Falcon_Sup.Clas_Main.Tables_Prefix), Falcon_Sup.Clas_Main.Tables_Prefix, pData_Base_Table)), Mod_Search_Setting.SS_Visible_Grid, False, False, Nothing, False, False) Then
 
             '*p Carrega os dados no datagrid
             Call Carrega_DataGriView(pData_Grid_View, pTable_Name, pCriterio, _
@@ -1704,6 +1706,10 @@ Module Mod_DataGrid
 
                                 .Add(pstr_Nome_Coluna, GetType(System.DateTime))
 
+                            Case Else
+
+                                .Add(pstr_Nome_Coluna, GetType(System.String))
+
                         End Select
 
                     Next
@@ -1803,7 +1809,7 @@ Module Mod_DataGrid
 
                             For Loop_Count_Campos = 0 To rs.Fields.Count - 1
 
-                                rowArquivo(rs.Fields(Loop_Count_Campos).Name) = IIf(IsDBNull(rs.Fields(Loop_Count_Campos).Value), "", rs.Fields(Loop_Count_Campos).Value)
+                                rowArquivo(rs.Fields(Loop_Count_Campos).Name) = rs.Fields(Loop_Count_Campos).Value
 
                             Next
 
@@ -1849,13 +1855,12 @@ Module Mod_DataGrid
 
         Try
 
-            Dim da As New System.Data.OleDb.OleDbDataAdapter
             Dim ds = New System.Data.DataSet("Pesquisa")
 
             If Falcon_Sup.Clas_MySQL.Query_Consult(astrSql, ado_RS, True, True) Then
-                Dim Tabela As System.Data.DataTable = ds.Tables.Add("Tabela")
-                For Each Campo As ADODB.Field In ado_RS.Fields : Tabela.Columns.Add(Campo.Name, GetType(Object)) : Next
-                Do Until ado_RS.EOF : Tabela.Rows.Add(ado_RS.Fields.Cast(Of ADODB.Field)().Select(Function(Campo) Campo.Value).ToArray()) : ado_RS.MoveNext() : Loop
+                ds.Tables.Add("Tabela")
+                For Each Field_Rs As ADODB.Field In ado_RS.Fields : ds.Tables("Tabela").Columns.Add(Field_Rs.Name, GetType(Object)) : Next
+                Do Until ado_RS.EOF : ds.Tables("Tabela").Rows.Add(ado_RS.Fields.Cast(Of ADODB.Field).Select(Function(Field_Rs) Field_Rs.Value).ToArray()) : ado_RS.MoveNext() : Loop
 
                 With adtgDados
                     .DataSource = ds
@@ -1922,6 +1927,7 @@ Module Mod_DataGrid
         Dim bnd_Bind_Source As New BindingSource
         Dim str_Criterio_Regiao As String = ""
         Dim str_Criterio_Proprietario As String = ""
+        Dim str_Criterio_Tensao As String = ""
         Dim int_Index_Filtro_Urbano As Integer = 0
         Dim int_Index_Filtro_Rural As Integer = 0
         Dim int_Index_Filtro_Distribuidora As Integer = 0
@@ -2035,7 +2041,7 @@ Module Mod_DataGrid
 
                 End If
 
-                str_Criterio_Proprietario = "sg_tipo_grupo_tensao= 'MT'"
+                str_Criterio_Tensao = "sg_tipo_grupo_tensao= 'MT'"
 
             End If
 
@@ -2052,7 +2058,7 @@ Module Mod_DataGrid
 
                 End If
 
-                str_Criterio_Proprietario = "sg_tipo_grupo_tensao = 'BT'"
+                str_Criterio_Tensao = "sg_tipo_grupo_tensao = 'BT'"
 
             End If
 
@@ -2061,7 +2067,7 @@ Module Mod_DataGrid
 
         With bnd_Bind_Source
             .DataSource = pData_Grid_View.DataSource
-            .Filter = str_Criterio_Regiao & CStr(IIf(str_Criterio_Proprietario.Trim <> "" And str_Criterio_Regiao.Trim <> "", " and ", "")) & str_Criterio_Proprietario
+            .Filter = String.Join(" and ", New String() {str_Criterio_Regiao, str_Criterio_Proprietario, str_Criterio_Tensao}.Where(Function(Criterio) Criterio.Trim <> ""))
 
         End With
 
