@@ -8,7 +8,7 @@ Public Class GridExportTests
     Public Sub New()
         GridData.Prepare()
         IO.Directory.CreateDirectory(Folder)
-        GridData.Form_With(Grid)
+        GridData.Form_With_Controls(Grid)
         Ui.Run_Answering(Sub() Mod_DataGrid.Fill_DataGridView("SELECT `id`, `descricao`, `sg_regiao`, `vl_comprimento` FROM `falcon`.`grid_trecho` ORDER BY `sg_regiao`, `id`", Grid))
         Mod_DataGrid.Fill_DataGrigView_Replace_Headers(Grid, Nothing, {"grid_trecho"}, {"falcon"}, {""})
     End Sub
@@ -69,7 +69,7 @@ Public Class GridExportTests
     <Fact>
     Public Sub Export_Of_Several_Grids_Autofits_Every_Sheet()
         Dim Second As New DataGridView With {.Name = "Dwg_Grid_Trecho_Copia"}
-        GridData.Form_With(Second)
+        GridData.Form_With_Controls(Second)
         Ui.Run_Answering(Sub() Mod_DataGrid.Fill_DataGridView("SELECT `descricao` FROM `falcon`.`grid_trecho`", Second))
         Dim Path As String = IO.Path.Combine(Folder, "dois.xlsx")
         Ui.Run_Answering(Sub() Mod_DataGrid.Export_DataGridView({Grid, Second}), Choose_File(Path, 2))

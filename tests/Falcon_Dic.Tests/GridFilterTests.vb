@@ -7,7 +7,7 @@ Public Class GridFilterTests
         GridData.Prepare()
         Db.Exec("DELETE FROM `falcon`.`proprietario` WHERE `sigla` = 'PD'")
         Db.Exec("INSERT INTO `falcon`.`proprietario` (`sigla`, `descricao`, `ativo`, `padrao`) VALUES ('PD', 'Distribuidora', 1, 1)")
-        GridData.Form_With(Grid)
+        GridData.Form_With_Controls(Grid)
         Mod_DataGrid.Load_Sub_Tables_DataGridView("grid_trecho", {Grid}, "", "", False)
     End Sub
 

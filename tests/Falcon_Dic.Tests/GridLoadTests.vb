@@ -38,7 +38,7 @@ Friend Module GridData
     ''' A form holding the controls given, its grids read-only lists as on the host's forms (under
     ''' Mono a bound grid that offers a new row misses the rows added to its table afterwards).
     ''' </summary>
-    Public Function Form_With(ByVal ParamArray Controls() As Control) As Form
+    Public Function Form_With_Controls(ByVal ParamArray Controls() As Control) As Form
         Dim Owner As New Grid_Form With {.Name = "Frm_Grid_Teste"}
         Owner.Controls.AddRange(Controls)
         For Each Grid As DataGridView In Controls.OfType(Of DataGridView)()
@@ -73,7 +73,7 @@ Public Class GridLoadTests
     Public Sub Load_Sub_Tables_DataGridView_Fills_The_Named_Grid_With_Typed_Rows_And_Calls_The_Totals()
         Dim Other As New DataGridView With {.Name = "Dwg_Poste"}
         Dim Grid As New DataGridView With {.Name = "Dwg_Grid_Trecho"}
-        Dim Owner As Grid_Form = CType(GridData.Form_With(Other, Grid), Grid_Form)
+        Dim Owner As Grid_Form = CType(GridData.Form_With_Controls(Other, Grid), Grid_Form)
         Dim Culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
         Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-US")
         Try
@@ -93,7 +93,7 @@ Public Class GridLoadTests
     <Fact>
     Public Sub Load_Tables_DataGridView_Matches_Every_Word_And_Takes_A_Direct_Criterion_With_Several_Ands()
         Dim Grid As New DataGridView With {.Name = "Dwg_Grid_Trecho"}
-        GridData.Form_With(Grid)
+        GridData.Form_With_Controls(Grid)
         Dim Friends(,) As String = Nothing, Names() As String = Nothing, Filters() As String = Nothing
         Assert.True(Clas_Pesquisa.Assemble_Columns_Search_Setting("grid_trecho", Friends, Names, Filters, "falcon", Mod_Search_Setting.SS_Visible_Grid, False, False, Nothing, False, False))
         Mod_DataGrid.Load_Tables_DataGridView(Grid, "grid_trecho", "norte ramal", Friends, Names, Filters, False)
@@ -105,7 +105,7 @@ Public Class GridLoadTests
     <Fact>
     Public Sub Load_Tables_DataGridView_Not_DataSource_Builds_The_View_Columns_Visible_And_Typed()
         Dim Grid As New DataGridView With {.Name = "Dwg_Grid_Trecho"}
-        GridData.Form_With(Grid)
+        GridData.Form_With_Controls(Grid)
         Mod_DataGridView_Not_DataSource.Load_Tables_DataGridView_Not_DataSource(Grid, "grid_trecho", True)
         Assert.Equal({"id", "descricao", "ds_regiao", "vl_comprimento"}, Grid.Columns.Cast(Of DataGridViewColumn)().Select(Function(C) C.Name).ToArray())
         Assert.Equal("Nome da região", Grid.Columns("ds_regiao").HeaderText)
@@ -117,7 +117,7 @@ Public Class GridLoadTests
     <Fact>
     Public Sub Carrega_Sub_Tabelas_DataGridView_Loads_The_Table_Columns_With_Nulls_And_Other_Types()
         Dim Grid As New DataGridView With {.Name = "Dwg_Grid_Trecho"}
-        Dim Owner As Grid_Form = CType(GridData.Form_With(Grid), Grid_Form)
+        Dim Owner As Grid_Form = CType(GridData.Form_With_Controls(Grid), Grid_Form)
         Mod_DataGrid.Carrega_Sub_Tabelas_DataGridVIew(Grid, "falcon", "falcon", "grid_trecho", "norte", "Totaliza")
         Assert.Equal({"Trecho norte", "Ramal norte"}, GridData.Values(Grid, "descricao").ToArray())
         Assert.Equal("Postes", Grid.Columns("qt_postes").HeaderText)
@@ -128,7 +128,7 @@ Public Class GridLoadTests
     <Fact>
     Public Sub Carrega_DataGrid_Fill_Reads_The_Table_Columns_Through_The_Recordset()
         Dim Grid As New DataGridView With {.Name = "Dwg_Grid_Trecho"}
-        GridData.Form_With(Grid)
+        GridData.Form_With_Controls(Grid)
         Ui.Run_Answering(Sub() Mod_DataGrid.Carrega_DataGrid_Fill(Grid, "falcon", "falcon", "grid_trecho", "leste"))
         Assert.Empty(Ui.Messages)
         Assert.Equal({"Ramal leste"}, GridData.Values(Grid, "descricao").ToArray())
@@ -139,7 +139,7 @@ Public Class GridLoadTests
     <Fact>
     Public Sub Fill_DataGridView_Then_Replace_Headers_Names_And_Types_The_Columns()
         Dim Grid As New DataGridView With {.Name = "Dwg_Grid_Trecho"}
-        GridData.Form_With(Grid)
+        GridData.Form_With_Controls(Grid)
         Ui.Run_Answering(Sub() Mod_DataGrid.Fill_DataGridView("SELECT `id`, `descricao`, `dt_cadastro` FROM `falcon`.`grid_trecho` ORDER BY `id`", Grid))
         Assert.Empty(Ui.Messages)
         Assert.Equal({"Trecho norte", "Trecho sul", "Ramal norte", "Ramal leste"}, GridData.Values(Grid, "descricao").ToArray())
