@@ -2089,7 +2089,49 @@ ALTER TABLE `un_seccionador` ADD COLUMN IF NOT EXISTS `instalacao` VARCHAR(40) N
   ADD COLUMN IF NOT EXISTS `id_distribuidora` INT NULL, ADD COLUMN IF NOT EXISTS `sg_distribuidora` VARCHAR(20) NULL, ADD COLUMN IF NOT EXISTS `ds_distribuidora` VARCHAR(100) NULL,
   ADD COLUMN IF NOT EXISTS `id_conjunto_eletrico` INT NULL, ADD COLUMN IF NOT EXISTS `sg_conjunto_eletrico` VARCHAR(20) NULL, ADD COLUMN IF NOT EXISTS `ds_conjunto_eletrico` VARCHAR(100) NULL,
   ADD COLUMN IF NOT EXISTS `id_subestacao` INT NULL, ADD COLUMN IF NOT EXISTS `sg_subestacao` VARCHAR(20) NULL, ADD COLUMN IF NOT EXISTS `ds_subestacao` VARCHAR(100) NULL,
-  ADD COLUMN IF NOT EXISTS `id_alimentador` INT NULL, ADD COLUMN IF NOT EXISTS `sg_alimentador` VARCHAR(20) NULL, ADD COLUMN IF NOT EXISTS `ds_alimentador` VARCHAR(100) NULL;
+  ADD COLUMN IF NOT EXISTS `id_alimentador` INT NULL, ADD COLUMN IF NOT EXISTS `sg_alimentador` VARCHAR(20) NULL, ADD COLUMN IF NOT EXISTS `ds_alimentador` VARCHAR(100) NULL,
+  ADD COLUMN IF NOT EXISTS `ativo` TINYINT NOT NULL DEFAULT 1;
+
+-- Landmarks (ponto notável) and switching units copied into a project (G2): the copy keeps the asset's
+-- ativo flag, by which a second active copy of the same asset is refused.
+CREATE TABLE IF NOT EXISTS `ponto_notavel` (`id` INT AUTO_INCREMENT PRIMARY KEY);
+ALTER TABLE `ponto_notavel` ADD COLUMN IF NOT EXISTS `ativo` TINYINT NOT NULL DEFAULT 1;
+CREATE TABLE IF NOT EXISTS `tipo_prj_movto_item` (`id` INT AUTO_INCREMENT PRIMARY KEY);
+ALTER TABLE `tipo_prj_movto_item` ADD COLUMN IF NOT EXISTS `sigla` VARCHAR(20) NULL, ADD COLUMN IF NOT EXISTS `descricao` VARCHAR(100) NULL;
+-- The project copies are filled by position (Insert_Prj_Point_Notable, Insert_Prj_Un_Seccionador): project, movement
+-- type, then the asset's columns in their loaded order (its id as id_<asset>; user, dt_cadastro and id_antigo left out),
+-- then the Vida order and its description, dt_cadastro and the user.
+CREATE TABLE IF NOT EXISTS `prj_ponto_notavel` (
+  `id_prj` INT NULL, `id_tipo_prj_movto_item` INT NULL, `sg_tipo_prj_movto_item` VARCHAR(20) NULL,
+  `ds_tipo_prj_movto_item` VARCHAR(100) NULL, `id_ponto_notavel` INT NULL, `id_uf` INT NULL, `sg_uf` VARCHAR(2) NULL,
+  `ds_uf` VARCHAR(60) NULL, `id_cidade` INT NULL, `ds_cidade` VARCHAR(100) NULL, `id_distrito` INT NULL, `ds_distrito` VARCHAR(100) NULL,
+  `id_bairro` INT NULL, `ds_bairro` VARCHAR(100) NULL, `id_logradouro` INT NULL, `ds_logradouro` VARCHAR(150) NULL, `r_nox` DOUBLE NULL,
+  `r_noy` DOUBLE NULL, `arquivo_simbologia` VARCHAR(255) NULL, `d_nox` DOUBLE NULL, `d_noy` DOUBLE NULL, `descricao` VARCHAR(255) NULL,
+  `ds_situacao_ponto_notavel` VARCHAR(255) NULL, `dt_instalacao` DATETIME NULL, `dt_movimentacao` DATETIME NULL,
+  `dt_retirado` DATETIME NULL, `id_caracteristica` INT NULL, `id_situacao_ponto_notavel` INT NULL, `id_tipo_ponto_notavel` INT NULL,
+  `sg_situacao_ponto_notavel` VARCHAR(255) NULL, `sigla` VARCHAR(255) NULL, `id_regiao` INT NULL, `sg_regiao` VARCHAR(255) NULL,
+  `ds_regiao` VARCHAR(255) NULL, `sg_caracteristica` VARCHAR(255) NULL, `ds_caracteristica` VARCHAR(255) NULL,
+  `id_estrutura_tipo` INT NULL, `sg_estrutura_tipo` VARCHAR(255) NULL, `ds_estrutura_tipo` VARCHAR(255) NULL,
+  `id_estrutura_material` INT NULL, `sg_estrutura_material` VARCHAR(255) NULL, `ds_estrutura_material` VARCHAR(255) NULL,
+  `id_estrutura_altura` INT NULL, `vl_estrutura_altura` DOUBLE NULL, `ds_estrutura_altura` VARCHAR(255) NULL,
+  `id_estrutura_esforco` INT NULL, `vl_estrutura_esforco` DOUBLE NULL, `ds_estrutura_esforco` VARCHAR(255) NULL,
+  `id_material_almox` INT NULL, `ds_material_almox` VARCHAR(255) NULL, `apelido` VARCHAR(255) NULL, `ativo` TINYINT NOT NULL DEFAULT 1,
+  `id_ordem_bd_vida` BIGINT NULL, `ds_ordem_bd_vida` VARCHAR(100) NULL, `dt_cadastro` DATETIME NULL, `id_usuario` INT NULL,
+  `ds_usuario` VARCHAR(100) NULL, KEY `ix_prj_ponto_notavel` (`id_ponto_notavel`, `ativo`));
+CREATE TABLE IF NOT EXISTS `prj_un_seccionador` (
+  `id_prj` INT NULL, `id_tipo_prj_movto_item` INT NULL, `sg_tipo_prj_movto_item` VARCHAR(20) NULL,
+  `ds_tipo_prj_movto_item` VARCHAR(100) NULL, `id_un_seccionador` INT NULL, `f_nox` DOUBLE NULL, `f_noy` DOUBLE NULL, `c_nox` DOUBLE NULL,
+  `c_noy` DOUBLE NULL, `id_tipo_unidade` INT NULL, `ctrl_upd` TINYINT NOT NULL DEFAULT 0, `arquivo_simbologia` VARCHAR(120) NULL,
+  `descricao` VARCHAR(255) NULL, `instalacao` VARCHAR(255) NULL, `id_tipo_fase_conexao` INT NULL, `sg_tipo_fase_conexao` VARCHAR(20) NULL,
+  `ds_tipo_fase_conexao` VARCHAR(100) NULL, `id_regiao` INT NULL, `sg_regiao` VARCHAR(20) NULL, `ds_regiao` VARCHAR(100) NULL,
+  `id_proprietario` INT NULL, `sg_proprietario` VARCHAR(20) NULL, `ds_proprietario` VARCHAR(100) NULL, `id_distribuidora` INT NULL,
+  `sg_distribuidora` VARCHAR(20) NULL, `ds_distribuidora` VARCHAR(100) NULL, `id_conjunto_eletrico` INT NULL,
+  `sg_conjunto_eletrico` VARCHAR(20) NULL, `ds_conjunto_eletrico` VARCHAR(100) NULL, `id_subestacao` INT NULL,
+  `sg_subestacao` VARCHAR(20) NULL, `ds_subestacao` VARCHAR(100) NULL, `id_alimentador` INT NULL, `sg_alimentador` VARCHAR(20) NULL,
+  `ds_alimentador` VARCHAR(100) NULL, `ativo` TINYINT NOT NULL DEFAULT 1, `id_ponto_notavel_1` INT NULL, `posicao_1` INT NULL,
+  `id_ponto_notavel_2` INT NULL, `posicao_2` INT NULL, `id_ordem_bd_vida` BIGINT NULL, `ds_ordem_bd_vida` VARCHAR(100) NULL,
+  `dt_cadastro` DATETIME NULL, `id_usuario` INT NULL, `ds_usuario` VARCHAR(100) NULL,
+  KEY `ix_prj_un_seccionador` (`id_un_seccionador`, `ativo`));
 
 -- Schemas of the warehouse, commercial and Vida systems, named by these settings (G3, G4, G7).
 INSERT IGNORE INTO `configuracoes` (`chave`, `valor`) VALUES ('integracao.bd.almox', 'almox'), ('integracao.bd.linkcenter', 'linkcenter'),

@@ -84,6 +84,54 @@ Public Class ProjectTests
         Assert.Equal(2L, CLng(Db.Scalar("SELECT COUNT(*) FROM `falcon`.`prj_poste` WHERE `id_prj` = 8201")))
     End Sub
 
+    ''' <summary>Runs a copy of an asset into a project, with movement type 1 and Vida order 8211 in place and the Vida tables named by the settings.</summary>
+    Private Shared Sub Copy_Into_Project(ByVal Copy As Action)
+        Db.Exec("REPLACE INTO `falcon`.`tipo_prj_movto_item` (`id`, `sigla`, `descricao`) VALUES (1, 'INS', 'Instalar')")
+        Db.Exec("REPLACE INTO `vida`.`ordem` (`id_ordem`, `descricao`) VALUES (8211, 'Ordem d''obra')")
+        Mod_Structure_Table.Init_Thread_Table_Structure()
+        Clas_Config.Initialize_Integration_Tables()
+        Dim Vida As String = Clas_Main.Integracao.BD_Vida
+        Try
+            Clas_Main.Integracao.BD_Vida = "vida"
+            Ui.Run_Answering(Copy)
+        Finally
+            Clas_Main.Integracao.BD_Vida = Vida
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub G2_Insert_Prj_Point_Notable_Copies_The_Landmark_Once_While_Its_Copy_Is_Active()
+        Db.Exec("DELETE FROM `falcon`.`prj_ponto_notavel` WHERE `id_ponto_notavel` IN (8211, 8219)")
+        Db.Exec("REPLACE INTO `falcon`.`ponto_notavel` (`id`, `sigla`, `descricao`, `ds_regiao`, `apelido`, `id_usuario`, `ds_usuario`, `dt_cadastro`) VALUES (8211, 'PN-1', 'Ponto 1', 'Norte', 'Esquina', 1, 'Outro', '2020-01-01')")
+        Copy_Into_Project(Sub() Mod_Query.Insert_Prj_Point_Notable(8211, 8202, 1, 8211))
+        Assert.Empty(Ui.Messages)
+        Assert.Equal("8202 INS Instalar 8211 PN-1 Norte Esquina 1 8211 Ordem d'obra Tester O'Neil 1", CStr(Db.Scalar("SELECT CONCAT_WS(' ', `id_prj`, `sg_tipo_prj_movto_item`, `ds_tipo_prj_movto_item`, `id_ponto_notavel`, `sigla`, `ds_regiao`, `apelido`, `ativo`, `id_ordem_bd_vida`, `ds_ordem_bd_vida`, `ds_usuario`, `dt_cadastro` > NOW() - INTERVAL 1 MINUTE) FROM `falcon`.`prj_ponto_notavel` WHERE `id_ponto_notavel` = 8211")))
+        ' An active copy in any project refuses the landmark with a message; an inactive one does not.
+        Copy_Into_Project(Sub() Mod_Query.Insert_Prj_Point_Notable(8211, 8203, 1, 0))
+        Assert.Contains("ponto notável já foi inserido", Assert.Single(Ui.Messages))
+        Db.Exec("UPDATE `falcon`.`prj_ponto_notavel` SET `ativo` = 0 WHERE `id_ponto_notavel` = 8211")
+        Copy_Into_Project(Sub() Mod_Query.Insert_Prj_Point_Notable(8211, 8203, 1, 0))
+        Assert.Empty(Ui.Messages)
+        Assert.Equal("8202 Ordem d'obra|8203 NULL", CStr(Db.Scalar("SELECT GROUP_CONCAT(CONCAT(`id_prj`, ' ', IFNULL(`ds_ordem_bd_vida`, 'NULL')) ORDER BY `id_prj` SEPARATOR '|') FROM `falcon`.`prj_ponto_notavel` WHERE `id_ponto_notavel` = 8211")))
+        ' A landmark that does not exist copies nothing and says nothing.
+        Db.Exec("DELETE FROM `falcon`.`ponto_notavel` WHERE `id` = 8219")
+        Copy_Into_Project(Sub() Mod_Query.Insert_Prj_Point_Notable(8219, 8202, 1, 0))
+        Assert.Empty(Ui.Messages)
+        Assert.Equal(0L, CLng(Db.Scalar("SELECT COUNT(*) FROM `falcon`.`prj_ponto_notavel` WHERE `id_ponto_notavel` = 8219")))
+    End Sub
+
+    <Fact>
+    Public Sub G2_Insert_Prj_Un_Seccionador_Copies_The_Switching_Unit_Once_While_Its_Copy_Is_Active()
+        Db.Exec("DELETE FROM `falcon`.`prj_un_seccionador` WHERE `id_un_seccionador` = 8212")
+        Db.Exec("REPLACE INTO `falcon`.`un_seccionador` (`id`, `instalacao`, `descricao`, `ds_alimentador`, `id_ponto_notavel_1`, `posicao_2`, `ds_usuario`) VALUES (8212, 'CH-8212', 'Chave', 'AL1', 8211, 2, 'Outro')")
+        Copy_Into_Project(Sub() Mod_Query.Insert_Prj_Un_Seccionador(8212, 8202, 1, 8211))
+        Assert.Empty(Ui.Messages)
+        Assert.Equal("8202 INS 8212 CH-8212 AL1 1 8211 2 Ordem d'obra Tester O'Neil", CStr(Db.Scalar("SELECT CONCAT_WS(' ', `id_prj`, `sg_tipo_prj_movto_item`, `id_un_seccionador`, `instalacao`, `ds_alimentador`, `ativo`, `id_ponto_notavel_1`, `posicao_2`, `ds_ordem_bd_vida`, `ds_usuario`) FROM `falcon`.`prj_un_seccionador` WHERE `id_un_seccionador` = 8212")))
+        Copy_Into_Project(Sub() Mod_Query.Insert_Prj_Un_Seccionador(8212, 8203, 1, 8211))
+        Assert.Contains("unidade seccionador já foi inserido", Assert.Single(Ui.Messages))
+        Assert.Equal(1L, CLng(Db.Scalar("SELECT COUNT(*) FROM `falcon`.`prj_un_seccionador` WHERE `id_un_seccionador` = 8212")))
+    End Sub
+
     ' ---- G5 patrimony choice ----
 
     <Fact>
