@@ -29,10 +29,10 @@ Partial Public Module Mod_Query
             ' all use the same open transaction.
             Call Clas_MySQL.Adodb_Connection.Execute("START TRANSACTION")
 
-            ' Code and description are copied from the metering set position table into the
+            ' Code and description are copied from the metering set's own row into the
             ' consumer row. The copied text then matches the id written beside it.
             Sg_Meterage = Get_Value_Field_Table("`sigla`",
-                                                Clas_Objetos.CO_Table_Posicao_Conjunto_Medicao,
+                                                Clas_Objetos.CO_Table_Conjunto_Medicao,
                                                 "`id` = " & Id_Meterage,
                                                 "",
                                                 Clas_Main.Integracao.BD_Falcon,
@@ -40,7 +40,7 @@ Partial Public Module Mod_Query
                                                 False)
 
             Ds_Meterage = Get_Value_Field_Table("`descricao`",
-                                                Clas_Objetos.CO_Table_Posicao_Conjunto_Medicao,
+                                                Clas_Objetos.CO_Table_Conjunto_Medicao,
                                                 "`id` = " & Id_Meterage,
                                                 "",
                                                 Clas_Main.Integracao.BD_Falcon,

@@ -105,9 +105,9 @@ Partial Public Module Mod_Query
                     Sql &= ", `zlc` = '" & CStr(IIf(Not IsNothing(Dmv_Parameters_Old.Identifier_Zone), Dmv_Parameters_Old.Identifier_Zone, "")).Replace("\", "\\").Replace("'", "''") & _
                                            CStr(IIf(Not IsNothing(Dmv_Parameters_Old.Identifier_Book), Dmv_Parameters_Old.Identifier_Book, "")).Replace("\", "\\").Replace("'", "''") & _
                                            CStr(IIf(Not IsNothing(Dmv_Parameters_Old.Identifier_Account), Dmv_Parameters_Old.Identifier_Account, "")).Replace("\", "\\").Replace("'", "''") & "'" & vbCrLf
-                    Sql &= ", `zona` = '" & CStr(IIf(Not IsNothing(Dmv_Parameters_Old.Identifier_Zone), Dmv_Parameters_Old.Identifier_Zone, "NULL")).Replace("\", "\\").Replace("'", "''") & "'" & vbCrLf
-                    Sql &= ", `livro` = '" & CStr(IIf(Not IsNothing(Dmv_Parameters_Old.Identifier_Book), Dmv_Parameters_Old.Identifier_Book, "NULL")).Replace("\", "\\").Replace("'", "''") & "'" & vbCrLf
-                    Sql &= ", `conta` = '" & CStr(IIf(Not IsNothing(Dmv_Parameters_Old.Identifier_Account), Dmv_Parameters_Old.Identifier_Account, "NULL")).Replace("\", "\\").Replace("'", "''") & "'" & vbCrLf
+                    Sql &= ", `zona` = " & If(IsNothing(Dmv_Parameters_Old.Identifier_Zone), "NULL", "'" & Dmv_Parameters_Old.Identifier_Zone.Replace("\", "\\").Replace("'", "''") & "'") & vbCrLf
+                    Sql &= ", `livro` = " & If(IsNothing(Dmv_Parameters_Old.Identifier_Book), "NULL", "'" & Dmv_Parameters_Old.Identifier_Book.Replace("\", "\\").Replace("'", "''") & "'") & vbCrLf
+                    Sql &= ", `conta` = " & If(IsNothing(Dmv_Parameters_Old.Identifier_Account), "NULL", "'" & Dmv_Parameters_Old.Identifier_Account.Replace("\", "\\").Replace("'", "''") & "'") & vbCrLf
                     ' ctrl_par is 1 only when Validation has non-blank text. Nothing, empty or
                     ' whitespace gives 0.
                     Sql &= ", `ctrl_par` = " & IIf(IIf(IsNothing(Dmv_Parameters_Old.Validation), "", Dmv_Parameters_Old.Validation).Trim.Length > 0, 1, 0) & vbCrLf
@@ -208,9 +208,9 @@ Partial Public Module Mod_Query
                     Sql &= ", `zlc` = '" & CStr(IIf(Not IsNothing(Dmv_Parameters_New.Identifier_Zone), Dmv_Parameters_New.Identifier_Zone, "")).Replace("\", "\\").Replace("'", "''") & _
                                            CStr(IIf(Not IsNothing(Dmv_Parameters_New.Identifier_Book), Dmv_Parameters_New.Identifier_Book, "")).Replace("\", "\\").Replace("'", "''") & _
                                            CStr(IIf(Not IsNothing(Dmv_Parameters_New.Identifier_Account), Dmv_Parameters_New.Identifier_Account, "")).Replace("\", "\\").Replace("'", "''") & "'" & vbCrLf
-                    Sql &= ", `zona` = '" & CStr(IIf(Not IsNothing(Dmv_Parameters_New.Identifier_Zone), Dmv_Parameters_New.Identifier_Zone, "NULL")).Replace("\", "\\").Replace("'", "''") & "'" & vbCrLf
-                    Sql &= ", `livro` = '" & CStr(IIf(Not IsNothing(Dmv_Parameters_New.Identifier_Book), Dmv_Parameters_New.Identifier_Book, "NULL")).Replace("\", "\\").Replace("'", "''") & "'" & vbCrLf
-                    Sql &= ", `conta` = '" & CStr(IIf(Not IsNothing(Dmv_Parameters_New.Identifier_Account), Dmv_Parameters_New.Identifier_Account, "NULL")).Replace("\", "\\").Replace("'", "''") & "'" & vbCrLf
+                    Sql &= ", `zona` = " & If(IsNothing(Dmv_Parameters_New.Identifier_Zone), "NULL", "'" & Dmv_Parameters_New.Identifier_Zone.Replace("\", "\\").Replace("'", "''") & "'") & vbCrLf
+                    Sql &= ", `livro` = " & If(IsNothing(Dmv_Parameters_New.Identifier_Book), "NULL", "'" & Dmv_Parameters_New.Identifier_Book.Replace("\", "\\").Replace("'", "''") & "'") & vbCrLf
+                    Sql &= ", `conta` = " & If(IsNothing(Dmv_Parameters_New.Identifier_Account), "NULL", "'" & Dmv_Parameters_New.Identifier_Account.Replace("\", "\\").Replace("'", "''") & "'") & vbCrLf
                     ' Same rule for the installation row: 1 only for non-blank Validation.
                     Sql &= ", `ctrl_par` = " & IIf(IIf(IsNothing(Dmv_Parameters_New.Validation), "", Dmv_Parameters_New.Validation).Trim.Length > 0, 1, 0) & vbCrLf
 

@@ -152,7 +152,7 @@ Partial Public Module Mod_Query
 
                                 qc &= ", `id_tipo_pnt_causas` = " & IIf(Id_Tipo_Ponto_Causas > 0, Id_Tipo_Ponto_Causas, "NULL") & vbCrLf
                                 qc &= ", `sg_tipo_pnt_causas` = " & Set_String_MySql_Id(Id_Tipo_Ponto_Causas, .Cells("sg_tipo_pnt_causas").Value, True) & vbCrLf
-                                qc &= ", `ds_tipo_pnt_causas` = " & Set_String_MySql_Id(Id_Tipo_Ponto_Causas, .Cells("sg_tipo_pnt_causas").Value, True) & vbCrLf
+                                qc &= ", `ds_tipo_pnt_causas` = " & Set_String_MySql_Id(Id_Tipo_Ponto_Causas, .Cells("ds_tipo_pnt_causas").Value, True) & vbCrLf
 
                                 qc &= ", `id_prj` = " & IIf(Id_Projeto > 0, Id_Projeto, "NULL") & vbCrLf
                                 qc &= ", `sg_prj` = " & Set_String_MySql_Id(Id_Projeto, .Cells("sg_prj").Value, True) & vbCrLf
@@ -415,7 +415,7 @@ Partial Public Module Mod_Query
 
                                 qc &= ", `id_tipo_pnt_causas` = " & IIf(Id_Tipo_Ponto_Causas > 0, Id_Tipo_Ponto_Causas, "NULL") & vbCrLf
                                 qc &= ", `sg_tipo_pnt_causas` = " & Set_String_MySql_Id(Id_Tipo_Ponto_Causas, .Cells("sg_tipo_pnt_causas").Value, True) & vbCrLf
-                                qc &= ", `ds_tipo_pnt_causas` = " & Set_String_MySql_Id(Id_Tipo_Ponto_Causas, .Cells("ds_tipo_pnt_mov_clas").Value, True) & vbCrLf
+                                qc &= ", `ds_tipo_pnt_causas` = " & Set_String_MySql_Id(Id_Tipo_Ponto_Causas, .Cells("ds_tipo_pnt_causas").Value, True) & vbCrLf
 
                                 qc &= ", `id_prj` = " & IIf(Id_Projeto > 0, Id_Projeto, "NULL") & vbCrLf
                                 qc &= ", `sg_prj` = " & Set_String_MySql_Id(Id_Projeto, .Cells("sg_prj").Value, True) & vbCrLf

@@ -162,7 +162,7 @@ Partial Module Mod_Query
 
                                 Query &= ", `id_tipo_pnt_causas` = " & IIf(Id_tipo_pnt_causas > 0, Id_tipo_pnt_causas, "NULL") & vbCrLf
                                 Query &= ", `sg_tipo_pnt_causas` = " & Set_String_MySql_Id(Id_tipo_pnt_causas, .Cells("sg_tipo_pnt_causas").Value, True) & vbCrLf
-                                Query &= ", `ds_tipo_pnt_causas` = " & Set_String_MySql_Id(Id_tipo_pnt_causas, .Cells("ds_tipo_pnt_mov_clas").Value, True) & vbCrLf
+                                Query &= ", `ds_tipo_pnt_causas` = " & Set_String_MySql_Id(Id_tipo_pnt_causas, .Cells("ds_tipo_pnt_causas").Value, True) & vbCrLf
 
                                 Query &= ", `id_prj` = " & IIf(Id_Prj > 0, Id_Prj, "NULL") & vbCrLf
                                 Query &= ", `sg_prj` = " & Set_String_MySql_Id(Id_Prj, .Cells("sg_prj").Value, True) & vbCrLf
@@ -398,7 +398,7 @@ Partial Module Mod_Query
 
                                 Query &= ", `id_tipo_pnt_causas` = " & IIf(Id_tipo_pnt_causas > 0, Id_tipo_pnt_causas, "NULL") & vbCrLf
                                 Query &= ", `sg_tipo_pnt_causas` = " & Set_String_MySql_Id(Id_tipo_pnt_causas, .Cells("sg_tipo_pnt_causas").Value, True) & vbCrLf
-                                Query &= ", `ds_tipo_pnt_causas` = " & Set_String_MySql_Id(Id_tipo_pnt_causas, .Cells("ds_tipo_pnt_mov_clas").Value, True) & vbCrLf
+                                Query &= ", `ds_tipo_pnt_causas` = " & Set_String_MySql_Id(Id_tipo_pnt_causas, .Cells("ds_tipo_pnt_causas").Value, True) & vbCrLf
 
                                 Query &= ", `id_prj` = " & IIf(Id_Prj > 0, Id_Prj, "NULL") & vbCrLf
                                 Query &= ", `sg_prj` = " & Set_String_MySql_Id(Id_Prj, .Cells("sg_prj").Value, True) & vbCrLf

@@ -401,10 +401,10 @@ Partial Public Module Mod_Query
         Try
             ' The situation's sigla and descricao are looked up once so that the id, sg_ and ds_
             ' columns written below stay consistent.
-            Id_Situacao_Segmento_Media_Tensao_Desativado = Mod_Business_Rules.Id_Segment_Medium_Voltage_Situation_Deactive
+            Id_Situacao_Segmento_Media_Tensao_Desativado = Mod_Business_Rules.Id_Segment_Lower_Voltage_Situation_Deactive
 
-            sg_id_Situacao_Segmento_Media_Tensao_Desativado = Mod_Hand.Get_Value_Field_Table("`" & "sigla" & "`", Clas_Objetos.CO_Table_Situacao_Segmento_Media_Tensao, "`id` = " & Id_Situacao_Segmento_Media_Tensao_Desativado, "", Clas_Main.Integracao.BD_Falcon, False, True)
-            ds_id_Situacao_Segmento_Media_Tensao_Desativado = Mod_Hand.Get_Value_Field_Table("`" & "descricao" & "`", Clas_Objetos.CO_Table_Situacao_Segmento_Media_Tensao, "`id` = " & Id_Situacao_Segmento_Media_Tensao_Desativado, "", Clas_Main.Integracao.BD_Falcon, False, True)
+            sg_id_Situacao_Segmento_Media_Tensao_Desativado = Mod_Hand.Get_Value_Field_Table("`" & "sigla" & "`", Clas_Objetos.CO_Table_Situacao_Segmento_Baixa_Tensao, "`id` = " & Id_Situacao_Segmento_Media_Tensao_Desativado, "", Clas_Main.Integracao.BD_Falcon, False, True)
+            ds_id_Situacao_Segmento_Media_Tensao_Desativado = Mod_Hand.Get_Value_Field_Table("`" & "descricao" & "`", Clas_Objetos.CO_Table_Situacao_Segmento_Baixa_Tensao, "`id` = " & Id_Situacao_Segmento_Media_Tensao_Desativado, "", Clas_Main.Integracao.BD_Falcon, False, True)
 
             ' A single multi-table UPDATE writes the segment row and its _dlo row together.
             ' Because the two are joined on the same id, nothing is changed in either table when

@@ -131,11 +131,10 @@ Partial Public Module Mod_Query
                     ' as an escape by default. Single quotes are doubled so they stay inside the
                     ' literal.
                     Consulta_sql += ", `zlc` = '" & CStr(IIf(Not IsNothing(Dmv_Parameters_Old.Identifier_Zone), Dmv_Parameters_Old.Identifier_Zone, "") & IIf(Not IsNothing(Dmv_Parameters_Old.Identifier_Book), Dmv_Parameters_Old.Identifier_Book, "") & IIf(Not IsNothing(Dmv_Parameters_Old.Identifier_Account), Dmv_Parameters_Old.Identifier_Account, "")).Replace("\", "\\").Replace("'", "''") & "'" & vbCrLf
-                    ' Unlike zlc, a missing zone, book or account is written as the quoted text
-                    ' NULL, not as SQL NULL.
-                    Consulta_sql += ", `zona` = '" & CStr(IIf(Not IsNothing(Dmv_Parameters_Old.Identifier_Zone), Dmv_Parameters_Old.Identifier_Zone, "NULL")).Replace("\", "\\").Replace("'", "''") & "'" & vbCrLf
-                    Consulta_sql += ", `livro` = '" & CStr(IIf(Not IsNothing(Dmv_Parameters_Old.Identifier_Book), Dmv_Parameters_Old.Identifier_Book, "NULL")).Replace("\", "\\").Replace("'", "''") & "'" & vbCrLf
-                    Consulta_sql += ", `conta` = '" & CStr(IIf(Not IsNothing(Dmv_Parameters_Old.Identifier_Account), Dmv_Parameters_Old.Identifier_Account, "NULL")).Replace("\", "\\").Replace("'", "''") & "'" & vbCrLf
+                    ' Unlike zlc, a missing zone, book or account is written as SQL NULL.
+                    Consulta_sql += ", `zona` = " & If(IsNothing(Dmv_Parameters_Old.Identifier_Zone), "NULL", "'" & Dmv_Parameters_Old.Identifier_Zone.Replace("\", "\\").Replace("'", "''") & "'") & vbCrLf
+                    Consulta_sql += ", `livro` = " & If(IsNothing(Dmv_Parameters_Old.Identifier_Book), "NULL", "'" & Dmv_Parameters_Old.Identifier_Book.Replace("\", "\\").Replace("'", "''") & "'") & vbCrLf
+                    Consulta_sql += ", `conta` = " & If(IsNothing(Dmv_Parameters_Old.Identifier_Account), "NULL", "'" & Dmv_Parameters_Old.Identifier_Account.Replace("\", "\\").Replace("'", "''") & "'") & vbCrLf
                     ' ctrl_par is 1 only when Validation has non-blank text. Nothing, "" and "   "
                     ' all give 0.
                     Consulta_sql += ", `ctrl_par` = " & IIf(IIf(IsNothing(Dmv_Parameters_Old.Validation), "", Dmv_Parameters_Old.Validation).Trim.Length > 0, 1, 0) & vbCrLf
@@ -336,9 +335,9 @@ Partial Public Module Mod_Query
                     ' Built the same way as the old header's zlc, with the same escaping of
                     ' backslashes and quotes.
                     Consulta_sql += ", `zlc` = '" & CStr(IIf(Not IsNothing(Dmv_Parameters_New.Identifier_Zone), Dmv_Parameters_New.Identifier_Zone, "") & IIf(Not IsNothing(Dmv_Parameters_New.Identifier_Book), Dmv_Parameters_New.Identifier_Book, "") & IIf(Not IsNothing(Dmv_Parameters_New.Identifier_Account), Dmv_Parameters_New.Identifier_Account, "")).Replace("\", "\\").Replace("'", "''") & "'" & vbCrLf
-                    Consulta_sql += ", `zona` = '" & CStr(IIf(Not IsNothing(Dmv_Parameters_New.Identifier_Zone), Dmv_Parameters_New.Identifier_Zone, "NULL")).Replace("\", "\\").Replace("'", "''") & "'" & vbCrLf
-                    Consulta_sql += ", `livro` = '" & CStr(IIf(Not IsNothing(Dmv_Parameters_New.Identifier_Book), Dmv_Parameters_New.Identifier_Book, "NULL")).Replace("\", "\\").Replace("'", "''") & "'" & vbCrLf
-                    Consulta_sql += ", `conta` = '" & CStr(IIf(Not IsNothing(Dmv_Parameters_New.Identifier_Account), Dmv_Parameters_New.Identifier_Account, "NULL")).Replace("\", "\\").Replace("'", "''") & "'" & vbCrLf
+                    Consulta_sql += ", `zona` = " & If(IsNothing(Dmv_Parameters_New.Identifier_Zone), "NULL", "'" & Dmv_Parameters_New.Identifier_Zone.Replace("\", "\\").Replace("'", "''") & "'") & vbCrLf
+                    Consulta_sql += ", `livro` = " & If(IsNothing(Dmv_Parameters_New.Identifier_Book), "NULL", "'" & Dmv_Parameters_New.Identifier_Book.Replace("\", "\\").Replace("'", "''") & "'") & vbCrLf
+                    Consulta_sql += ", `conta` = " & If(IsNothing(Dmv_Parameters_New.Identifier_Account), "NULL", "'" & Dmv_Parameters_New.Identifier_Account.Replace("\", "\\").Replace("'", "''") & "'") & vbCrLf
                     Consulta_sql += ", `ctrl_par` = " & IIf(IIf(IsNothing(Dmv_Parameters_New.Validation), "", Dmv_Parameters_New.Validation).Trim.Length > 0, 1, 0) & vbCrLf
                     Consulta_sql += ", `padrao` = 0" & vbCrLf
                     Consulta_sql += ", `ativo` = 1" & vbCrLf

@@ -88,7 +88,7 @@ Partial Public Module Mod_Query
                 ' negative Id leaves Ok False and every value at its default, so no control is
                 ' written.
                 Sql &= "FROM `" & Integracao.BD_Falcon.Replace("`", "") & "`.`" & CO_View_Ramal_Ligacao.Replace("`", "") & "` " & vbCrLf
-                Sql &= "WHERE `id` = " & Id
+                Sql &= "WHERE `id` = " & Id & IIf(Criterion.Trim.Length > 0, " AND " & Criterion, "")
 
                 ' Retorna para a funçao o recordset solicitado
                 If Query_Consult(Sql, Rst, True, True) Then

@@ -112,7 +112,9 @@ Public Class MovementPart2bTests
     Private Shared Sub Segments(ByVal Table As String)
         Asset(Table, 11101, "`sigla`, `descricao`, `f_nox`, `f_noy`, `vl_comprimento`", "'S-1', 'Trecho um', 0, 0, 100", "_dlo", "_pat")
         Asset(Table, 11102, "`sigla`, `descricao`, `id_regiao`, `sg_regiao`, `ds_regiao`", "'S-2', 'Trecho dois', 4, 'R4', 'Regiao 4'", "_dlo", "_pat")
-        Db.Exec("UPDATE `falcon`.`" & Table & "_dlo` SET `id_ponto_notavel_1` = 11101, `id_ponto_notavel_2` = 11102 WHERE `id` = 11101")
+        For Each Suffix As String In {"", "_dlo"}
+            Db.Exec("UPDATE `falcon`.`" & Table & Suffix & "` SET `id_ponto_notavel_1` = 11101, `id_ponto_notavel_2` = 11102 WHERE `id` = 11101")
+        Next
     End Sub
 
     ''' <summary>Replaces segment 11102 by 11101 through the grids of a movement; the old row carries cause and class labels.</summary>
