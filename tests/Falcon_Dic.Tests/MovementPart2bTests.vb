@@ -43,7 +43,7 @@ Public Class MovementPart2bTests
         Ui.Run_Answering(Sub() Ok = Mod_Query.Add_Eq_Meterage_Dmv(11101, 11102, 11101, Day, Day, Clas_Objetos.CO_Rule_Mov_Eq_Replace, 2, 3, False, 0, 0))
         Assert.True(Ok, String.Join(" | ", Ui.Messages))
         Assert.Equal("2", Str("SELECT COUNT(*) FROM `falcon`.`eq_medidor_dmv` WHERE `id_eq_medidor` IN (11101, 11102)"))
-        Assert.Equal("Manutencao", Str("SELECT `ds_tipo_motivo_movimento` FROM `falcon`.`eq_medidor_dmv` WHERE `id_eq_medidor` = 11102"))
+        Assert.Equal(Str("SELECT `descricao` FROM `falcon`.`tipo_motivo_movimento` WHERE `id` = 3"), Str("SELECT `ds_tipo_motivo_movimento` FROM `falcon`.`eq_medidor_dmv` WHERE `id_eq_medidor` = 11102"))
         Assert.Equal("ALM", Str("SELECT `sg_situacao_eq_medidor` FROM `falcon`.`eq_medidor` WHERE `id` = 11102"))
         Assert.Equal("2024-05-06", Str("SELECT DATE_FORMAT(`dt_retirado`, '%Y-%m-%d') FROM `falcon`.`eq_medidor_dlo` WHERE `id` = 11102"))
         Assert.Equal("Instalado", Str("SELECT `ds_situacao_eq_medidor` FROM `falcon`.`eq_medidor` WHERE `id` = 11101"))
