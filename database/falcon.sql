@@ -3355,6 +3355,5 @@ CREATE OR REPLACE VIEW `vw_veiculo_operacao` AS
 -- Segment and meter views the business rules and the current flow read.
 CREATE OR REPLACE VIEW `vw_segmento_baixa_tensao` AS SELECT `t`.* FROM `segmento_baixa_tensao` `t`;
 CREATE OR REPLACE VIEW `vw_segmento_media_tensao` AS SELECT `t`.* FROM `segmento_media_tensao` `t`;
-CREATE OR REPLACE VIEW `vw_eq_medidor` AS SELECT `t`.* FROM `eq_medidor` `t`;
 
 -- ==== end Business rules (K1-K5): views ====
