@@ -34,4 +34,21 @@ Public Module Db
         Return Rs.Fields(0).Value
     End Function
 
+    ''' <summary>The first column of the first row of a query as text, or Nothing.</summary>
+    Public Function Str(ByVal Sql As String) As String
+        Dim V As Object = Scalar(Sql)
+        Return If(V Is Nothing OrElse IsDBNull(V), Nothing, CStr(V))
+    End Function
+
+    ''' <summary>Polls a scalar query until it gives the expected text (a server event has run), for up to 15 s; returns its last value.</summary>
+    Public Function Wait_For(ByVal Sql As String, ByVal Expected As String) As String
+        Dim Last As String = Nothing
+        For I As Integer = 1 To 60
+            Last = Str(Sql)
+            If Last = Expected Then Exit For
+            Threading.Thread.Sleep(250)
+        Next
+        Return Last
+    End Function
+
 End Module

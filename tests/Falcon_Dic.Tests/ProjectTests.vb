@@ -10,18 +10,6 @@ Public Class ProjectTests
     End Sub
 
     ''' <summary>A form with one TextBox per name; Text of the box by name.</summary>
-    Friend Shared Function New_Form(ParamArray Names() As String) As Form
-        Dim Frm As New Form
-        For Each Name As String In Names
-            Frm.Controls.Add(New TextBox With {.Name = Name})
-        Next
-        Return Frm
-    End Function
-
-    Friend Shared Function Text_Of(ByVal Frm As Form, ByVal Name As String) As String
-        Return Frm.Controls(Name).Text
-    End Function
-
     ' ---- G1 project situation history ----
 
     <Fact>
@@ -141,7 +129,7 @@ Public Class ProjectTests
         Db.Exec("INSERT INTO `falcon`.`pat_det` (`id`, `id_pat`, `id_regiao`, `modelo_ordem_bd_vida`, `cod_ordem_bd_vida`, `sub_ordem_bd_vida`, `descricao_bd_vida`) VALUES (85011, 8501, 31, 'ODD', 'O-1', 'S-1', 'Desativar'), (85012, 8501, 31, 'ODI', 'O-2', 'S-2', 'Investir')")
         Assert.Equal(85012.0R, Mod_Query.Get_Id_Pat_Det_Movement(8501, 31, "ODI"))
         Assert.Equal(0.0R, Mod_Query.Get_Id_Pat_Det_Movement(8501, 32, "ODI"))
-        Using Frm As Form = New_Form("Txt_Id_Pat", "Txt_Ds_Pat", "Txt_Dt_Inicio", "Txt_Dt_Termino", "Txt_Id_Pat_Det_Old", "Txt_Pat_Det_Cod_Ordem_Bd_Vida_Old", "Txt_Id_Pat_Det",
+        Using Frm As Form = Form_With("Txt_Id_Pat", "Txt_Ds_Pat", "Txt_Dt_Inicio", "Txt_Dt_Termino", "Txt_Id_Pat_Det_Old", "Txt_Pat_Det_Cod_Ordem_Bd_Vida_Old", "Txt_Id_Pat_Det",
                                         "Txt_Pat_Det_Cod_Ordem_Bd_Vida", "Txt_Id_Pat_Det_ODD", "Txt_Pat_Det_Descricao_Bd_Vida_ODI")
             Mod_Query.Set_Pat_Id(Frm, #2024-03-10 12:00:00#)
             Assert.Equal("8501|PAT março|01/03/2024|15/03/2024", String.Join("|", {"Txt_Id_Pat", "Txt_Ds_Pat", "Txt_Dt_Inicio", "Txt_Dt_Termino"}.Select(Function(N) Text_Of(Frm, N))))
@@ -165,7 +153,7 @@ Public Class ProjectTests
         Db.Exec("DELETE FROM `falcon`.`un_seccionador` WHERE `id` = 8601")
         Db.Exec("INSERT INTO `falcon`.`un_transformador` (`id`, `instalacao`, `descricao`, `id_regiao`, `sg_regiao`, `ds_regiao`, `id_subestacao`, `sg_subestacao`, `id_tipo_potencia_aparente`, `vl_tipo_potencia_aparente`, `ds_tipo_potencia_aparente`) VALUES (8601, 'TR-8601', 'Trafo', 31, 'NOR', 'Norte', 5, 'SE5', 4, 75, '75 kVA')")
         Db.Exec("INSERT INTO `falcon`.`un_seccionador` (`id`, `instalacao`, `descricao`, `id_alimentador`, `sg_alimentador`, `ds_alimentador`) VALUES (8601, 'CH-8601', 'Chave', 51, 'AL51', 'Alimentador 51')")
-        Using Frm As Form = New_Form("Txt_Id_Un_Transformador", "Txt_In_Un_Transformador", "Txt_Ds_Regiao", "Txt_Sg_Subestacao", "Txt_Vl_Tipo_Potencia_Aparente", "Txt_Id_Alimentador",
+        Using Frm As Form = Form_With("Txt_Id_Un_Transformador", "Txt_In_Un_Transformador", "Txt_Ds_Regiao", "Txt_Sg_Subestacao", "Txt_Vl_Tipo_Potencia_Aparente", "Txt_Id_Alimentador",
                                         "Txt_In_Un_Seccionador", "Txt_Ds_Alimentador")
             Ui.Run_Answering(Sub() Mod_Query.Set_Fields_Unity_Transformer(Frm, 8601))
             Assert.Equal("8601|TR-8601|Norte|SE5|75|", String.Join("|", {"Txt_Id_Un_Transformador", "Txt_In_Un_Transformador", "Txt_Ds_Regiao", "Txt_Sg_Subestacao", "Txt_Vl_Tipo_Potencia_Aparente", "Txt_Id_Alimentador"}.Select(Function(N) Text_Of(Frm, N))))
@@ -180,7 +168,7 @@ Public Class ProjectTests
     <Fact>
     Public Sub G7_Commercial_Order_Fills_The_Form_And_Gives_Its_Conclusion_Date()
         Db.Exec("REPLACE INTO `linkcenter`.`os` (`sequencia_os`, `id`, `id_sub`, `id_class_comercial`, `descr_class_comercial`, `data_conclusao`, `status`, `status_sub`) VALUES (8701, 870, 2, 'A1', 'Ligação nova', '2024-07-02 15:00:00', 'Concluída', 'Aprovada')")
-        Using Frm As Form = New_Form("Txt_Sequencia_Os", "Txt_Id_Os_Comercial", "Txt_Id_Sub_Os_Comercial", "Txt_Class_Comercial", "Txt_Status_Os_Comercial", "Txt_Status_Sub_Os_Comercial",
+        Using Frm As Form = Form_With("Txt_Sequencia_Os", "Txt_Id_Os_Comercial", "Txt_Id_Sub_Os_Comercial", "Txt_Class_Comercial", "Txt_Status_Os_Comercial", "Txt_Status_Sub_Os_Comercial",
                                         "Txt_Sequencia_Sub_Os", "Txt_Class_Comercial_Sub")
             Assert.Equal(#2024-07-02 15:00:00#, Mod_Query.Set_Dmv_Os_Comercial(Frm, 0, 870, 2))
             Assert.Equal("8701|870|2|A1 - Ligação nova|Concluída|Aprovada", String.Join("|", Frm.Controls.Cast(Of Control).Take(6).Select(Function(C) C.Text)))

@@ -34,7 +34,7 @@ Public Class RegistrationHelpersPatrimonyTests
     End Sub
 
     Private Shared Function Texts(ByVal Owner As Control, ParamArray Names() As String) As String
-        Return String.Join("|", Names.Select(Function(n) RegistrationHelpersTests.Text_Of(Owner, n)))
+        Return String.Join("|", Names.Select(Function(n) Text_Of(Owner, n)))
     End Function
 
     <Fact>
@@ -70,12 +70,12 @@ Public Class RegistrationHelpersPatrimonyTests
         Try
             Clas_Patrimony.Table_Cnf_Pat_Ti = Nothing
             Clas_Patrimony.Set_Field_Ti(Owner, Box, "un_transformador", "id_tipo_transformador")
-            Assert.Equal("xx", RegistrationHelpersTests.Text_Of(Owner, "Txt_Ti"))
+            Assert.Equal("xx", Text_Of(Owner, "Txt_Ti"))
         Finally
             Clas_Patrimony.Init_Thread_Cnf_Patrimony_Ti()
         End Try
         Clas_Patrimony.Set_Field_Ti(Owner, Box, "un_transformador", "id_tipo_transformador")
-        Assert.Equal("07", RegistrationHelpersTests.Text_Of(Owner, "Txt_Ti"))
+        Assert.Equal("07", Text_Of(Owner, "Txt_Ti"))
     End Sub
 
 End Class

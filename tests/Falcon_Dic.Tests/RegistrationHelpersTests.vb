@@ -21,20 +21,6 @@ Public Class RegistrationHelpersTests
         Return Owner
     End Function
 
-    Friend Shared Function Text_Of(ByVal Owner As Control, ByVal Name As String) As String
-        Return Owner.Controls.Find(Name, True)(0).Text
-    End Function
-
-    Private Shared Function Wait_For(ByVal Sql As String, ByVal Expected As String) As String
-        Dim Value As String = ""
-        For i As Integer = 1 To 40
-            Value = CStr(If(Db.Scalar(Sql), ""))
-            If Value = Expected Then Exit For
-            Threading.Thread.Sleep(250)
-        Next
-        Return Value
-    End Function
-
 #Region "B8 copy a lookup row into the tables that reference it"
 
     Private Sub Make_Lookup_Tables()

@@ -31,6 +31,33 @@ Public Module Ui
         End Using
     End Sub
 
+    ''' <summary>A grid with the named columns and one row; cells not given hold "".</summary>
+    Public Function Grid(ByVal Columns As String(), ParamArray Values As Object()) As DataGridView
+        Dim G As New DataGridView With {.AllowUserToAddRows = False}
+        For Each C As String In Columns : G.Columns.Add(C, C) : Next
+        If Values.Length > 0 Then
+            Dim Row(Columns.Length - 1) As Object
+            For I As Integer = 0 To Row.Length - 1 : Row(I) = "" : Next
+            For I As Integer = 0 To Values.Length - 2 Step 2
+                Row(Array.IndexOf(Columns, CStr(Values(I)))) = Values(I + 1)
+            Next
+            G.Rows.Add(Row)
+        End If
+        Return G
+    End Function
+
+    ''' <summary>A form holding a TextBox for each name, as the forms the jobs read.</summary>
+    Public Function Form_With(ParamArray Names As String()) As Form
+        Dim F As New Form
+        For Each N As String In Names : F.Controls.Add(New TextBox With {.Name = N}) : Next
+        Return F
+    End Function
+
+    ''' <summary>The text of the named control, at any depth.</summary>
+    Public Function Text_Of(ByVal Owner As Control, ByVal Name As String) As String
+        Return Owner.Controls.Find(Name, True)(0).Text
+    End Function
+
     ''' <summary>The texts a form shows: its controls', and the text fields of a message box that paints its own text.</summary>
     Private Function Form_Text(ByVal Open As Form) As String
         Dim Texts As New List(Of String)(Open.Controls.Cast(Of Control)().Select(Function(C) C.Text))

@@ -32,7 +32,7 @@ Public Class WarehouseTests
 
     <Fact>
     Public Sub G3_Report_And_Requisition_Fill_The_Form_With_Dates_As_Day_Month_Year()
-        Using Frm As Form = ProjectTests.New_Form("Txt_Id_Laudo_Almox", "Txt_Ds_Laudo_Almox", "Txt_Data_Laudo_Almox", "Txt_Data_Apontamento_Laudo_Almox", "Txt_Ordem_Laudo_Almox", "Txt_Id_Ordem_Laudo_Almox",
+        Using Frm As Form = Form_With("Txt_Id_Laudo_Almox", "Txt_Ds_Laudo_Almox", "Txt_Data_Laudo_Almox", "Txt_Data_Apontamento_Laudo_Almox", "Txt_Ordem_Laudo_Almox", "Txt_Id_Ordem_Laudo_Almox",
                                                      "Txt_Id_Saida_Almox", "Txt_Ds_Saida_Almox", "Txt_Data_Requisicao_Almox", "Txt_Data_Saida_Almox", "Txt_Id_Ordem_Saida_Almox")
             Assert.True(Mod_Query.Set_Dmv_Laudo_Almoxarifado(Frm, 0, 555))
             Assert.Equal("7301|Laudo da OS ok|05/03/2024||O-9|91", String.Join("|", Frm.Controls.Cast(Of Control).Take(6).Select(Function(C) C.Text)))
