@@ -9,4 +9,7 @@ export MONO_IOMAP=all
 . ci/db.sh
 
 dotnet build Falcon_Dic.slnx -nologo -v q
-xvfb-run -a dotnet test tests/Falcon_Dic.Tests/Falcon_Dic.Tests.vbproj --no-build -nologo --logger "console;verbosity=normal" "$@"
+# Mono's file dialogs reopen the folder they last showed (kept in ~/.mono/mwf_config); a folder
+# that a test has since removed makes the next dialog spin, so the tests start without it.
+rm -f "$HOME/.mono/mwf_config"
+xvfb-run -a dotnet test tests/Falcon_Dic.Tests/Falcon_Dic.Tests.vbproj --no-build -nologo --logger "console;verbosity=normal" --blame-hang --blame-hang-timeout 5m "$@"

@@ -10,16 +10,31 @@ Public Module Ui
 
     Public Sub Run_Answering(ByVal Action As Action, Optional ByVal Answer As Action(Of Form) = Nothing)
         Dim Before As New List(Of Form)(Application.OpenForms.Cast(Of Form)())
-        Dim Seen As New HashSet(Of Form)
+        ' Ticks each form has been seen open: an answer that throws (the dialog not ready yet) is
+        ' tried again on the next tick, and a form still open long after its answer is closed, so
+        ' that no test waits on a dialog for ever.
+        Dim Ticks As New Dictionary(Of Form, Integer)
+        Dim Answered As New HashSet(Of Form)
         Messages.Clear()
         Using Timer As New Timer With {.Interval = 100}
             AddHandler Timer.Tick,
                 Sub()
                     For Each Open As Form In Application.OpenForms.Cast(Of Form)().ToList()
-                        If Before.Contains(Open) OrElse Seen.Contains(Open) OrElse Not Open.Visible Then Continue For
-                        Seen.Add(Open)
-                        Messages.Add(Open.Text & ": " & Form_Text(Open))
-                        If Answer IsNot Nothing Then Answer(Open)
+                        If Before.Contains(Open) OrElse Open.IsDisposed OrElse Not Open.Visible Then Continue For
+                        Dim Seen As Integer = 0
+                        If Not Ticks.TryGetValue(Open, Seen) Then Messages.Add(Open.Text & ": " & Form_Text(Open))
+                        Ticks(Open) = Seen + 1
+                        If Answered.Contains(Open) Then
+                            If Seen > 50 Then Open.Close()
+                            Continue For
+                        End If
+                        Try
+                            If Answer IsNot Nothing Then Answer(Open)
+                        Catch ex As Exception
+                            If Seen < 20 Then Continue For
+                            Messages.Add("Unanswered " & Open.Text & ": " & ex.Message)
+                        End Try
+                        Answered.Add(Open)
                         If Not Open.IsDisposed AndAlso Open.Visible Then
                             If Open.Modal Then Open.DialogResult = DialogResult.OK Else Open.Close()
                         End If
