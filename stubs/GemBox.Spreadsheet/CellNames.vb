@@ -59,6 +59,17 @@ Namespace GemBox.Spreadsheet
             End If
         End Sub
 
+        ''' <summary>The item stored under the key, made and stored first when there is none.</summary>
+        Friend Function Get_Or_Add(Of T)(store As IDictionary(Of Integer, T), key As Integer, limit As Integer, make As Func(Of T)) As T
+            If key < 0 OrElse key >= limit Then Throw New ArgumentOutOfRangeException(NameOf(key))
+            Dim item As T = Nothing
+            If Not store.TryGetValue(key, item) Then
+                item = make()
+                store.Add(key, item)
+            End If
+            Return item
+        End Function
+
     End Module
 
 End Namespace

@@ -74,23 +74,11 @@ Namespace GemBox.Spreadsheet
         End Property
 
         Friend Function GetRow(rowIndex As Integer) As ExcelRow
-            If rowIndex < 0 OrElse rowIndex >= MaxRows Then Throw New ArgumentOutOfRangeException(NameOf(rowIndex))
-            Dim row As ExcelRow = Nothing
-            If Not _rowStore.TryGetValue(rowIndex, row) Then
-                row = New ExcelRow(Me, rowIndex)
-                _rowStore.Add(rowIndex, row)
-            End If
-            Return row
+            Return Get_Or_Add(_rowStore, rowIndex, MaxRows, Function() New ExcelRow(Me, rowIndex))
         End Function
 
         Friend Function GetColumn(columnIndex As Integer) As ExcelColumn
-            If columnIndex < 0 OrElse columnIndex >= MaxColumns Then Throw New ArgumentOutOfRangeException(NameOf(columnIndex))
-            Dim column As ExcelColumn = Nothing
-            If Not _columnStore.TryGetValue(columnIndex, column) Then
-                column = New ExcelColumn(Me, columnIndex)
-                _columnStore.Add(columnIndex, column)
-            End If
-            Return column
+            Return Get_Or_Add(_columnStore, columnIndex, MaxColumns, Function() New ExcelColumn(Me, columnIndex))
         End Function
 
         Friend Function GetCell(rowIndex As Integer, columnIndex As Integer) As ExcelCell
@@ -143,13 +131,7 @@ Namespace GemBox.Spreadsheet
         End Property
 
         Friend Function GetCell(columnIndex As Integer) As ExcelCell
-            If columnIndex < 0 OrElse columnIndex >= MaxColumns Then Throw New ArgumentOutOfRangeException(NameOf(columnIndex))
-            Dim c As ExcelCell = Nothing
-            If Not _cells.TryGetValue(columnIndex, c) Then
-                c = New ExcelCell(Me, columnIndex)
-                _cells.Add(columnIndex, c)
-            End If
-            Return c
+            Return Get_Or_Add(_cells, columnIndex, MaxColumns, Function() New ExcelCell(Me, columnIndex))
         End Function
 
     End Class

@@ -589,25 +589,16 @@ Namespace GemBox.Spreadsheet
             Return defaultValue
         End Function
 
-        ''' <summary>Rows of a table, also those inside header-row, row-group and rows elements.</summary>
-        Private Iterator Function TableRows(parent As XElement) As IEnumerable(Of XElement)
+        ''' <summary>
+        ''' The table-row (or table-column) elements of a table, also those inside the header,
+        ''' group and plain groupings of that kind (table-header-rows, table-row-group, table-rows).
+        ''' </summary>
+        Private Iterator Function TableItems(parent As XElement, kind As String) As IEnumerable(Of XElement)
             For Each e As XElement In parent.Elements()
-                If e.Name = XN(NsTable, "table-row") Then
+                If e.Name = XN(NsTable, "table-" & kind) Then
                     Yield e
-                ElseIf e.Name = XN(NsTable, "table-header-rows") OrElse e.Name = XN(NsTable, "table-row-group") OrElse e.Name = XN(NsTable, "table-rows") Then
-                    For Each inner As XElement In TableRows(e)
-                        Yield inner
-                    Next
-                End If
-            Next
-        End Function
-
-        Private Iterator Function TableColumns(parent As XElement) As IEnumerable(Of XElement)
-            For Each e As XElement In parent.Elements()
-                If e.Name = XN(NsTable, "table-column") Then
-                    Yield e
-                ElseIf e.Name = XN(NsTable, "table-header-columns") OrElse e.Name = XN(NsTable, "table-column-group") OrElse e.Name = XN(NsTable, "table-columns") Then
-                    For Each inner As XElement In TableColumns(e)
+                ElseIf e.Name = XN(NsTable, "table-header-" & kind & "s") OrElse e.Name = XN(NsTable, "table-" & kind & "-group") OrElse e.Name = XN(NsTable, "table-" & kind & "s") Then
+                    For Each inner As XElement In TableItems(e, kind)
                         Yield inner
                     Next
                 End If
@@ -618,7 +609,7 @@ Namespace GemBox.Spreadsheet
             Dim ws As New ExcelWorksheet(CStr(tbl.Attribute(XN(NsTable, "name"))))
 
             Dim r As Integer = 0
-            For Each rowElement As XElement In TableRows(tbl)
+            For Each rowElement As XElement In TableItems(tbl, "row")
                 Dim rowRepeat As Integer = IntAttr(rowElement, NsTable, "number-rows-repeated", 1)
                 Dim cells As List(Of XElement) = rowElement.Elements().Where(
                     Function(e) e.Name = XN(NsTable, "table-cell") OrElse e.Name = XN(NsTable, "covered-table-cell")).ToList()
@@ -635,7 +626,7 @@ Namespace GemBox.Spreadsheet
             ' Column widths, for the columns that hold cells.
             Dim lastColumn As Integer = ws.CalculateMaxUsedColumns() - 1
             Dim col As Integer = 0
-            For Each colElement As XElement In TableColumns(tbl)
+            For Each colElement As XElement In TableItems(tbl, "column")
                 If col > lastColumn Then Exit For
                 Dim repeat As Integer = IntAttr(colElement, NsTable, "number-columns-repeated", 1)
                 Dim st As ReadStyle = Nothing
