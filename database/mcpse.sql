@@ -16,20 +16,23 @@ CREATE TABLE `uar` (
   `id` INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
   `id_tuc` INT NULL,
   `id_aneel` VARCHAR(3) NULL,
-  `descricao` VARCHAR(150) NULL
+  `descricao` VARCHAR(150) NULL,
+  `ativo` TINYINT(1) NOT NULL DEFAULT 1
 );
 
 CREATE TABLE `ti` (
   `id` INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
   `id_aneel` VARCHAR(2) NULL,
-  `descricao` VARCHAR(150) NULL
+  `descricao` VARCHAR(150) NULL,
+  `ativo` TINYINT(1) NOT NULL DEFAULT 1
 );
 
 -- Attribute code table (A2..A6 codes of a TUC).
 CREATE TABLE `atributo` (
   `id` INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
   `id_aneel` VARCHAR(3) NULL,
-  `descricao` VARCHAR(150) NULL
+  `descricao` VARCHAR(150) NULL,
+  `ativo` TINYINT(1) NOT NULL DEFAULT 1
 );
 
 CREATE TABLE `tipo_bem` (

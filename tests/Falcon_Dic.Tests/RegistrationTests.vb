@@ -295,6 +295,11 @@ Public Class RegistrationTests
         Mcpse(0).Text = "82"
         Ui.Run_Answering(Sub() Clas_Mcpse.Id_Sub_Tabelas_LostFocus(Mcpse(0), 0, Mcpse))
         Assert.Equal("82|110|Condutor", Mcpse(0).Text & "|" & Mcpse(1).Text & "|" & Mcpse(2).Text)
+        Db.Exec("DELETE FROM `mcpse`.`ti` WHERE `id` = 83")
+        Db.Exec("INSERT INTO `mcpse`.`ti` (`id`, `id_aneel`, `descricao`) VALUES (83, '15', 'Transformador')")
+        Dim Ti() As Control = {New TextBox With {.Name = "txt_IdTi", .Text = "83"}, New TextBox, New TextBox}
+        Ui.Run_Answering(Sub() Clas_Mcpse.Id_Sub_Tabelas_LostFocus(Ti(0), 0, Ti))
+        Assert.Equal("83|15|Transformador", Ti(0).Text & "|" & Ti(1).Text & "|" & Ti(2).Text)
         Ui.Run_Answering(Sub() Clas_Mcpse.btn_Reg_Navega_Sub_Tabelas_Click(New Button With {.Name = "btn_Reg_Ant_Tuc"}, Mcpse))
         Assert.Equal("81|105|Chave", Mcpse(0).Text & "|" & Mcpse(1).Text & "|" & Mcpse(2).Text)
         Ui.Run_Answering(Sub() Clas_Mcpse.Localizar_Tabelas(999, "`tuc`", Mcpse))
