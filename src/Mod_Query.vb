@@ -70,7 +70,7 @@ Partial Public Module Mod_Query
         Try
 
             ' With no referencing tables the query stays empty and the result is False.
-            Arr_Table = Get_Referenced_Tables(Table_Name, Schema_Name, "", Block_Tables)
+            Arr_Table = Get_Referenced_Tables(Table_Name, Schema_Name, If(Except_Tables Is Nothing, "", "," & Join(Except_Tables, ",")), Block_Tables)
 
             For Each Table As String In Arr_Table
 

@@ -161,6 +161,7 @@ Public Class RegistrationTests
         Dim Result As Boolean
         Assert.False(Mod_Query.Valid_Registry_In_Use("regiao", 901, Nothing, "", True))
         Assert.True(Mod_Query.Valid_Registry_In_Use("regiao", 902, Nothing, "", True))
+        Assert.False(Mod_Query.Valid_Registry_In_Use("regiao", 902, {"t_reg_poste"}, "", True))
 
         Ui.Run_Answering(Sub() Result = Mod_Query.Exclude(F, "regiao", 901), AddressOf Answer_Yes)
         Assert.True(Result)
