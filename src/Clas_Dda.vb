@@ -137,14 +137,14 @@ Public Class Clas_Dda
     Public Shared Sub btn_Reg_Navega_Sub_Tabelas_Click(ByRef sender As Object, ByRef pCampos() As Control, Optional ByVal pstr_Criterio As String = "")
         If sender.Name.Contains("btn_Reg_Prox_") Then
             ' A non-numeric id falls back to 0, so "Next" returns the lowest active id above 0.
-            Localizar_Tabela_Padrao_1(IIf(IsNumeric(pCampos(0).Text), pCampos(0).Text, 0), Get_Table_Name(sender), pCampos, "Next", Integracao.BD_Dda_Nss)
+            Localizar_Tabela_Padrao_1(IIf(IsNumeric(pCampos(0).Text), pCampos(0).Text, 0), Get_Table_Name(sender), pCampos, "Next", Integracao.BD_Dda_Nss, pstr_Criterio)
         ElseIf sender.Name.Contains("btn_Reg_Ant_") Then
             ' A non-numeric id falls back to 1, so only active rows with id below 1 qualify.
-            Localizar_Tabela_Padrao_1(IIf(IsNumeric(pCampos(0).Text), pCampos(0).Text, 1), Get_Table_Name(sender), pCampos, "Previous", Integracao.BD_Dda_Nss)
+            Localizar_Tabela_Padrao_1(IIf(IsNumeric(pCampos(0).Text), pCampos(0).Text, 1), Get_Table_Name(sender), pCampos, "Previous", Integracao.BD_Dda_Nss, pstr_Criterio)
         ElseIf sender.Name.Contains("btn_Reg_Pri_") Then
-            Localizar_Tabela_Padrao_1(0, Get_Table_Name(sender), pCampos, "First", Integracao.BD_Dda_Nss)
+            Localizar_Tabela_Padrao_1(0, Get_Table_Name(sender), pCampos, "First", Integracao.BD_Dda_Nss, pstr_Criterio)
         ElseIf sender.Name.Contains("btn_Reg_Ult_") Then
-            Localizar_Tabela_Padrao_1(0, Get_Table_Name(sender), pCampos, "Last", Integracao.BD_Dda_Nss)
+            Localizar_Tabela_Padrao_1(0, Get_Table_Name(sender), pCampos, "Last", Integracao.BD_Dda_Nss, pstr_Criterio)
         End If
     End Sub
 
@@ -268,7 +268,7 @@ Public Class Clas_Dda
         ' triggers no lookup.
         If IIf(IsNumeric(sender.Text), sender.Text, 0) > 0 Then
             If pId <> sender.text Then
-                Localizar_Tabela_Padrao_1(sender.Text, Get_Table_Name(sender), pCampos, , Integracao.BD_Dda_Nss)
+                Localizar_Tabela_Padrao_1(sender.Text, Get_Table_Name(sender), pCampos, , Integracao.BD_Dda_Nss, pstr_Criterio)
             End If
         ElseIf sender.Text.ToString.Trim.Length = 0 Then
             sender.Text = "0"
@@ -279,7 +279,7 @@ Public Class Clas_Dda
     ''' This always queries Integracao.BD_Dda_Nss.
     ''' </summary>
     Public Shared Sub Localizar_Tabelas(ByVal pId As Double, ByVal pTabela As String, ByRef pCampos() As Control, Optional ByVal pstr_Navega As String = "Geral", Optional ByVal pstr_Criterio As String = "")
-        Localizar_Tabela_Padrao_1(pId, pTabela, pCampos, pstr_Navega, Integracao.BD_Dda_Nss)
+        Localizar_Tabela_Padrao_1(pId, pTabela, pCampos, pstr_Navega, Integracao.BD_Dda_Nss, pstr_Criterio)
     End Sub
 
 #End Region

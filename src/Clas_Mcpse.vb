@@ -326,16 +326,16 @@ Public Class Clas_Mcpse
         If sender.Name.Contains("btn_Reg_Prox_") Then
             ' A non-numeric id box is treated as 0, so Next then loads the lowest active id above
             ' 0.
-            Localizar_Tabela_Padrao_1(Convert.ToDouble(IIf(IsNumeric(CType(pCampos(0), TextBox).Text), CType(pCampos(0), TextBox).Text, 0)), Get_Table_Name(sender), pCampos, "Next", Clas_Main.Integracao.BD_Mcpse_Nss)
+            Localizar_Tabela_Padrao_1(Convert.ToDouble(IIf(IsNumeric(CType(pCampos(0), TextBox).Text), CType(pCampos(0), TextBox).Text, 0)), Get_Table_Name(sender), pCampos, "Next", Clas_Main.Integracao.BD_Mcpse_Nss, pstr_Criterio)
         ElseIf sender.Name.Contains("btn_Reg_Ant_") Then
             ' A non-numeric id box is treated as 1 here, so Previous only finds rows whose id is
             ' below 1.
-            Localizar_Tabela_Padrao_1(Convert.ToDouble(IIf(IsNumeric(CType(pCampos(0), TextBox).Text), CType(pCampos(0), TextBox).Text, 1)), Get_Table_Name(sender), pCampos, "Previous", Clas_Main.Integracao.BD_Mcpse_Nss)
+            Localizar_Tabela_Padrao_1(Convert.ToDouble(IIf(IsNumeric(CType(pCampos(0), TextBox).Text), CType(pCampos(0), TextBox).Text, 1)), Get_Table_Name(sender), pCampos, "Previous", Clas_Main.Integracao.BD_Mcpse_Nss, pstr_Criterio)
         ElseIf sender.Name.Contains("btn_Reg_Pri_") Then
             ' First and Last pass 0 because the id is not used in those modes.
-            Localizar_Tabela_Padrao_1(0, Get_Table_Name(sender), pCampos, "First", Clas_Main.Integracao.BD_Mcpse_Nss)
+            Localizar_Tabela_Padrao_1(0, Get_Table_Name(sender), pCampos, "First", Clas_Main.Integracao.BD_Mcpse_Nss, pstr_Criterio)
         ElseIf sender.Name.Contains("btn_Reg_Ult_") Then
-            Localizar_Tabela_Padrao_1(0, Get_Table_Name(sender), pCampos, "Last", Clas_Main.Integracao.BD_Mcpse_Nss)
+            Localizar_Tabela_Padrao_1(0, Get_Table_Name(sender), pCampos, "Last", Clas_Main.Integracao.BD_Mcpse_Nss, pstr_Criterio)
         End If
     End Sub
     ''' <summary>
@@ -443,7 +443,7 @@ Public Class Clas_Mcpse
             ' Leaving the box without changing it therefore does not query again or repeat the
             ' invalid-record message.
             If pId <> Convert.ToDouble(sender.text) Then
-                Localizar_Tabela_Padrao_1(Convert.ToDouble(sender.Text), Get_Table_Name(sender), pCampos, "Geral", Clas_Main.Integracao.BD_Mcpse_Nss)
+                Localizar_Tabela_Padrao_1(Convert.ToDouble(sender.Text), Get_Table_Name(sender), pCampos, "Geral", Clas_Main.Integracao.BD_Mcpse_Nss, pstr_Criterio)
             End If
         ElseIf sender.Text.ToString.Trim.Length = 0 Then
             sender.Text = "0"
@@ -451,7 +451,7 @@ Public Class Clas_Mcpse
     End Sub
     Public Shared Sub Localizar_Tabelas(pId As Double, pTabela As String, ByRef pCampos() As System.Windows.Forms.Control, Optional ByVal pstr_Navega As String = "Geral", Optional ByVal pstr_Criterio As String = "")
         ' Always reads from BD_Mcpse_Nss. The default mode "Geral" looks up pId exactly.
-        Localizar_Tabela_Padrao_1(pId, pTabela, pCampos, pstr_Navega, Clas_Main.Integracao.BD_Mcpse_Nss)
+        Localizar_Tabela_Padrao_1(pId, pTabela, pCampos, pstr_Navega, Clas_Main.Integracao.BD_Mcpse_Nss, pstr_Criterio)
     End Sub
 
 End Class

@@ -279,8 +279,8 @@ Public Class RegistrationTests
         Db.Exec("INSERT INTO `dda`.`tuni` (`id`, `id_aneel`, `descricao`) VALUES (61, 'UN1', 'Unidade 1'), (62, 'UN2', 'Unidade 2')")
         Db.Exec("DELETE FROM `dda`.`tten` WHERE `id` = 71")
         Db.Exec("INSERT INTO `dda`.`tten` (`id`, `id_aneel`, `descricao`, `valor`) VALUES (71, '13', '13,8 kV', 13.8)")
-        Db.Exec("DELETE FROM `mcpse`.`tuc` WHERE `id` IN (81, 82)")
-        Db.Exec("INSERT INTO `mcpse`.`tuc` (`id`, `id_aneel`, `descricao`) VALUES (81, '105', 'Chave'), (82, '110', 'Condutor')")
+        Db.Exec("DELETE FROM `mcpse`.`tuc` WHERE `id` IN (81, 82, 84)")
+        Db.Exec("INSERT INTO `mcpse`.`tuc` (`id`, `id_aneel`, `descricao`) VALUES (81, '105', 'Chave'), (82, '110', 'Condutor'), (84, '120', 'Poste')")
         Dim Dda() As Control = {New TextBox With {.Name = "txt_IdTuni"}, New TextBox, New TextBox, New TextBox}
         Dim Mcpse() As Control = {New TextBox With {.Name = "txt_IdTuc"}, New TextBox, New TextBox}
 
@@ -303,6 +303,8 @@ Public Class RegistrationTests
         Assert.Equal("83|15|Transformador", Ti(0).Text & "|" & Ti(1).Text & "|" & Ti(2).Text)
         Ui.Run_Answering(Sub() Clas_Mcpse.btn_Reg_Navega_Sub_Tabelas_Click(New Button With {.Name = "btn_Reg_Ant_Tuc"}, Mcpse))
         Assert.Equal("81|105|Chave", Mcpse(0).Text & "|" & Mcpse(1).Text & "|" & Mcpse(2).Text)
+        Ui.Run_Answering(Sub() Clas_Mcpse.btn_Reg_Navega_Sub_Tabelas_Click(New Button With {.Name = "btn_Reg_Prox_Tuc"}, Mcpse, " AND `id_aneel` = '120'"))
+        Assert.Equal("84|120", Mcpse(0).Text & "|" & Mcpse(1).Text)
         Ui.Run_Answering(Sub() Clas_Mcpse.Localizar_Tabelas(999, "`tuc`", Mcpse))
         Assert.Contains(Ui.Messages, Function(M) M.Contains("Registro inválido"))
         Assert.Equal("0|", Mcpse(0).Text & "|" & Mcpse(1).Text)
