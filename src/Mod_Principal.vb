@@ -145,7 +145,7 @@ Public Module Mod_Principal
                                     ' other rows of the dependent table keep their copies.
                                     strConsulta = strConsulta & strCampos & " WHERE `" & Column_Name.Replace("`", "") & "` = " & CStr(pId)
 
-                                    Clas_MySQL.Adodb_Connection.Execute(strConsulta)
+                                    If strCampos.Trim <> "" Then Clas_MySQL.Adodb_Connection.Execute(strConsulta)
 
                                 End If
 

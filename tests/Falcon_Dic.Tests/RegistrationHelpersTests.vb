@@ -24,7 +24,7 @@ Public Class RegistrationHelpersTests
 #Region "B8 copy a lookup row into the tables that reference it"
 
     Private Sub Make_Lookup_Tables()
-        Db.Exec("DROP TABLE IF EXISTS `falcon`.`t_b8_viagem`, `falcon`.`t_b8_item`")
+        Db.Exec("DROP TABLE IF EXISTS `falcon`.`t_b8_viagem`, `falcon`.`t_b8_item`, `falcon`.`t_b8_a_chave`")
         Db.Exec("DROP TABLE IF EXISTS `falcon`.`t_b8_cidade`, `falcon`.`t_b8_tipo`")
         Db.Exec("CREATE TABLE `falcon`.`t_b8_tipo` (`id` INT PRIMARY KEY, `sigla` VARCHAR(10), `descricao` VARCHAR(60), `instalacao` VARCHAR(20), `valor` DOUBLE)")
         Db.Exec("CREATE TABLE `falcon`.`t_b8_item` (`id` INT PRIMARY KEY, `id_t_b8_tipo` INT NULL, `sg_t_b8_tipo` VARCHAR(10), `ds_t_b8_tipo` VARCHAR(60), " &
@@ -45,6 +45,8 @@ Public Class RegistrationHelpersTests
     <Fact>
     Public Sub De_Para_Sub_Tabelas_Copies_The_Lookup_Row_Into_Rows_That_Reference_It()
         Make_Lookup_Tables()
+        ' A referencing table with no copy columns is skipped, not an error that stops the loop.
+        Db.Exec("CREATE TABLE `falcon`.`t_b8_a_chave` (`id` INT PRIMARY KEY, `id_t_b8_tipo` INT NULL, FOREIGN KEY (`id_t_b8_tipo`) REFERENCES `t_b8_tipo` (`id`))")
         Mod_Principal.De_Para_Sub_Tabelas("falcon", "falcon", "t_b8_tipo", 2)
         Dim Row As String = CStr(Db.Scalar("SELECT CONCAT_WS('|', `sg_t_b8_tipo`, `ds_t_b8_tipo`, `in_t_b8_tipo`, `vl_t_b8_tipo`) FROM `falcon`.`t_b8_item` WHERE `id` = 10"))
         ' A blank lookup text (instalacao) leaves the copy as it was; valor is always copied.
