@@ -230,6 +230,7 @@ Public Class Clas_Pesquisa
                 ' Opens the search setup screen so the user can configure the missing columns.
                 MessageBox.Show("Não foi defindo as colunas de pesquisa.", Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Dim lpesquisaGeral As New Frm_Cadastro_Tabela_Pesquisa(Schema_Name)
+                AddHandler lpesquisaGeral.Saved, Sub() Mod_Search_Setting.Init_Search_Setting()
                 Call lpesquisaGeral.Show(Form_Owner)
 
             End If
@@ -239,6 +240,7 @@ Public Class Clas_Pesquisa
             ' setup screen for this schema.
             MessageBox.Show("Não existe a tabela de configuração de pesquisa, ou não foi cadastrado a tabela de pesquisa!", Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Information)
             Dim lpesquisaGeral As New Frm_Cadastro_Tabela_Pesquisa(Schema_Name)
+            AddHandler lpesquisaGeral.Saved, Sub() Mod_Search_Setting.Init_Search_Setting()
             Call lpesquisaGeral.Show(Form_Owner)
         End If
 

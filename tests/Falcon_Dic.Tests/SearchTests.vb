@@ -117,7 +117,7 @@ Public Class SearchTests
             Setup.Close()
             Assert.Equal(3L, CLng(Db.Scalar("SELECT COUNT(*) FROM `falcon`.`search_setting` WHERE `schema_name` = 'falcon' AND `table_name` = 'srch_regiao' AND `visible_search` = 1")))
 
-            Mod_Search_Setting.Init_Search_Setting()
+            ' The saved rows reach the search at once, with no reload of the settings by the caller.
             Ui.Run_Answering(Search_Regiao)
             Assert.Empty(Ui.Messages)
             Dim Search As Frm_Pesquisa_Simples = Open_Form(Of Frm_Pesquisa_Simples)()
