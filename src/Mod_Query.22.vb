@@ -84,13 +84,13 @@ Partial Public Module Mod_Query
             ' The type id also gates its code and description, so they are only shown together
             ' with a valid id.
             If Id_Tipo_Compensador_Reativo > 0 Then Clas_Objetos.Set_Value_Field_Id(Form_Owner, "Txt_Id_Tipo_Compensador_Reativo" & IIf(Alias_Value.Trim.Length > 0, "_" & Alias_Value, ""), Id_Tipo_Compensador_Reativo)
-            If Id_Tipo_Compensador_Reativo > 0 Then Clas_Objetos.Set_Value_Field_Value_String(Form_Owner, "Txt_Sg_Compensador_Reativo" & IIf(Alias_Value.Trim.Length > 0, "_" & Alias_Value, ""), Sg_Compensador_Reativo)
-            If Id_Tipo_Compensador_Reativo > 0 Then Clas_Objetos.Set_Value_Field_Value_String(Form_Owner, "Txt_Ds_Compensador_Reativo" & IIf(Alias_Value.Trim.Length > 0, "_" & Alias_Value, ""), Ds_Compensador_Reativo)
+            If Id_Tipo_Compensador_Reativo > 0 Then Clas_Objetos.Set_Value_Field_Value_String(Form_Owner, "Txt_Sg_Tipo_Compensador_Reativo" & IIf(Alias_Value.Trim.Length > 0, "_" & Alias_Value, ""), Sg_Compensador_Reativo)
+            If Id_Tipo_Compensador_Reativo > 0 Then Clas_Objetos.Set_Value_Field_Value_String(Form_Owner, "Txt_Ds_Tipo_Compensador_Reativo" & IIf(Alias_Value.Trim.Length > 0, "_" & Alias_Value, ""), Ds_Compensador_Reativo)
             If Id_Tipo_Potencia_Aparente > 0 Then Clas_Objetos.Set_Value_Field_Id(Form_Owner, "Txt_Id_Tipo_Potencia_Aparente" & IIf(Alias_Value.Trim.Length > 0, "_" & Alias_Value, ""), Id_Tipo_Potencia_Aparente)
             If Id_Tipo_Potencia_Aparente > 0 Then Clas_Objetos.Set_Value_Field_Value_Decimal(Form_Owner, "Txt_Vl_Tipo_Potencia_Aparente" & IIf(Alias_Value.Trim.Length > 0, "_" & Alias_Value, ""), Vl_Tipo_Potencia_Aparente)
             If Id_Tipo_Potencia_Aparente > 0 Then Clas_Objetos.Set_Value_Field_Value_String(Form_Owner, "Txt_Ds_Tipo_Potencia_Aparente" & IIf(Alias_Value.Trim.Length > 0, "_" & Alias_Value, ""), Ds_Tipo_Potencia_Aparente)
             If Id_Tipo_Capacidade_Elo_Fusivel > 0 Then Clas_Objetos.Set_Value_Field_Id(Form_Owner, "Txt_Id_Tipo_Capacidade_Elo_Fusivel" & IIf(Alias_Value.Trim.Length > 0, "_" & Alias_Value, ""), Id_Tipo_Capacidade_Elo_Fusivel)
-            If Id_Tipo_Capacidade_Elo_Fusivel > 0 Then Clas_Objetos.Set_Value_Field_Value_String(Form_Owner, "Txt_Sg_Tipo_Capacidade_Elo_Fusivel" & IIf(Alias_Value.Trim.Length > 0, "_" & Alias_Value, ""), Vl_Tipo_Capacidade_Elo_Fusivel)
+            If Id_Tipo_Capacidade_Elo_Fusivel > 0 Then Clas_Objetos.Set_Value_Field_Value_String(Form_Owner, "Txt_Vl_Tipo_Capacidade_Elo_Fusivel" & IIf(Alias_Value.Trim.Length > 0, "_" & Alias_Value, ""), Vl_Tipo_Capacidade_Elo_Fusivel)
             If Id_Tipo_Capacidade_Elo_Fusivel > 0 Then Clas_Objetos.Set_Value_Field_Value_String(Form_Owner, "Txt_Ds_Tipo_capacidade_elo_fusivel" & IIf(Alias_Value.Trim.Length > 0, "_" & Alias_Value, ""), Ds_Tipo_Capacidade_Elo_Fusivel)
             If Id_Material_Almox > 0 Then Clas_Objetos.Set_Value_Field_Id(Form_Owner, "Txt_Id_Material_Almox" & IIf(Alias_Value.Trim.Length > 0, "_" & Alias_Value, ""), Id_Material_Almox)
             If Id_Material_Almox > 0 Then Clas_Objetos.Set_Value_Field_Value_String(Form_Owner, "Txt_Ds_Material_Almox" & IIf(Alias_Value.Trim.Length > 0, "_" & Alias_Value, ""), Ds_Material_Almox)
