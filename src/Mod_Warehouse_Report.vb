@@ -280,8 +280,8 @@ Public Module Mod_Warehouse_Report
 
             If .Rows.Count > 0 Then
                 For Each dgr As DataGridViewRow In .Rows
-                    If dgr.Cells("id_material_origem").Value = Id_Material_Phase OrElse _
-                        dgr.Cells("id_material_origem").Value = Id_Material_Neutral Then
+                    If Not dgr.IsNewRow AndAlso (dgr.Cells("id_material_origem").Value = Id_Material_Phase OrElse _
+                        dgr.Cells("id_material_origem").Value = Id_Material_Neutral) Then
 
                         ' ToString on the cell Value means these columns must exist in the grid.
                         If dgr.Cells("destino").Value.ToString.ToLower = "desativação" AndAlso _

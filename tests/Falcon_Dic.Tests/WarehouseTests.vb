@@ -87,6 +87,10 @@ Public Class WarehouseTests
         Mod_Warehouse_Report.Valid_Warehouse_Conductor_Report("segmento_baixa_tensao", 1, 7301, 501, 0, 90)
         Assert.Equal(" - A Quantidade do material informado no laudo para fio fase do segmento de baixa tensão está diferente do comprimento.", Mod_Warehouse_Report.Message_Report)
         Assert.True(Mod_Warehouse_Report.IsValid_Disable_Material_Report(7301, 501, 502))
+        ' A phase-only conductor (neutral 0) against a grid that keeps its new-entry row.
+        Dim Report As DataGridView = New_Grid("id_material_origem", "destino", "almox_destino")
+        Report.Rows.Add(502, "Sucata", "MS")
+        Assert.False(Mod_Warehouse_Report.IsValid_Disable_Material_Report(502, 0, Report))
     End Sub
 
     <Fact>
