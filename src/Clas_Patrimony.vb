@@ -1087,11 +1087,11 @@ Public Class Clas_Patrimony
     End Function
 
     ''' <summary>
-    ''' Finds the attribute column configured for this table, MCPSE table and TUC, reads its
+    ''' Finds the attribute column configured for this table, MCPSE table, TUC and column, reads its
     ''' textbox id, and maps it to an attribute id through the detail rows. The default value
     ''' read here is not used in the result.
     ''' </summary>
-    Private Shared Function Get_Atr(ByRef Form_Owner As Form, ByVal Table_Name As String, ByVal Table_Mcpse As String, ByVal Id_Tuc As Integer) As Integer
+    Private Shared Function Get_Atr(ByRef Form_Owner As Form, ByVal Table_Name As String, ByVal Table_Mcpse As String, ByVal Id_Tuc As Integer, ByVal Column_Name As String) As Integer
         Dim M_Id_Atr As Integer = 0
         Dim M_Column_Name As String = String.Empty
         Dim M_Value_Default As String = String.Empty
@@ -1101,7 +1101,8 @@ Public Class Clas_Patrimony
         If Table_Cnf_Pat_Atr Is Nothing = False Then
             M_List = Table_Cnf_Pat_Atr.FindAll(Function(p) p.Table_Name = Table_Name.Replace("`", "") AndAlso
                                                        p.Table_Mcpse = Table_Mcpse.Replace("`", "") AndAlso
-                                                       p.Id_Tuc = Id_Tuc)
+                                                       p.Id_Tuc = Id_Tuc AndAlso
+                                                       p.Column_Name = Column_Name)
             If M_List.Count > 0 Then
                 For Each M_Patrimony As Clas_Patrimony In M_List
                     M_Column_Name = M_Patrimony.Column_Name
@@ -1134,7 +1135,7 @@ Public Class Clas_Patrimony
         Return M_Id_Atr
     End Function
 
-    Private Shared Function Get_Cm(ByRef Form_Owner As Form, ByVal Table_Name As String, ByVal Table_Mcpse As String, ByVal Id_Tuc As Integer) As Integer
+    Private Shared Function Get_Cm(ByRef Form_Owner As Form, ByVal Table_Name As String, ByVal Table_Mcpse As String, ByVal Id_Tuc As Integer, ByVal Column_Name As String) As Integer
         Dim M_Id_Cm As Integer = 0
         Dim M_Column_Name As String = String.Empty
         Dim M_Value_Default As String = String.Empty
@@ -1144,7 +1145,8 @@ Public Class Clas_Patrimony
         If Table_Cnf_Pat_Cm Is Nothing = False Then
             M_List = Table_Cnf_Pat_Cm.FindAll(Function(p) p.Table_Name = Table_Name.Replace("`", "") AndAlso
                                                        p.Table_Mcpse = Table_Mcpse.Replace("`", "") AndAlso
-                                                       p.Id_Tuc = Id_Tuc)
+                                                       p.Id_Tuc = Id_Tuc AndAlso
+                                                       p.Column_Name = Column_Name)
             If M_List.Count > 0 Then
                 For Each M_Patrimony As Clas_Patrimony In M_List
                     ' Returns the Id of the config row itself. Get_Pat_Cm_Description matches
@@ -1499,7 +1501,7 @@ Public Class Clas_Patrimony
         Dim M_Value_Txt As String = String.Empty
         Dim M_Column_Name As String = Normalize_Table_Name_In_Column_Name(Column_Name)
         If Valid_Field_Atr(Sender, Table_Name) = True Then
-            M_Id_Atr = Get_Atr(Form_Owner, Table_Name, Table_Mcpse, Id_Tuc)
+            M_Id_Atr = Get_Atr(Form_Owner, Table_Name, Table_Mcpse, Id_Tuc, Column_Name)
             ' The detail lookups use the normalized column name as table_name, together with
             ' the attribute id, TUC and MCPSE table. All four must match a detail row,
             ' otherwise the code stays "00" and the description empty.
@@ -1583,7 +1585,7 @@ Public Class Clas_Patrimony
         Dim M_Value_Txt As String = String.Empty
         Dim M_Column_Name As String = Normalize_Table_Name_In_Column_Name(Column_Name)
         If Valid_Field_Cm(Sender, Table_Name) = True Then
-            M_Id_Cm = Get_Cm(Form_Owner, Table_Name, Table_Mcpse, Id_Tuc)
+            M_Id_Cm = Get_Cm(Form_Owner, Table_Name, Table_Mcpse, Id_Tuc, Column_Name)
             ' The description is "NA" when that row's default value was "999" and empty
             ' otherwise, as derived in Load_Cnf_Pat_Cm.
             M_Id_Description = Get_Pat_Cm_Description(M_Id_Cm)

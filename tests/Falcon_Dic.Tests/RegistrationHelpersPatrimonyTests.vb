@@ -24,11 +24,11 @@ Public Class RegistrationHelpersPatrimonyTests
         Db.Exec("INSERT INTO `falcon`.`cnf_pat_uar` (`table_name`, `table_mcpse`, `column_name`, `id_default`, `id_tuc`) VALUES ('un_transformador', 'uar', 'id_tipo_transformador', 0, 0)")
         Db.Exec("INSERT INTO `falcon`.`cnf_pat_uar_det` (`table_name`, `id_table_name`, `table_mcpse`, `id_uar`, `id_tuc`) VALUES ('tipo_transformador', 3, 'uar', 20, 10)")
         Db.Exec("INSERT INTO `falcon`.`cnf_pat_ti` (`table_name`, `table_mcpse`, `column_name`, `id_table_name`, `id_ti`) VALUES ('un_transformador', 'ti', 'id_tipo_transformador', 3, 30)")
-        ' The second attribute is read from a material box the form has not got.
+        ' The other attribute and characteristic settings read boxes the form has not got; a5 and a6 share a2's and a3's MCPSE table and TUC.
         Db.Exec("INSERT INTO `falcon`.`cnf_pat_atr` (`table_name`, `table_mcpse`, `column_name`, `id_tuc`, `type_attribute`, `value_default`, `rule`) VALUES " &
-                "('un_transformador', 'atributo', 'id_tipo_transformador', 10, 'a2', '', ''), ('un_transformador', 'atributo_b', 'id_material_almox', 10, 'a4', '', '')")
+                "('un_transformador', 'atributo', 'id_tipo_transformador', 10, 'a2', '', ''), ('un_transformador', 'atributo_b', 'id_material_almox', 10, 'a4', '', ''), ('un_transformador', 'atributo', 'id_tipo_ligacao_interna_transformador', 10, 'a5', '', '')")
         Db.Exec("INSERT INTO `falcon`.`cnf_pat_atr_det` (`table_name`, `id_table_name`, `table_mcpse`, `id_atr`, `id_tuc`, `rule`) VALUES ('tipo_transformador', 3, 'atributo', 40, 10, '')")
-        Db.Exec("INSERT INTO `falcon`.`cnf_pat_cm` (`table_name`, `table_mcpse`, `column_name`, `id_tuc`, `type_attribute`, `value_default`, `rule`) VALUES ('un_transformador', 'atributo', 'id_tipo_transformador', 10, 'a3', '999', '')")
+        Db.Exec("INSERT INTO `falcon`.`cnf_pat_cm` (`table_name`, `table_mcpse`, `column_name`, `id_tuc`, `type_attribute`, `value_default`, `rule`) VALUES ('un_transformador', 'atributo', 'id_tipo_transformador', 10, 'a3', '999', ''), ('un_transformador', 'atributo', 'id_tipo_potencia_aparente', 10, 'a6', '100', '')")
         Mod_Structure_Table.Init_Thread_Table_Structure()
         Clas_Patrimony.Init_Thread_Cnf_Patrimony()
     End Sub
