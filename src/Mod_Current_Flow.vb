@@ -204,8 +204,8 @@ Public Module Mod_Current_Flow
         Dim T_Recordset As New Recordset
 
         Try
-            ' Reads only the single feeder row chosen by the fixed ids in this WHERE clause.
-            Select_CMD = "SELECT `id`, `id_subestacao`, `id_un_seccionador`, `id_ponto_notavel` FROM `alimentador`  WHERE `id_subestacao` = 8 and `id` = 1"
+            ' Reads every feeder row, and numbers each feeder's own unit below.
+            Select_CMD = "SELECT `id`, `id_subestacao`, `id_un_seccionador`, `id_ponto_notavel` FROM `alimentador`"
 
             If Clas_MySQL.Query_Consult(Select_CMD, T_Recordset, True, True) Then
                 With T_Recordset

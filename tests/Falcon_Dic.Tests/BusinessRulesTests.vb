@@ -117,20 +117,23 @@ Public Class BusinessRulesTests
         For Each T As String In {"flx_uns", "flx_uns_det", "flx_uns_all", "flx_smt_det"}
             Db.Exec("DELETE FROM `falcon`.`" & T & "`")
         Next
-        Db.Exec("DELETE FROM `falcon`.`un_seccionador` WHERE `id` IN (9601, 9602)")
-        Db.Exec("INSERT INTO `falcon`.`un_seccionador` (`id`, `id_subestacao`, `id_alimentador`, `id_ponto_notavel_1`, `posicao_1`, `id_ponto_notavel_2`, `posicao_2`) VALUES (9601, 8, 1, 100, 1, 101, 2), (9602, 8, 1, 101, 1, 102, 2)")
-        Db.Exec("DELETE FROM `falcon`.`alimentador` WHERE `id` = 1")
-        Db.Exec("INSERT INTO `falcon`.`alimentador` (`id`, `id_subestacao`, `id_un_seccionador`, `id_ponto_notavel`) VALUES (1, 8, 9602, 101)")
+        Db.Exec("DELETE FROM `falcon`.`un_seccionador` WHERE `id` IN (9601, 9602, 9603)")
+        Db.Exec("INSERT INTO `falcon`.`un_seccionador` (`id`, `id_subestacao`, `id_alimentador`, `id_ponto_notavel_1`, `posicao_1`, `id_ponto_notavel_2`, `posicao_2`) VALUES (9601, 8, 1, 100, 1, 101, 2), (9602, 8, 1, 101, 1, 102, 2), (9603, 31, 9631, 103, 1, 104, 2)")
+        Db.Exec("DELETE FROM `falcon`.`alimentador` WHERE `id` IN (1, 9631)")
+        Db.Exec("INSERT INTO `falcon`.`alimentador` (`id`, `id_subestacao`, `id_un_seccionador`, `id_ponto_notavel`) VALUES (1, 8, 9602, 101), (9631, 31, 9603, 103)")
         Db.Exec("INSERT INTO `falcon`.`flx_smt_det` (`id_subestacao`, `id_alimentador`, `id_parent`, `id_segmento_media_tensao`, `id_ponto_notavel_1`, `id_ponto_notavel_2`) VALUES (8, 1, 9601, 9701, 200, 100), (8, 1, 9601, 9702, 201, 100), (8, 1, 9601, 9703, 100, 202)")
         Dim Sequence = Function(Table As String, Key As String, Id As Integer) Db.Scalar("SELECT `sequencia` FROM `falcon`.`" & Table & "` WHERE `" & Key & "` = " & Id)
 
         Mod_Current_Flow.Set_All_Unity_Disconnector(8, 1)
+        Mod_Current_Flow.Set_All_Unity_Disconnector(31, 9631)
         Assert.Equal(2L, CLng(Db.Scalar("SELECT COUNT(*) FROM `falcon`.`flx_uns` WHERE `id_ponto_notavel_1` IN (100, 101) AND `sequencia` IS NULL")))
         Mod_Current_Flow.Cur_Flw_Uns(8, 1, 0)
         Assert.Equal(1, CInt(Sequence("flx_uns", "id_un_seccionador", 9602)))
         Mod_Current_Flow.Cur_Flw()
         Assert.Equal(2, CInt(Sequence("flx_uns", "id_un_seccionador", 9602)))
         Assert.Equal(1, CInt(Sequence("flx_uns", "id_un_seccionador", 9601)))
+        ' Every feeder is walked: the one of substation 31 gets its unit numbered too.
+        Assert.Equal(1, CInt(Sequence("flx_uns", "id_un_seccionador", 9603)))
 
         Mod_Current_Flow.Cur_Flw_Uns_Smt()
         Assert.Equal(1, CInt(Sequence("flx_smt_det", "id_segmento_media_tensao", 9701)))
