@@ -19,6 +19,7 @@ CREATE TABLE `alimentador` (
   `dt_cadastro` datetime DEFAULT NULL,
   `id_subestacao` int(11) DEFAULT NULL,
   `id_un_seccionador` int(11) DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
   PRIMARY KEY (`id`)
 );
 
@@ -29,6 +30,7 @@ CREATE TABLE `caracteristica` (
   `id_usuario` int(11) DEFAULT NULL,
   `ds_usuario` varchar(255) DEFAULT NULL,
   `dt_cadastro` datetime DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
   PRIMARY KEY (`id`)
 );
 
@@ -439,6 +441,10 @@ CREATE TABLE `condutor_formacao` (
   `id` int(11) NOT NULL AUTO_INCREMENT,
   `fator_fase` tinyint(4) NOT NULL DEFAULT 0,
   `fator_neutro` tinyint(4) NOT NULL DEFAULT 0,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
+  `dt_cadastro` datetime DEFAULT NULL,
+  `id_usuario` int(11) DEFAULT NULL,
+  `ds_usuario` varchar(255) DEFAULT NULL,
   PRIMARY KEY (`id`)
 );
 
@@ -446,6 +452,10 @@ CREATE TABLE `condutor_geometria` (
   `id` int(11) NOT NULL AUTO_INCREMENT,
   `fator_fase` tinyint(4) NOT NULL DEFAULT 0,
   `fator_neutro` tinyint(4) NOT NULL DEFAULT 0,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
+  `dt_cadastro` datetime DEFAULT NULL,
+  `id_usuario` int(11) DEFAULT NULL,
+  `ds_usuario` varchar(255) DEFAULT NULL,
   PRIMARY KEY (`id`)
 );
 
@@ -480,6 +490,7 @@ CREATE TABLE `conjunto_medicao` (
   `ds_material_almox` varchar(255) DEFAULT NULL,
   `id_regiao` int(11) DEFAULT NULL,
   `tipo_instalacao` varchar(255) DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
   PRIMARY KEY (`id`)
 );
 
@@ -584,6 +595,7 @@ CREATE TABLE `distribuidora` (
   `ds_usuario` varchar(255) DEFAULT NULL,
   `dt_cadastro` datetime DEFAULT NULL,
   `padrao` tinyint(4) NOT NULL DEFAULT 0,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
   PRIMARY KEY (`id`)
 );
 
@@ -592,6 +604,9 @@ CREATE TABLE `equipe` (
   `sigla` varchar(20) DEFAULT NULL,
   `descricao` varchar(120) DEFAULT NULL,
   `ativo` tinyint(4) NOT NULL DEFAULT 1,
+  `dt_cadastro` datetime DEFAULT NULL,
+  `id_usuario` int(11) DEFAULT NULL,
+  `ds_usuario` varchar(255) DEFAULT NULL,
   PRIMARY KEY (`id`)
 );
 
@@ -650,6 +665,7 @@ CREATE TABLE `eq_compensador_reativo` (
   `vl_tipo_capacidade_elo_fusivel` double DEFAULT NULL,
   `sg_tipo_capacidade_elo_fusivel` varchar(255) DEFAULT NULL,
   `ds_tipo_capacidade_elo_fusivel` varchar(255) DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
   PRIMARY KEY (`id`)
 );
 
@@ -757,6 +773,7 @@ CREATE TABLE `eq_medidor` (
   `ds_usuario` varchar(255) DEFAULT NULL,
   `dt_cadastro` datetime DEFAULT NULL,
   `id_tipo_fase_conexao` int(11) DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
   PRIMARY KEY (`id`)
 ) COMMENT='Cadastro de Medidor';
 
@@ -882,6 +899,7 @@ CREATE TABLE `eq_regulador` (
   `id_material_almox` int(11) DEFAULT NULL,
   `ds_material_almox` varchar(255) DEFAULT NULL,
   `tipo_instalacao` varchar(255) DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
   PRIMARY KEY (`id`)
 );
 
@@ -1009,6 +1027,7 @@ CREATE TABLE `eq_seccionador` (
   `id_material_almox` int(11) DEFAULT NULL,
   `ds_material_almox` varchar(255) DEFAULT NULL,
   `tipo_instalacao` varchar(255) DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
   PRIMARY KEY (`id`)
 );
 
@@ -1075,6 +1094,7 @@ CREATE TABLE `eq_transformador` (
   `id_material_almox` int(11) DEFAULT NULL,
   `ds_material_almox` varchar(255) DEFAULT NULL,
   `tipo_instalacao` varchar(255) DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
   PRIMARY KEY (`id`)
 );
 
@@ -1408,6 +1428,7 @@ CREATE TABLE `ponto_iluminacao` (
   `id_usuario` int(11) DEFAULT NULL,
   `ds_usuario` varchar(255) DEFAULT NULL,
   `dt_cadastro` datetime DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
   PRIMARY KEY (`id`)
 );
 
@@ -1671,6 +1692,7 @@ CREATE TABLE `posicao_conjunto_medicao` (
   `id_usuario` int(11) DEFAULT NULL,
   `ds_usuario` varchar(255) DEFAULT NULL,
   `dt_cadastro` datetime DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
   PRIMARY KEY (`id`)
 );
 
@@ -1681,6 +1703,7 @@ CREATE TABLE `posicao_eq_compensador_reativo` (
   `id_usuario` int(11) DEFAULT NULL,
   `ds_usuario` varchar(255) DEFAULT NULL,
   `dt_cadastro` datetime DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
   PRIMARY KEY (`id`)
 );
 
@@ -1691,6 +1714,7 @@ CREATE TABLE `posicao_eq_regulador` (
   `id_usuario` int(11) DEFAULT NULL,
   `ds_usuario` varchar(255) DEFAULT NULL,
   `dt_cadastro` datetime DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
   PRIMARY KEY (`id`)
 );
 
@@ -1701,6 +1725,7 @@ CREATE TABLE `posicao_eq_seccionador` (
   `id_usuario` int(11) DEFAULT NULL,
   `ds_usuario` varchar(255) DEFAULT NULL,
   `dt_cadastro` datetime DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
   PRIMARY KEY (`id`)
 );
 
@@ -1711,6 +1736,7 @@ CREATE TABLE `posicao_eq_transformador` (
   `id_usuario` int(11) DEFAULT NULL,
   `ds_usuario` varchar(255) DEFAULT NULL,
   `dt_cadastro` datetime DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
   PRIMARY KEY (`id`)
 );
 
@@ -1718,6 +1744,10 @@ CREATE TABLE `posicao_un_consumidor` (
   `id` int(11) NOT NULL AUTO_INCREMENT,
   `sigla` varchar(20) DEFAULT NULL,
   `descricao` varchar(100) DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
+  `dt_cadastro` datetime DEFAULT NULL,
+  `id_usuario` int(11) DEFAULT NULL,
+  `ds_usuario` varchar(255) DEFAULT NULL,
   PRIMARY KEY (`id`)
 );
 
@@ -1727,6 +1757,8 @@ CREATE TABLE `poste` (
   `descricao` varchar(100) DEFAULT NULL,
   `id_usuario` int(11) DEFAULT NULL,
   `ds_usuario` varchar(100) DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
+  `dt_cadastro` datetime DEFAULT NULL,
   PRIMARY KEY (`id`)
 );
 
@@ -1810,6 +1842,8 @@ CREATE TABLE `prj_poste` (
   `id_poste` int(11) DEFAULT NULL,
   `sigla` varchar(20) DEFAULT NULL,
   `descricao` varchar(100) DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
+  `dt_cadastro` datetime DEFAULT NULL,
   `id_usuario` int(11) DEFAULT NULL,
   `ds_usuario` varchar(100) DEFAULT NULL,
   PRIMARY KEY (`id`)
@@ -2027,6 +2061,9 @@ CREATE TABLE `proprietario` (
   `descricao` varchar(100) DEFAULT NULL,
   `ativo` tinyint(1) NOT NULL DEFAULT 1,
   `padrao` tinyint(1) NOT NULL DEFAULT 0,
+  `dt_cadastro` datetime DEFAULT NULL,
+  `id_usuario` int(11) DEFAULT NULL,
+  `ds_usuario` varchar(255) DEFAULT NULL,
   PRIMARY KEY (`id`)
 );
 
@@ -2484,6 +2521,7 @@ CREATE TABLE `segmento_condutor` (
   `id_condutor_formacao` int(11) DEFAULT NULL,
   `id_material_almox_fase` bigint(20) DEFAULT NULL,
   `id_material_almox_neutro` bigint(20) DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
   PRIMARY KEY (`id`)
 );
 
@@ -2692,6 +2730,9 @@ CREATE TABLE `setor` (
   `descricao` varchar(120) DEFAULT NULL,
   `equipe` tinyint(4) NOT NULL DEFAULT 0,
   `ativo` tinyint(4) NOT NULL DEFAULT 1,
+  `dt_cadastro` datetime DEFAULT NULL,
+  `id_usuario` int(11) DEFAULT NULL,
+  `ds_usuario` varchar(255) DEFAULT NULL,
   PRIMARY KEY (`id`)
 );
 
@@ -2702,6 +2743,7 @@ CREATE TABLE `situacao_conjunto_medicao` (
   `id_usuario` int(11) DEFAULT NULL,
   `ds_usuario` varchar(255) DEFAULT NULL,
   `dt_cadastro` datetime DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
   PRIMARY KEY (`id`)
 );
 
@@ -2712,6 +2754,7 @@ CREATE TABLE `situacao_eq_compensador_reativo` (
   `id_usuario` int(11) DEFAULT NULL,
   `ds_usuario` varchar(255) DEFAULT NULL,
   `dt_cadastro` datetime DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
   PRIMARY KEY (`id`)
 );
 
@@ -2722,6 +2765,7 @@ CREATE TABLE `situacao_eq_medidor` (
   `id_usuario` int(11) DEFAULT NULL,
   `ds_usuario` varchar(255) DEFAULT NULL,
   `dt_cadastro` datetime DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
   PRIMARY KEY (`id`)
 );
 
@@ -2732,6 +2776,7 @@ CREATE TABLE `situacao_eq_regulador` (
   `id_usuario` int(11) DEFAULT NULL,
   `ds_usuario` varchar(255) DEFAULT NULL,
   `dt_cadastro` datetime DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
   PRIMARY KEY (`id`)
 );
 
@@ -2742,6 +2787,7 @@ CREATE TABLE `situacao_eq_seccionador` (
   `id_usuario` int(11) DEFAULT NULL,
   `ds_usuario` varchar(255) DEFAULT NULL,
   `dt_cadastro` datetime DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
   PRIMARY KEY (`id`)
 );
 
@@ -2752,6 +2798,7 @@ CREATE TABLE `situacao_eq_transformador` (
   `id_usuario` int(11) DEFAULT NULL,
   `ds_usuario` varchar(255) DEFAULT NULL,
   `dt_cadastro` datetime DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
   PRIMARY KEY (`id`)
 );
 
@@ -2762,6 +2809,7 @@ CREATE TABLE `situacao_ponto_notavel` (
   `id_usuario` int(11) DEFAULT NULL,
   `ds_usuario` varchar(255) DEFAULT NULL,
   `dt_cadastro` datetime DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
   PRIMARY KEY (`id`)
 );
 
@@ -2769,6 +2817,10 @@ CREATE TABLE `situacao_projeto` (
   `id` int(11) NOT NULL AUTO_INCREMENT,
   `sigla` varchar(20) DEFAULT NULL,
   `descricao` varchar(100) DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
+  `dt_cadastro` datetime DEFAULT NULL,
+  `id_usuario` int(11) DEFAULT NULL,
+  `ds_usuario` varchar(255) DEFAULT NULL,
   PRIMARY KEY (`id`)
 );
 
@@ -2779,6 +2831,7 @@ CREATE TABLE `situacao_ramal_ligacao` (
   `id_usuario` int(11) DEFAULT NULL,
   `ds_usuario` varchar(255) DEFAULT NULL,
   `dt_cadastro` datetime DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
   PRIMARY KEY (`id`)
 );
 
@@ -2789,6 +2842,7 @@ CREATE TABLE `situacao_segmento_baixa_tensao` (
   `id_usuario` int(11) DEFAULT NULL,
   `ds_usuario` varchar(255) DEFAULT NULL,
   `dt_cadastro` datetime DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
   PRIMARY KEY (`id`)
 );
 
@@ -2799,6 +2853,7 @@ CREATE TABLE `situacao_segmento_media_tensao` (
   `id_usuario` int(11) DEFAULT NULL,
   `ds_usuario` varchar(255) DEFAULT NULL,
   `dt_cadastro` datetime DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
   PRIMARY KEY (`id`)
 );
 
@@ -2806,6 +2861,10 @@ CREATE TABLE `situacao_un_consumidor` (
   `id` int(11) NOT NULL AUTO_INCREMENT,
   `sigla` varchar(20) DEFAULT NULL,
   `descricao` varchar(100) DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
+  `dt_cadastro` datetime DEFAULT NULL,
+  `id_usuario` int(11) DEFAULT NULL,
+  `ds_usuario` varchar(255) DEFAULT NULL,
   PRIMARY KEY (`id`)
 );
 
@@ -2819,6 +2878,7 @@ CREATE TABLE `subestacao` (
   `id_usuario` int(11) DEFAULT NULL,
   `ds_usuario` varchar(255) DEFAULT NULL,
   `dt_cadastro` datetime DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
   PRIMARY KEY (`id`)
 );
 
@@ -2842,6 +2902,7 @@ CREATE TABLE `tipo_eq_movimento` (
   `id_usuario` int(11) DEFAULT NULL,
   `ds_usuario` varchar(255) DEFAULT NULL,
   `dt_cadastro` datetime DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
   PRIMARY KEY (`id`)
 );
 
@@ -2849,6 +2910,10 @@ CREATE TABLE `tipo_estorno_dmv` (
   `id` int(11) NOT NULL AUTO_INCREMENT,
   `sigla` varchar(20) DEFAULT NULL,
   `descricao` varchar(100) DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
+  `dt_cadastro` datetime DEFAULT NULL,
+  `id_usuario` int(11) DEFAULT NULL,
+  `ds_usuario` varchar(255) DEFAULT NULL,
   PRIMARY KEY (`id`)
 );
 
@@ -2859,6 +2924,10 @@ CREATE TABLE `tipo_fase_conexao` (
   `qt_fases` int(11) DEFAULT NULL,
   `qt_fios` int(11) DEFAULT NULL,
   `neutro` tinyint(1) NOT NULL DEFAULT 0,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
+  `dt_cadastro` datetime DEFAULT NULL,
+  `id_usuario` int(11) DEFAULT NULL,
+  `ds_usuario` varchar(255) DEFAULT NULL,
   PRIMARY KEY (`id`)
 );
 
@@ -2867,6 +2936,9 @@ CREATE TABLE `tipo_km_movimento` (
   `sigla` varchar(20) DEFAULT NULL,
   `descricao` varchar(120) DEFAULT NULL,
   `ativo` tinyint(4) NOT NULL DEFAULT 1,
+  `dt_cadastro` datetime DEFAULT NULL,
+  `id_usuario` int(11) DEFAULT NULL,
+  `ds_usuario` varchar(255) DEFAULT NULL,
   PRIMARY KEY (`id`)
 );
 
@@ -2877,6 +2949,7 @@ CREATE TABLE `tipo_laudo_destino` (
   `id_usuario` int(11) DEFAULT NULL,
   `ds_usuario` varchar(255) DEFAULT NULL,
   `dt_cadastro` datetime DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
   PRIMARY KEY (`id`)
 );
 
@@ -2886,6 +2959,9 @@ CREATE TABLE `tipo_marca_veiculo` (
   `descricao` varchar(120) DEFAULT NULL,
   `logo_marca` longblob DEFAULT NULL,
   `ativo` tinyint(4) NOT NULL DEFAULT 1,
+  `dt_cadastro` datetime DEFAULT NULL,
+  `id_usuario` int(11) DEFAULT NULL,
+  `ds_usuario` varchar(255) DEFAULT NULL,
   PRIMARY KEY (`id`)
 );
 
@@ -2896,6 +2972,9 @@ CREATE TABLE `tipo_modelo_veiculo` (
   `id_tipo_marca_veiculo` int(11) DEFAULT NULL,
   `imagem_lado` longblob DEFAULT NULL,
   `ativo` tinyint(4) NOT NULL DEFAULT 1,
+  `dt_cadastro` datetime DEFAULT NULL,
+  `id_usuario` int(11) DEFAULT NULL,
+  `ds_usuario` varchar(255) DEFAULT NULL,
   PRIMARY KEY (`id`)
 );
 
@@ -2904,6 +2983,9 @@ CREATE TABLE `tipo_motivo_cancelamento` (
   `sigla` varchar(20) DEFAULT NULL,
   `descricao` varchar(120) DEFAULT NULL,
   `ativo` tinyint(4) NOT NULL DEFAULT 1,
+  `dt_cadastro` datetime DEFAULT NULL,
+  `id_usuario` int(11) DEFAULT NULL,
+  `ds_usuario` varchar(255) DEFAULT NULL,
   PRIMARY KEY (`id`)
 );
 
@@ -2912,6 +2994,9 @@ CREATE TABLE `tipo_motivo_liberar` (
   `sigla` varchar(20) DEFAULT NULL,
   `descricao` varchar(120) DEFAULT NULL,
   `ativo` tinyint(4) NOT NULL DEFAULT 1,
+  `dt_cadastro` datetime DEFAULT NULL,
+  `id_usuario` int(11) DEFAULT NULL,
+  `ds_usuario` varchar(255) DEFAULT NULL,
   PRIMARY KEY (`id`)
 );
 
@@ -2922,6 +3007,7 @@ CREATE TABLE `tipo_motivo_movimento` (
   `id_usuario` int(11) DEFAULT NULL,
   `ds_usuario` varchar(255) DEFAULT NULL,
   `dt_cadastro` datetime DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
   PRIMARY KEY (`id`)
 );
 
@@ -2930,6 +3016,9 @@ CREATE TABLE `tipo_motivo_projeto` (
   `sigla` varchar(20) DEFAULT NULL,
   `descricao` varchar(120) DEFAULT NULL,
   `ativo` tinyint(4) NOT NULL DEFAULT 1,
+  `dt_cadastro` datetime DEFAULT NULL,
+  `id_usuario` int(11) DEFAULT NULL,
+  `ds_usuario` varchar(255) DEFAULT NULL,
   PRIMARY KEY (`id`)
 );
 
@@ -2938,6 +3027,9 @@ CREATE TABLE `tipo_prazo` (
   `sigla` varchar(20) DEFAULT NULL,
   `descricao` varchar(120) DEFAULT NULL,
   `ativo` tinyint(4) NOT NULL DEFAULT 1,
+  `dt_cadastro` datetime DEFAULT NULL,
+  `id_usuario` int(11) DEFAULT NULL,
+  `ds_usuario` varchar(255) DEFAULT NULL,
   PRIMARY KEY (`id`)
 );
 
@@ -2945,6 +3037,10 @@ CREATE TABLE `tipo_prj_movto_item` (
   `id` int(11) NOT NULL AUTO_INCREMENT,
   `sigla` varchar(20) DEFAULT NULL,
   `descricao` varchar(100) DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
+  `dt_cadastro` datetime DEFAULT NULL,
+  `id_usuario` int(11) DEFAULT NULL,
+  `ds_usuario` varchar(255) DEFAULT NULL,
   PRIMARY KEY (`id`)
 );
 
@@ -2953,6 +3049,9 @@ CREATE TABLE `tipo_servico` (
   `sigla` varchar(20) DEFAULT NULL,
   `descricao` varchar(120) DEFAULT NULL,
   `ativo` tinyint(4) NOT NULL DEFAULT 1,
+  `dt_cadastro` datetime DEFAULT NULL,
+  `id_usuario` int(11) DEFAULT NULL,
+  `ds_usuario` varchar(255) DEFAULT NULL,
   PRIMARY KEY (`id`)
 );
 
@@ -2963,6 +3062,7 @@ CREATE TABLE `tipo_situacao_dmv` (
   `id_usuario` int(11) DEFAULT NULL,
   `ds_usuario` varchar(255) DEFAULT NULL,
   `dt_cadastro` datetime DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
   PRIMARY KEY (`id`)
 );
 
@@ -2971,6 +3071,9 @@ CREATE TABLE `tipo_situacao_os` (
   `sigla` varchar(20) DEFAULT NULL,
   `descricao` varchar(120) DEFAULT NULL,
   `ativo` tinyint(4) NOT NULL DEFAULT 1,
+  `dt_cadastro` datetime DEFAULT NULL,
+  `id_usuario` int(11) DEFAULT NULL,
+  `ds_usuario` varchar(255) DEFAULT NULL,
   PRIMARY KEY (`id`)
 );
 
@@ -2979,6 +3082,9 @@ CREATE TABLE `tipo_situacao_sub_os` (
   `sigla` varchar(20) DEFAULT NULL,
   `descricao` varchar(120) DEFAULT NULL,
   `ativo` tinyint(4) NOT NULL DEFAULT 1,
+  `dt_cadastro` datetime DEFAULT NULL,
+  `id_usuario` int(11) DEFAULT NULL,
+  `ds_usuario` varchar(255) DEFAULT NULL,
   PRIMARY KEY (`id`)
 );
 
@@ -2987,6 +3093,9 @@ CREATE TABLE `tipo_transformador` (
   `sigla` varchar(10) DEFAULT NULL,
   `descricao` varchar(100) DEFAULT NULL,
   `ativo` tinyint(1) NOT NULL DEFAULT 1,
+  `dt_cadastro` datetime DEFAULT NULL,
+  `id_usuario` int(11) DEFAULT NULL,
+  `ds_usuario` varchar(255) DEFAULT NULL,
   PRIMARY KEY (`id`)
 );
 
@@ -2994,6 +3103,10 @@ CREATE TABLE `tipo_unc_movimento` (
   `id` int(11) NOT NULL AUTO_INCREMENT,
   `sigla` varchar(20) DEFAULT NULL,
   `descricao` varchar(100) DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
+  `dt_cadastro` datetime DEFAULT NULL,
+  `id_usuario` int(11) DEFAULT NULL,
+  `ds_usuario` varchar(255) DEFAULT NULL,
   PRIMARY KEY (`id`)
 );
 
@@ -3002,6 +3115,9 @@ CREATE TABLE `tipo_uso_veiculo` (
   `sigla` varchar(20) DEFAULT NULL,
   `descricao` varchar(120) DEFAULT NULL,
   `ativo` tinyint(4) NOT NULL DEFAULT 1,
+  `dt_cadastro` datetime DEFAULT NULL,
+  `id_usuario` int(11) DEFAULT NULL,
+  `ds_usuario` varchar(255) DEFAULT NULL,
   PRIMARY KEY (`id`)
 );
 
@@ -3018,6 +3134,7 @@ CREATE TABLE `un_compensador_reativo` (
   `id_usuario` int(11) DEFAULT NULL,
   `ds_usuario` varchar(255) DEFAULT NULL,
   `dt_cadastro` datetime DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
   PRIMARY KEY (`id`)
 );
 
@@ -3060,6 +3177,7 @@ CREATE TABLE `un_consumidor` (
   `dt_conexao` datetime DEFAULT NULL,
   `dt_desligamento` datetime DEFAULT NULL,
   `dt_desativacao` datetime DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
   PRIMARY KEY (`id`)
 );
 
@@ -3157,6 +3275,7 @@ CREATE TABLE `un_regulador` (
   `id_usuario` int(11) DEFAULT NULL,
   `ds_usuario` varchar(255) DEFAULT NULL,
   `dt_cadastro` datetime DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
   PRIMARY KEY (`id`)
 );
 
@@ -3312,6 +3431,7 @@ CREATE TABLE `un_transformador` (
   `id_tipo_fase_conexao_terciaria` int(11) DEFAULT NULL,
   `sg_tipo_fase_conexao_terciaria` varchar(20) DEFAULT NULL,
   `ds_tipo_fase_conexao_terciaria` varchar(100) DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
   PRIMARY KEY (`id`)
 );
 
@@ -3372,6 +3492,9 @@ CREATE TABLE `veiculo` (
   `imagem_frente` longblob DEFAULT NULL,
   `imagem_tras` longblob DEFAULT NULL,
   `ativo` tinyint(4) NOT NULL DEFAULT 1,
+  `dt_cadastro` datetime DEFAULT NULL,
+  `id_usuario` int(11) DEFAULT NULL,
+  `ds_usuario` varchar(255) DEFAULT NULL,
   PRIMARY KEY (`id`)
 );
 

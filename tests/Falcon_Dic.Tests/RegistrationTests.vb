@@ -152,6 +152,29 @@ Public Class RegistrationTests
         Assert.Equal(1L, CLng(Db.Scalar("SELECT COUNT(*) FROM `falcon`.`t_reg_poste_del` WHERE `altura` = 9.25 AND `ds_usuario` = 'Tester O''Neil'")))
     End Sub
 
+    <Fact>
+    Public Sub Save_Updates_An_Asset_And_Inserts_A_Code_Row_With_Their_Audit_Columns()
+        Db.Exec("DELETE FROM `falcon`.`search_setting` WHERE `table_name` IN ('eq_seccionador', 'proprietario')")
+        Db.Exec("INSERT INTO `falcon`.`search_setting` (`schema_name`, `table_name`, `column_name`, `type`, `order`, `control`) VALUES " &
+                "('falcon', 'eq_seccionador', 'id', 'txt', 1, 1), ('falcon', 'eq_seccionador', 'descricao', 'txt', 2, 1), ('falcon', 'proprietario', 'id', 'txt', 1, 1), ('falcon', 'proprietario', 'descricao', 'txt', 2, 1)")
+        Mod_Search_Setting.Init_Search_Setting()
+        Db.Exec("REPLACE INTO `falcon`.`eq_seccionador` (`id`, `descricao`) VALUES (903, 'Chave')")
+        Dim F As Form = Form_With("Txt_Id", "Txt_Descricao")
+        Box(F, "Txt_Id").Text = "903"
+        Box(F, "Txt_Descricao").Text = "Chave nova"
+        Dim Results As New List(Of Integer)
+        Ui.Run_Answering(Sub() Results.Add(Mod_Query.Save(F, "eq_seccionador", 903, True, Nothing, Nothing, Nothing, Nothing, "", "", False)))
+        Box(F, "Txt_Id").Text = "0"
+        Ui.Run_Answering(Sub() Results.Add(Mod_Query.Save(F, "proprietario", 0, True, Nothing, Nothing, Nothing, Nothing, "", "", False)))
+        Assert.Equal("1,1", String.Join(",", Results))
+        Assert.Equal("Chave nova|Tester O'Neil", Str("SELECT CONCAT(`descricao`, '|', `ds_usuario`) FROM `falcon`.`eq_seccionador` WHERE `id` = 903"))
+        Assert.Equal("Chave nova|Tester O'Neil", Str("SELECT CONCAT(`descricao`, '|', `ds_usuario`) FROM `falcon`.`proprietario` WHERE `ativo` = 1 AND `dt_cadastro` IS NOT NULL AND `id` = " & Box(F, "Txt_Id").Text))
+        Db.Exec("DELETE FROM `falcon`.`proprietario` WHERE `id` = " & Box(F, "Txt_Id").Text)
+        Db.Exec("DELETE FROM `falcon`.`eq_seccionador` WHERE `id` = 903")
+        Db.Exec("DELETE FROM `falcon`.`search_setting` WHERE `table_name` IN ('eq_seccionador', 'proprietario')")
+        Mod_Search_Setting.Init_Search_Setting()
+    End Sub
+
     ' ---------------- B2 Delete, deactivate, reactivate ----------------
 
     <Fact>
