@@ -1930,6 +1930,9 @@ CREATE TABLE `prj_un_seccionador` (
   `posicao_1` int(11) DEFAULT NULL,
   `id_ponto_notavel_2` int(11) DEFAULT NULL,
   `posicao_2` int(11) DEFAULT NULL,
+  `id_situacao_un_seccionador` int(11) DEFAULT NULL,
+  `sg_situacao_un_seccionador` varchar(20) DEFAULT NULL,
+  `ds_situacao_un_seccionador` varchar(100) DEFAULT NULL,
   `id_ordem_bd_vida` bigint(20) DEFAULT NULL,
   `ds_ordem_bd_vida` varchar(100) DEFAULT NULL,
   `dt_cadastro` datetime DEFAULT NULL,
@@ -2868,6 +2871,28 @@ CREATE TABLE `situacao_un_consumidor` (
   PRIMARY KEY (`id`)
 );
 
+CREATE TABLE `situacao_un_seccionador` (
+  `id` int(11) NOT NULL AUTO_INCREMENT,
+  `sigla` varchar(255) DEFAULT NULL,
+  `descricao` varchar(255) DEFAULT NULL,
+  `id_usuario` int(11) DEFAULT NULL,
+  `ds_usuario` varchar(255) DEFAULT NULL,
+  `dt_cadastro` datetime DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
+  PRIMARY KEY (`id`)
+);
+
+CREATE TABLE `situacao_un_transformador` (
+  `id` int(11) NOT NULL AUTO_INCREMENT,
+  `sigla` varchar(255) DEFAULT NULL,
+  `descricao` varchar(255) DEFAULT NULL,
+  `id_usuario` int(11) DEFAULT NULL,
+  `ds_usuario` varchar(255) DEFAULT NULL,
+  `dt_cadastro` datetime DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
+  PRIMARY KEY (`id`)
+);
+
 CREATE TABLE `subestacao` (
   `id` int(11) NOT NULL AUTO_INCREMENT,
   `descricao` varchar(255) DEFAULT NULL,
@@ -3339,6 +3364,9 @@ CREATE TABLE `un_seccionador` (
   `posicao_1` int(11) DEFAULT NULL,
   `id_ponto_notavel_2` int(11) DEFAULT NULL,
   `posicao_2` int(11) DEFAULT NULL,
+  `id_situacao_un_seccionador` int(11) DEFAULT NULL,
+  `sg_situacao_un_seccionador` varchar(20) DEFAULT NULL,
+  `ds_situacao_un_seccionador` varchar(100) DEFAULT NULL,
   PRIMARY KEY (`id`)
 );
 
@@ -3432,6 +3460,9 @@ CREATE TABLE `un_transformador` (
   `sg_tipo_fase_conexao_terciaria` varchar(20) DEFAULT NULL,
   `ds_tipo_fase_conexao_terciaria` varchar(100) DEFAULT NULL,
   `ativo` tinyint(1) NOT NULL DEFAULT 1,
+  `id_situacao_un_transformador` int(11) DEFAULT NULL,
+  `sg_situacao_un_transformador` varchar(20) DEFAULT NULL,
+  `ds_situacao_un_transformador` varchar(100) DEFAULT NULL,
   PRIMARY KEY (`id`)
 );
 

@@ -293,6 +293,21 @@ Public Class RegistrationTests
         Assert.Equal("0|||", Group(0).Text & "|" & Group(1).Text & "|" & Group(2).Text & "|" & Group(3).Text)
     End Sub
 
+    <Fact>
+    Public Sub Pad_Pesq_Fills_The_Unit_Situation_Groups_That_The_Plot_Criteria_Filter_On()
+        For Each Unit As String In {"transformador", "seccionador"}
+            Db.Exec("REPLACE INTO `falcon`.`situacao_un_" & Unit & "` (`id`, `sigla`, `descricao`) VALUES (1, 'LIG', 'Ligado')")
+            Db.Exec("REPLACE INTO `falcon`.`un_" & Unit & "` (`id`, `id_situacao_un_" & Unit & "`) VALUES (904, 1)")
+            Dim Group() As Control = {New TextBox With {.Name = "txt_id_situacao_un_" & Unit, .Text = "1"}, New TextBox With {.Name = "txt_sg_situacao_un_" & Unit}, New TextBox With {.Name = "txt_ds_situacao_un_" & Unit}}
+            Ui.Run_Answering(Sub() Clas_Pad_Pesq.Id_Sub_Tabelas_LostFocus(Group(0), 0, Group))
+            Assert.Equal("1|LIG|Ligado", Group(0).Text & "|" & Group(1).Text & "|" & Group(2).Text)
+        Next
+        Assert.Equal("1", Str("SELECT COUNT(*) FROM `falcon`.`vw_un_transformador` WHERE `id` = 904 AND " & Mod_Business_Rules.Get_Criterion_Plot_Unity_Transformer_Turn_OnOff()))
+        Assert.Equal("1", Str("SELECT COUNT(*) FROM `falcon`.`vw_un_seccionador` WHERE `id` = 904 AND " & Mod_Business_Rules.Get_Criterion_Plot_Unity_Diconnector_Turn_On()))
+        Db.Exec("DELETE FROM `falcon`.`un_transformador` WHERE `id` = 904")
+        Db.Exec("DELETE FROM `falcon`.`un_seccionador` WHERE `id` = 904")
+    End Sub
+
     ' ---------------- B6 DDA and MCPSE code tables ----------------
 
     <Fact>
