@@ -2198,6 +2198,7 @@ CREATE TABLE `ramal_ligacao_dmv` (
   `id_usuario` int(11) DEFAULT NULL,
   `ds_usuario` varchar(255) DEFAULT NULL,
   `dt_cadastro` datetime DEFAULT NULL,
+  `id_laudo` int(11) DEFAULT NULL,
   PRIMARY KEY (`id`)
 );
 

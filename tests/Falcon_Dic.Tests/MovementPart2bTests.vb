@@ -255,6 +255,7 @@ Public Class MovementPart2bTests
         Assert.Equal("2", Str("SELECT COUNT(*) FROM `falcon`.`ramal_ligacao_dmv` WHERE `id_ramal_ligacao` IN (11101, 11102)"))
         Assert.Equal("RET", Str("SELECT `sg_situacao_ramal_ligacao` FROM `falcon`.`ramal_ligacao` WHERE `id` = 11102"))
         Assert.Equal("2024-05-06", Str("SELECT DATE_FORMAT(`dt_instalacao`, '%Y-%m-%d') FROM `falcon`.`ramal_ligacao` WHERE `id` = 11101"))
+        Assert.Equal("1", Str("SELECT COUNT(*) FROM `falcon`.`ramal_ligacao_dmv` `d` JOIN `falcon`.`laudo` `l` ON `l`.`id` = `d`.`id_laudo` WHERE `d`.`id_ramal_ligacao` = 11102"))
         Dim F = Form_With("Txt_Sg_Ramal_Ligacao", "Txt_Ds_Situacao_Ramal_Ligacao", "Txt_Ds_Material_Almox_Fase")
         Dim Found As Boolean
         Ui.Run_Answering(Sub() Found = Mod_Query.Set_Dmv_Call_Extension(F, 11101))
