@@ -558,7 +558,9 @@ CREATE TABLE `conjunto_medicao_dmv` (
   `id_usuario` int(11) DEFAULT NULL,
   `ds_usuario` varchar(255) DEFAULT NULL,
   `id_laudo` int(11) DEFAULT NULL,
-  PRIMARY KEY (`id`)
+  PRIMARY KEY (`id`),
+  KEY `fk_conjunto_medicao_dmv_laudo` (`id_laudo`),
+  CONSTRAINT `fk_conjunto_medicao_dmv_laudo` FOREIGN KEY (`id_laudo`) REFERENCES `laudo` (`id`)
 );
 
 CREATE TABLE `conjunto_medicao_pat` (
@@ -738,7 +740,9 @@ CREATE TABLE `eq_compensador_reativo_dmv` (
   `id_usuario` int(11) DEFAULT NULL,
   `ds_usuario` varchar(255) DEFAULT NULL,
   `id_laudo` int(11) DEFAULT NULL,
-  PRIMARY KEY (`id`)
+  PRIMARY KEY (`id`),
+  KEY `fk_eq_compensador_reativo_dmv_laudo` (`id_laudo`),
+  CONSTRAINT `fk_eq_compensador_reativo_dmv_laudo` FOREIGN KEY (`id_laudo`) REFERENCES `laudo` (`id`)
 );
 
 CREATE TABLE `eq_compensador_reativo_pat` (
@@ -972,7 +976,9 @@ CREATE TABLE `eq_regulador_dmv` (
   `id_usuario` int(11) DEFAULT NULL,
   `ds_usuario` varchar(255) DEFAULT NULL,
   `id_laudo` int(11) DEFAULT NULL,
-  PRIMARY KEY (`id`)
+  PRIMARY KEY (`id`),
+  KEY `fk_eq_regulador_dmv_laudo` (`id_laudo`),
+  CONSTRAINT `fk_eq_regulador_dmv_laudo` FOREIGN KEY (`id_laudo`) REFERENCES `laudo` (`id`)
 );
 
 CREATE TABLE `eq_regulador_pat` (
@@ -1575,7 +1581,9 @@ CREATE TABLE `ponto_notavel_dmv` (
   `id_usuario` int(11) DEFAULT NULL,
   `ds_usuario` varchar(255) DEFAULT NULL,
   `id_laudo` int(11) DEFAULT NULL,
-  PRIMARY KEY (`id`)
+  PRIMARY KEY (`id`),
+  KEY `fk_ponto_notavel_dmv_laudo` (`id_laudo`),
+  CONSTRAINT `fk_ponto_notavel_dmv_laudo` FOREIGN KEY (`id_laudo`) REFERENCES `laudo` (`id`)
 );
 
 CREATE TABLE `ponto_notavel_estruturas` (
@@ -2199,7 +2207,9 @@ CREATE TABLE `ramal_ligacao_dmv` (
   `ds_usuario` varchar(255) DEFAULT NULL,
   `dt_cadastro` datetime DEFAULT NULL,
   `id_laudo` int(11) DEFAULT NULL,
-  PRIMARY KEY (`id`)
+  PRIMARY KEY (`id`),
+  KEY `fk_ramal_ligacao_dmv_laudo` (`id_laudo`),
+  CONSTRAINT `fk_ramal_ligacao_dmv_laudo` FOREIGN KEY (`id_laudo`) REFERENCES `laudo` (`id`)
 );
 
 CREATE TABLE `ramal_ligacao_laudo_dmv` (

@@ -110,9 +110,15 @@ Public Class Movement3Tests
         Assert.Equal("2024-04-02|CEL|Tester|OPE|77|Queimado|1|F", CStr(Db.Scalar("SELECT CONCAT_WS('|', `dt_laudo`, `sg_distribuidora`, `ds_colaborador`, `sg_setor`, `id_laudo_almox`, `parecer`, `ctrl_par`, `sg_tipo_laudo_origem`) FROM `falcon`.`laudo` WHERE `id` = " & Id_Laudo)))
         Assert.Equal("501 Medidor A REC SN-1,502 Medidor B REC SN-1", CStr(Db.Scalar("SELECT GROUP_CONCAT(CONCAT_WS(' ', `id_material_almox`, `ds_material_almox`, `sg_tipo_laudo_destino`, `nr_serie`) ORDER BY `id`) FROM `falcon`.`laudo_det` WHERE `id_laudo` = " & Id_Laudo)))
         Assert.Equal(Id_Laudo, CDbl(Db.Scalar("SELECT `id_laudo` FROM `falcon`.`eq_medidor_dmv` WHERE `id` = 9301")))
+        Dim Origins As New Dictionary(Of String, Double)
+        For Each T As String In {"ponto_notavel_dmv", "conjunto_medicao_dmv", "eq_regulador_dmv", "eq_compensador_reativo_dmv", "ramal_ligacao_dmv"}
+            Db.Exec("REPLACE INTO `falcon`.`" & T & "` (`id`) VALUES (9301)")
+            Origins(T) = Mod_Query.Add_Laudo(T, 9301, #2024-04-02#, 0, "", "", "", New Double() {}, New String() {}, 1)
+        Next
         Mod_Structure_Table.Init_Thread_Table_Comment()
         Mod_Structure_Table.Init_Thread_Table_Referenced()
         Assert.Equal("eq_medidor_dmv", Mod_Query.Get_Table_Name_Origin_Laudo(Id_Laudo).Replace("`", ""))
+        Assert.All(Origins, Sub(O) Assert.Equal(O.Key, Mod_Query.Get_Table_Name_Origin_Laudo(O.Value).Replace("`", "")))
         Assert.Equal("Medidor", Mod_Query.Get_Table_Comment_Origin_Laudo(Id_Laudo))
         Assert.Equal("", Mod_Query.Get_Table_Name_Origin_Laudo(-1))
     End Sub
