@@ -19,6 +19,7 @@ CREATE TABLE `alimentador` (
   `dt_cadastro` datetime DEFAULT NULL,
   `id_subestacao` int(11) DEFAULT NULL,
   `id_un_seccionador` int(11) DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
   PRIMARY KEY (`id`)
 );
 
@@ -29,6 +30,7 @@ CREATE TABLE `caracteristica` (
   `id_usuario` int(11) DEFAULT NULL,
   `ds_usuario` varchar(255) DEFAULT NULL,
   `dt_cadastro` datetime DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
   PRIMARY KEY (`id`)
 );
 
@@ -439,6 +441,10 @@ CREATE TABLE `condutor_formacao` (
   `id` int(11) NOT NULL AUTO_INCREMENT,
   `fator_fase` tinyint(4) NOT NULL DEFAULT 0,
   `fator_neutro` tinyint(4) NOT NULL DEFAULT 0,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
+  `dt_cadastro` datetime DEFAULT NULL,
+  `id_usuario` int(11) DEFAULT NULL,
+  `ds_usuario` varchar(255) DEFAULT NULL,
   PRIMARY KEY (`id`)
 );
 
@@ -446,6 +452,10 @@ CREATE TABLE `condutor_geometria` (
   `id` int(11) NOT NULL AUTO_INCREMENT,
   `fator_fase` tinyint(4) NOT NULL DEFAULT 0,
   `fator_neutro` tinyint(4) NOT NULL DEFAULT 0,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
+  `dt_cadastro` datetime DEFAULT NULL,
+  `id_usuario` int(11) DEFAULT NULL,
+  `ds_usuario` varchar(255) DEFAULT NULL,
   PRIMARY KEY (`id`)
 );
 
@@ -480,6 +490,7 @@ CREATE TABLE `conjunto_medicao` (
   `ds_material_almox` varchar(255) DEFAULT NULL,
   `id_regiao` int(11) DEFAULT NULL,
   `tipo_instalacao` varchar(255) DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
   PRIMARY KEY (`id`)
 );
 
@@ -547,7 +558,9 @@ CREATE TABLE `conjunto_medicao_dmv` (
   `id_usuario` int(11) DEFAULT NULL,
   `ds_usuario` varchar(255) DEFAULT NULL,
   `id_laudo` int(11) DEFAULT NULL,
-  PRIMARY KEY (`id`)
+  PRIMARY KEY (`id`),
+  KEY `fk_conjunto_medicao_dmv_laudo` (`id_laudo`),
+  CONSTRAINT `fk_conjunto_medicao_dmv_laudo` FOREIGN KEY (`id_laudo`) REFERENCES `laudo` (`id`)
 );
 
 CREATE TABLE `conjunto_medicao_pat` (
@@ -584,6 +597,7 @@ CREATE TABLE `distribuidora` (
   `ds_usuario` varchar(255) DEFAULT NULL,
   `dt_cadastro` datetime DEFAULT NULL,
   `padrao` tinyint(4) NOT NULL DEFAULT 0,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
   PRIMARY KEY (`id`)
 );
 
@@ -592,6 +606,9 @@ CREATE TABLE `equipe` (
   `sigla` varchar(20) DEFAULT NULL,
   `descricao` varchar(120) DEFAULT NULL,
   `ativo` tinyint(4) NOT NULL DEFAULT 1,
+  `dt_cadastro` datetime DEFAULT NULL,
+  `id_usuario` int(11) DEFAULT NULL,
+  `ds_usuario` varchar(255) DEFAULT NULL,
   PRIMARY KEY (`id`)
 );
 
@@ -650,6 +667,7 @@ CREATE TABLE `eq_compensador_reativo` (
   `vl_tipo_capacidade_elo_fusivel` double DEFAULT NULL,
   `sg_tipo_capacidade_elo_fusivel` varchar(255) DEFAULT NULL,
   `ds_tipo_capacidade_elo_fusivel` varchar(255) DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
   PRIMARY KEY (`id`)
 );
 
@@ -722,7 +740,9 @@ CREATE TABLE `eq_compensador_reativo_dmv` (
   `id_usuario` int(11) DEFAULT NULL,
   `ds_usuario` varchar(255) DEFAULT NULL,
   `id_laudo` int(11) DEFAULT NULL,
-  PRIMARY KEY (`id`)
+  PRIMARY KEY (`id`),
+  KEY `fk_eq_compensador_reativo_dmv_laudo` (`id_laudo`),
+  CONSTRAINT `fk_eq_compensador_reativo_dmv_laudo` FOREIGN KEY (`id_laudo`) REFERENCES `laudo` (`id`)
 );
 
 CREATE TABLE `eq_compensador_reativo_pat` (
@@ -757,6 +777,7 @@ CREATE TABLE `eq_medidor` (
   `ds_usuario` varchar(255) DEFAULT NULL,
   `dt_cadastro` datetime DEFAULT NULL,
   `id_tipo_fase_conexao` int(11) DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
   PRIMARY KEY (`id`)
 ) COMMENT='Cadastro de Medidor';
 
@@ -882,6 +903,7 @@ CREATE TABLE `eq_regulador` (
   `id_material_almox` int(11) DEFAULT NULL,
   `ds_material_almox` varchar(255) DEFAULT NULL,
   `tipo_instalacao` varchar(255) DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
   PRIMARY KEY (`id`)
 );
 
@@ -954,7 +976,9 @@ CREATE TABLE `eq_regulador_dmv` (
   `id_usuario` int(11) DEFAULT NULL,
   `ds_usuario` varchar(255) DEFAULT NULL,
   `id_laudo` int(11) DEFAULT NULL,
-  PRIMARY KEY (`id`)
+  PRIMARY KEY (`id`),
+  KEY `fk_eq_regulador_dmv_laudo` (`id_laudo`),
+  CONSTRAINT `fk_eq_regulador_dmv_laudo` FOREIGN KEY (`id_laudo`) REFERENCES `laudo` (`id`)
 );
 
 CREATE TABLE `eq_regulador_pat` (
@@ -1009,6 +1033,7 @@ CREATE TABLE `eq_seccionador` (
   `id_material_almox` int(11) DEFAULT NULL,
   `ds_material_almox` varchar(255) DEFAULT NULL,
   `tipo_instalacao` varchar(255) DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
   PRIMARY KEY (`id`)
 );
 
@@ -1075,6 +1100,7 @@ CREATE TABLE `eq_transformador` (
   `id_material_almox` int(11) DEFAULT NULL,
   `ds_material_almox` varchar(255) DEFAULT NULL,
   `tipo_instalacao` varchar(255) DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
   PRIMARY KEY (`id`)
 );
 
@@ -1408,6 +1434,7 @@ CREATE TABLE `ponto_iluminacao` (
   `id_usuario` int(11) DEFAULT NULL,
   `ds_usuario` varchar(255) DEFAULT NULL,
   `dt_cadastro` datetime DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
   PRIMARY KEY (`id`)
 );
 
@@ -1554,7 +1581,9 @@ CREATE TABLE `ponto_notavel_dmv` (
   `id_usuario` int(11) DEFAULT NULL,
   `ds_usuario` varchar(255) DEFAULT NULL,
   `id_laudo` int(11) DEFAULT NULL,
-  PRIMARY KEY (`id`)
+  PRIMARY KEY (`id`),
+  KEY `fk_ponto_notavel_dmv_laudo` (`id_laudo`),
+  CONSTRAINT `fk_ponto_notavel_dmv_laudo` FOREIGN KEY (`id_laudo`) REFERENCES `laudo` (`id`)
 );
 
 CREATE TABLE `ponto_notavel_estruturas` (
@@ -1671,6 +1700,7 @@ CREATE TABLE `posicao_conjunto_medicao` (
   `id_usuario` int(11) DEFAULT NULL,
   `ds_usuario` varchar(255) DEFAULT NULL,
   `dt_cadastro` datetime DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
   PRIMARY KEY (`id`)
 );
 
@@ -1681,6 +1711,7 @@ CREATE TABLE `posicao_eq_compensador_reativo` (
   `id_usuario` int(11) DEFAULT NULL,
   `ds_usuario` varchar(255) DEFAULT NULL,
   `dt_cadastro` datetime DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
   PRIMARY KEY (`id`)
 );
 
@@ -1691,6 +1722,7 @@ CREATE TABLE `posicao_eq_regulador` (
   `id_usuario` int(11) DEFAULT NULL,
   `ds_usuario` varchar(255) DEFAULT NULL,
   `dt_cadastro` datetime DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
   PRIMARY KEY (`id`)
 );
 
@@ -1701,6 +1733,7 @@ CREATE TABLE `posicao_eq_seccionador` (
   `id_usuario` int(11) DEFAULT NULL,
   `ds_usuario` varchar(255) DEFAULT NULL,
   `dt_cadastro` datetime DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
   PRIMARY KEY (`id`)
 );
 
@@ -1711,6 +1744,7 @@ CREATE TABLE `posicao_eq_transformador` (
   `id_usuario` int(11) DEFAULT NULL,
   `ds_usuario` varchar(255) DEFAULT NULL,
   `dt_cadastro` datetime DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
   PRIMARY KEY (`id`)
 );
 
@@ -1718,6 +1752,10 @@ CREATE TABLE `posicao_un_consumidor` (
   `id` int(11) NOT NULL AUTO_INCREMENT,
   `sigla` varchar(20) DEFAULT NULL,
   `descricao` varchar(100) DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
+  `dt_cadastro` datetime DEFAULT NULL,
+  `id_usuario` int(11) DEFAULT NULL,
+  `ds_usuario` varchar(255) DEFAULT NULL,
   PRIMARY KEY (`id`)
 );
 
@@ -1727,6 +1765,8 @@ CREATE TABLE `poste` (
   `descricao` varchar(100) DEFAULT NULL,
   `id_usuario` int(11) DEFAULT NULL,
   `ds_usuario` varchar(100) DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
+  `dt_cadastro` datetime DEFAULT NULL,
   PRIMARY KEY (`id`)
 );
 
@@ -1810,6 +1850,8 @@ CREATE TABLE `prj_poste` (
   `id_poste` int(11) DEFAULT NULL,
   `sigla` varchar(20) DEFAULT NULL,
   `descricao` varchar(100) DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
+  `dt_cadastro` datetime DEFAULT NULL,
   `id_usuario` int(11) DEFAULT NULL,
   `ds_usuario` varchar(100) DEFAULT NULL,
   PRIMARY KEY (`id`)
@@ -1896,6 +1938,9 @@ CREATE TABLE `prj_un_seccionador` (
   `posicao_1` int(11) DEFAULT NULL,
   `id_ponto_notavel_2` int(11) DEFAULT NULL,
   `posicao_2` int(11) DEFAULT NULL,
+  `id_situacao_un_seccionador` int(11) DEFAULT NULL,
+  `sg_situacao_un_seccionador` varchar(20) DEFAULT NULL,
+  `ds_situacao_un_seccionador` varchar(100) DEFAULT NULL,
   `id_ordem_bd_vida` bigint(20) DEFAULT NULL,
   `ds_ordem_bd_vida` varchar(100) DEFAULT NULL,
   `dt_cadastro` datetime DEFAULT NULL,
@@ -2027,6 +2072,9 @@ CREATE TABLE `proprietario` (
   `descricao` varchar(100) DEFAULT NULL,
   `ativo` tinyint(1) NOT NULL DEFAULT 1,
   `padrao` tinyint(1) NOT NULL DEFAULT 0,
+  `dt_cadastro` datetime DEFAULT NULL,
+  `id_usuario` int(11) DEFAULT NULL,
+  `ds_usuario` varchar(255) DEFAULT NULL,
   PRIMARY KEY (`id`)
 );
 
@@ -2158,7 +2206,10 @@ CREATE TABLE `ramal_ligacao_dmv` (
   `id_usuario` int(11) DEFAULT NULL,
   `ds_usuario` varchar(255) DEFAULT NULL,
   `dt_cadastro` datetime DEFAULT NULL,
-  PRIMARY KEY (`id`)
+  `id_laudo` int(11) DEFAULT NULL,
+  PRIMARY KEY (`id`),
+  KEY `fk_ramal_ligacao_dmv_laudo` (`id_laudo`),
+  CONSTRAINT `fk_ramal_ligacao_dmv_laudo` FOREIGN KEY (`id_laudo`) REFERENCES `laudo` (`id`)
 );
 
 CREATE TABLE `ramal_ligacao_laudo_dmv` (
@@ -2484,6 +2535,7 @@ CREATE TABLE `segmento_condutor` (
   `id_condutor_formacao` int(11) DEFAULT NULL,
   `id_material_almox_fase` bigint(20) DEFAULT NULL,
   `id_material_almox_neutro` bigint(20) DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
   PRIMARY KEY (`id`)
 );
 
@@ -2692,6 +2744,9 @@ CREATE TABLE `setor` (
   `descricao` varchar(120) DEFAULT NULL,
   `equipe` tinyint(4) NOT NULL DEFAULT 0,
   `ativo` tinyint(4) NOT NULL DEFAULT 1,
+  `dt_cadastro` datetime DEFAULT NULL,
+  `id_usuario` int(11) DEFAULT NULL,
+  `ds_usuario` varchar(255) DEFAULT NULL,
   PRIMARY KEY (`id`)
 );
 
@@ -2702,6 +2757,7 @@ CREATE TABLE `situacao_conjunto_medicao` (
   `id_usuario` int(11) DEFAULT NULL,
   `ds_usuario` varchar(255) DEFAULT NULL,
   `dt_cadastro` datetime DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
   PRIMARY KEY (`id`)
 );
 
@@ -2712,6 +2768,7 @@ CREATE TABLE `situacao_eq_compensador_reativo` (
   `id_usuario` int(11) DEFAULT NULL,
   `ds_usuario` varchar(255) DEFAULT NULL,
   `dt_cadastro` datetime DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
   PRIMARY KEY (`id`)
 );
 
@@ -2722,6 +2779,7 @@ CREATE TABLE `situacao_eq_medidor` (
   `id_usuario` int(11) DEFAULT NULL,
   `ds_usuario` varchar(255) DEFAULT NULL,
   `dt_cadastro` datetime DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
   PRIMARY KEY (`id`)
 );
 
@@ -2732,6 +2790,7 @@ CREATE TABLE `situacao_eq_regulador` (
   `id_usuario` int(11) DEFAULT NULL,
   `ds_usuario` varchar(255) DEFAULT NULL,
   `dt_cadastro` datetime DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
   PRIMARY KEY (`id`)
 );
 
@@ -2742,6 +2801,7 @@ CREATE TABLE `situacao_eq_seccionador` (
   `id_usuario` int(11) DEFAULT NULL,
   `ds_usuario` varchar(255) DEFAULT NULL,
   `dt_cadastro` datetime DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
   PRIMARY KEY (`id`)
 );
 
@@ -2752,6 +2812,7 @@ CREATE TABLE `situacao_eq_transformador` (
   `id_usuario` int(11) DEFAULT NULL,
   `ds_usuario` varchar(255) DEFAULT NULL,
   `dt_cadastro` datetime DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
   PRIMARY KEY (`id`)
 );
 
@@ -2762,6 +2823,7 @@ CREATE TABLE `situacao_ponto_notavel` (
   `id_usuario` int(11) DEFAULT NULL,
   `ds_usuario` varchar(255) DEFAULT NULL,
   `dt_cadastro` datetime DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
   PRIMARY KEY (`id`)
 );
 
@@ -2769,6 +2831,10 @@ CREATE TABLE `situacao_projeto` (
   `id` int(11) NOT NULL AUTO_INCREMENT,
   `sigla` varchar(20) DEFAULT NULL,
   `descricao` varchar(100) DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
+  `dt_cadastro` datetime DEFAULT NULL,
+  `id_usuario` int(11) DEFAULT NULL,
+  `ds_usuario` varchar(255) DEFAULT NULL,
   PRIMARY KEY (`id`)
 );
 
@@ -2779,6 +2845,7 @@ CREATE TABLE `situacao_ramal_ligacao` (
   `id_usuario` int(11) DEFAULT NULL,
   `ds_usuario` varchar(255) DEFAULT NULL,
   `dt_cadastro` datetime DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
   PRIMARY KEY (`id`)
 );
 
@@ -2789,6 +2856,7 @@ CREATE TABLE `situacao_segmento_baixa_tensao` (
   `id_usuario` int(11) DEFAULT NULL,
   `ds_usuario` varchar(255) DEFAULT NULL,
   `dt_cadastro` datetime DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
   PRIMARY KEY (`id`)
 );
 
@@ -2799,6 +2867,7 @@ CREATE TABLE `situacao_segmento_media_tensao` (
   `id_usuario` int(11) DEFAULT NULL,
   `ds_usuario` varchar(255) DEFAULT NULL,
   `dt_cadastro` datetime DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
   PRIMARY KEY (`id`)
 );
 
@@ -2806,6 +2875,32 @@ CREATE TABLE `situacao_un_consumidor` (
   `id` int(11) NOT NULL AUTO_INCREMENT,
   `sigla` varchar(20) DEFAULT NULL,
   `descricao` varchar(100) DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
+  `dt_cadastro` datetime DEFAULT NULL,
+  `id_usuario` int(11) DEFAULT NULL,
+  `ds_usuario` varchar(255) DEFAULT NULL,
+  PRIMARY KEY (`id`)
+);
+
+CREATE TABLE `situacao_un_seccionador` (
+  `id` int(11) NOT NULL AUTO_INCREMENT,
+  `sigla` varchar(255) DEFAULT NULL,
+  `descricao` varchar(255) DEFAULT NULL,
+  `id_usuario` int(11) DEFAULT NULL,
+  `ds_usuario` varchar(255) DEFAULT NULL,
+  `dt_cadastro` datetime DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
+  PRIMARY KEY (`id`)
+);
+
+CREATE TABLE `situacao_un_transformador` (
+  `id` int(11) NOT NULL AUTO_INCREMENT,
+  `sigla` varchar(255) DEFAULT NULL,
+  `descricao` varchar(255) DEFAULT NULL,
+  `id_usuario` int(11) DEFAULT NULL,
+  `ds_usuario` varchar(255) DEFAULT NULL,
+  `dt_cadastro` datetime DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
   PRIMARY KEY (`id`)
 );
 
@@ -2819,6 +2914,7 @@ CREATE TABLE `subestacao` (
   `id_usuario` int(11) DEFAULT NULL,
   `ds_usuario` varchar(255) DEFAULT NULL,
   `dt_cadastro` datetime DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
   PRIMARY KEY (`id`)
 );
 
@@ -2842,6 +2938,7 @@ CREATE TABLE `tipo_eq_movimento` (
   `id_usuario` int(11) DEFAULT NULL,
   `ds_usuario` varchar(255) DEFAULT NULL,
   `dt_cadastro` datetime DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
   PRIMARY KEY (`id`)
 );
 
@@ -2849,6 +2946,10 @@ CREATE TABLE `tipo_estorno_dmv` (
   `id` int(11) NOT NULL AUTO_INCREMENT,
   `sigla` varchar(20) DEFAULT NULL,
   `descricao` varchar(100) DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
+  `dt_cadastro` datetime DEFAULT NULL,
+  `id_usuario` int(11) DEFAULT NULL,
+  `ds_usuario` varchar(255) DEFAULT NULL,
   PRIMARY KEY (`id`)
 );
 
@@ -2859,6 +2960,10 @@ CREATE TABLE `tipo_fase_conexao` (
   `qt_fases` int(11) DEFAULT NULL,
   `qt_fios` int(11) DEFAULT NULL,
   `neutro` tinyint(1) NOT NULL DEFAULT 0,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
+  `dt_cadastro` datetime DEFAULT NULL,
+  `id_usuario` int(11) DEFAULT NULL,
+  `ds_usuario` varchar(255) DEFAULT NULL,
   PRIMARY KEY (`id`)
 );
 
@@ -2867,6 +2972,9 @@ CREATE TABLE `tipo_km_movimento` (
   `sigla` varchar(20) DEFAULT NULL,
   `descricao` varchar(120) DEFAULT NULL,
   `ativo` tinyint(4) NOT NULL DEFAULT 1,
+  `dt_cadastro` datetime DEFAULT NULL,
+  `id_usuario` int(11) DEFAULT NULL,
+  `ds_usuario` varchar(255) DEFAULT NULL,
   PRIMARY KEY (`id`)
 );
 
@@ -2877,6 +2985,7 @@ CREATE TABLE `tipo_laudo_destino` (
   `id_usuario` int(11) DEFAULT NULL,
   `ds_usuario` varchar(255) DEFAULT NULL,
   `dt_cadastro` datetime DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
   PRIMARY KEY (`id`)
 );
 
@@ -2886,6 +2995,9 @@ CREATE TABLE `tipo_marca_veiculo` (
   `descricao` varchar(120) DEFAULT NULL,
   `logo_marca` longblob DEFAULT NULL,
   `ativo` tinyint(4) NOT NULL DEFAULT 1,
+  `dt_cadastro` datetime DEFAULT NULL,
+  `id_usuario` int(11) DEFAULT NULL,
+  `ds_usuario` varchar(255) DEFAULT NULL,
   PRIMARY KEY (`id`)
 );
 
@@ -2896,6 +3008,9 @@ CREATE TABLE `tipo_modelo_veiculo` (
   `id_tipo_marca_veiculo` int(11) DEFAULT NULL,
   `imagem_lado` longblob DEFAULT NULL,
   `ativo` tinyint(4) NOT NULL DEFAULT 1,
+  `dt_cadastro` datetime DEFAULT NULL,
+  `id_usuario` int(11) DEFAULT NULL,
+  `ds_usuario` varchar(255) DEFAULT NULL,
   PRIMARY KEY (`id`)
 );
 
@@ -2904,6 +3019,9 @@ CREATE TABLE `tipo_motivo_cancelamento` (
   `sigla` varchar(20) DEFAULT NULL,
   `descricao` varchar(120) DEFAULT NULL,
   `ativo` tinyint(4) NOT NULL DEFAULT 1,
+  `dt_cadastro` datetime DEFAULT NULL,
+  `id_usuario` int(11) DEFAULT NULL,
+  `ds_usuario` varchar(255) DEFAULT NULL,
   PRIMARY KEY (`id`)
 );
 
@@ -2912,6 +3030,9 @@ CREATE TABLE `tipo_motivo_liberar` (
   `sigla` varchar(20) DEFAULT NULL,
   `descricao` varchar(120) DEFAULT NULL,
   `ativo` tinyint(4) NOT NULL DEFAULT 1,
+  `dt_cadastro` datetime DEFAULT NULL,
+  `id_usuario` int(11) DEFAULT NULL,
+  `ds_usuario` varchar(255) DEFAULT NULL,
   PRIMARY KEY (`id`)
 );
 
@@ -2922,6 +3043,7 @@ CREATE TABLE `tipo_motivo_movimento` (
   `id_usuario` int(11) DEFAULT NULL,
   `ds_usuario` varchar(255) DEFAULT NULL,
   `dt_cadastro` datetime DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
   PRIMARY KEY (`id`)
 );
 
@@ -2930,6 +3052,9 @@ CREATE TABLE `tipo_motivo_projeto` (
   `sigla` varchar(20) DEFAULT NULL,
   `descricao` varchar(120) DEFAULT NULL,
   `ativo` tinyint(4) NOT NULL DEFAULT 1,
+  `dt_cadastro` datetime DEFAULT NULL,
+  `id_usuario` int(11) DEFAULT NULL,
+  `ds_usuario` varchar(255) DEFAULT NULL,
   PRIMARY KEY (`id`)
 );
 
@@ -2938,6 +3063,9 @@ CREATE TABLE `tipo_prazo` (
   `sigla` varchar(20) DEFAULT NULL,
   `descricao` varchar(120) DEFAULT NULL,
   `ativo` tinyint(4) NOT NULL DEFAULT 1,
+  `dt_cadastro` datetime DEFAULT NULL,
+  `id_usuario` int(11) DEFAULT NULL,
+  `ds_usuario` varchar(255) DEFAULT NULL,
   PRIMARY KEY (`id`)
 );
 
@@ -2945,6 +3073,10 @@ CREATE TABLE `tipo_prj_movto_item` (
   `id` int(11) NOT NULL AUTO_INCREMENT,
   `sigla` varchar(20) DEFAULT NULL,
   `descricao` varchar(100) DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
+  `dt_cadastro` datetime DEFAULT NULL,
+  `id_usuario` int(11) DEFAULT NULL,
+  `ds_usuario` varchar(255) DEFAULT NULL,
   PRIMARY KEY (`id`)
 );
 
@@ -2953,6 +3085,9 @@ CREATE TABLE `tipo_servico` (
   `sigla` varchar(20) DEFAULT NULL,
   `descricao` varchar(120) DEFAULT NULL,
   `ativo` tinyint(4) NOT NULL DEFAULT 1,
+  `dt_cadastro` datetime DEFAULT NULL,
+  `id_usuario` int(11) DEFAULT NULL,
+  `ds_usuario` varchar(255) DEFAULT NULL,
   PRIMARY KEY (`id`)
 );
 
@@ -2963,6 +3098,7 @@ CREATE TABLE `tipo_situacao_dmv` (
   `id_usuario` int(11) DEFAULT NULL,
   `ds_usuario` varchar(255) DEFAULT NULL,
   `dt_cadastro` datetime DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
   PRIMARY KEY (`id`)
 );
 
@@ -2971,6 +3107,9 @@ CREATE TABLE `tipo_situacao_os` (
   `sigla` varchar(20) DEFAULT NULL,
   `descricao` varchar(120) DEFAULT NULL,
   `ativo` tinyint(4) NOT NULL DEFAULT 1,
+  `dt_cadastro` datetime DEFAULT NULL,
+  `id_usuario` int(11) DEFAULT NULL,
+  `ds_usuario` varchar(255) DEFAULT NULL,
   PRIMARY KEY (`id`)
 );
 
@@ -2979,6 +3118,9 @@ CREATE TABLE `tipo_situacao_sub_os` (
   `sigla` varchar(20) DEFAULT NULL,
   `descricao` varchar(120) DEFAULT NULL,
   `ativo` tinyint(4) NOT NULL DEFAULT 1,
+  `dt_cadastro` datetime DEFAULT NULL,
+  `id_usuario` int(11) DEFAULT NULL,
+  `ds_usuario` varchar(255) DEFAULT NULL,
   PRIMARY KEY (`id`)
 );
 
@@ -2987,6 +3129,9 @@ CREATE TABLE `tipo_transformador` (
   `sigla` varchar(10) DEFAULT NULL,
   `descricao` varchar(100) DEFAULT NULL,
   `ativo` tinyint(1) NOT NULL DEFAULT 1,
+  `dt_cadastro` datetime DEFAULT NULL,
+  `id_usuario` int(11) DEFAULT NULL,
+  `ds_usuario` varchar(255) DEFAULT NULL,
   PRIMARY KEY (`id`)
 );
 
@@ -2994,6 +3139,10 @@ CREATE TABLE `tipo_unc_movimento` (
   `id` int(11) NOT NULL AUTO_INCREMENT,
   `sigla` varchar(20) DEFAULT NULL,
   `descricao` varchar(100) DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
+  `dt_cadastro` datetime DEFAULT NULL,
+  `id_usuario` int(11) DEFAULT NULL,
+  `ds_usuario` varchar(255) DEFAULT NULL,
   PRIMARY KEY (`id`)
 );
 
@@ -3002,6 +3151,9 @@ CREATE TABLE `tipo_uso_veiculo` (
   `sigla` varchar(20) DEFAULT NULL,
   `descricao` varchar(120) DEFAULT NULL,
   `ativo` tinyint(4) NOT NULL DEFAULT 1,
+  `dt_cadastro` datetime DEFAULT NULL,
+  `id_usuario` int(11) DEFAULT NULL,
+  `ds_usuario` varchar(255) DEFAULT NULL,
   PRIMARY KEY (`id`)
 );
 
@@ -3018,6 +3170,7 @@ CREATE TABLE `un_compensador_reativo` (
   `id_usuario` int(11) DEFAULT NULL,
   `ds_usuario` varchar(255) DEFAULT NULL,
   `dt_cadastro` datetime DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
   PRIMARY KEY (`id`)
 );
 
@@ -3060,6 +3213,7 @@ CREATE TABLE `un_consumidor` (
   `dt_conexao` datetime DEFAULT NULL,
   `dt_desligamento` datetime DEFAULT NULL,
   `dt_desativacao` datetime DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
   PRIMARY KEY (`id`)
 );
 
@@ -3157,6 +3311,7 @@ CREATE TABLE `un_regulador` (
   `id_usuario` int(11) DEFAULT NULL,
   `ds_usuario` varchar(255) DEFAULT NULL,
   `dt_cadastro` datetime DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
   PRIMARY KEY (`id`)
 );
 
@@ -3220,6 +3375,9 @@ CREATE TABLE `un_seccionador` (
   `posicao_1` int(11) DEFAULT NULL,
   `id_ponto_notavel_2` int(11) DEFAULT NULL,
   `posicao_2` int(11) DEFAULT NULL,
+  `id_situacao_un_seccionador` int(11) DEFAULT NULL,
+  `sg_situacao_un_seccionador` varchar(20) DEFAULT NULL,
+  `ds_situacao_un_seccionador` varchar(100) DEFAULT NULL,
   PRIMARY KEY (`id`)
 );
 
@@ -3312,6 +3470,10 @@ CREATE TABLE `un_transformador` (
   `id_tipo_fase_conexao_terciaria` int(11) DEFAULT NULL,
   `sg_tipo_fase_conexao_terciaria` varchar(20) DEFAULT NULL,
   `ds_tipo_fase_conexao_terciaria` varchar(100) DEFAULT NULL,
+  `ativo` tinyint(1) NOT NULL DEFAULT 1,
+  `id_situacao_un_transformador` int(11) DEFAULT NULL,
+  `sg_situacao_un_transformador` varchar(20) DEFAULT NULL,
+  `ds_situacao_un_transformador` varchar(100) DEFAULT NULL,
   PRIMARY KEY (`id`)
 );
 
@@ -3372,6 +3534,9 @@ CREATE TABLE `veiculo` (
   `imagem_frente` longblob DEFAULT NULL,
   `imagem_tras` longblob DEFAULT NULL,
   `ativo` tinyint(4) NOT NULL DEFAULT 1,
+  `dt_cadastro` datetime DEFAULT NULL,
+  `id_usuario` int(11) DEFAULT NULL,
+  `ds_usuario` varchar(255) DEFAULT NULL,
   PRIMARY KEY (`id`)
 );
 
