@@ -492,7 +492,7 @@ CREATE TABLE `conjunto_medicao` (
   `tipo_instalacao` varchar(255) DEFAULT NULL,
   `ativo` tinyint(1) NOT NULL DEFAULT 1,
   PRIMARY KEY (`id`)
-);
+) COMMENT='Cadastro de Conjunto de Medição';
 
 CREATE TABLE `conjunto_medicao_del` (
   `id` int(11) NOT NULL,
@@ -669,7 +669,7 @@ CREATE TABLE `eq_compensador_reativo` (
   `ds_tipo_capacidade_elo_fusivel` varchar(255) DEFAULT NULL,
   `ativo` tinyint(1) NOT NULL DEFAULT 1,
   PRIMARY KEY (`id`)
-);
+) COMMENT='Cadastro de Compensador Reativo';
 
 CREATE TABLE `eq_compensador_reativo_del` (
   `id` int(11) NOT NULL,
@@ -905,7 +905,7 @@ CREATE TABLE `eq_regulador` (
   `tipo_instalacao` varchar(255) DEFAULT NULL,
   `ativo` tinyint(1) NOT NULL DEFAULT 1,
   PRIMARY KEY (`id`)
-);
+) COMMENT='Cadastro de Regulador';
 
 CREATE TABLE `eq_regulador_del` (
   `id` int(11) NOT NULL,
@@ -1517,7 +1517,7 @@ CREATE TABLE `ponto_notavel` (
   `apelido` varchar(255) DEFAULT NULL,
   `ativo` tinyint(4) NOT NULL DEFAULT 1,
   PRIMARY KEY (`id`)
-);
+) COMMENT='Cadastro de Ponto Notável';
 
 CREATE TABLE `ponto_notavel_dmv` (
   `id` int(11) NOT NULL AUTO_INCREMENT,
@@ -2121,7 +2121,7 @@ CREATE TABLE `ramal_ligacao` (
   `id_alimentador` int(11) DEFAULT NULL,
   `id_un_transformador` int(11) DEFAULT NULL,
   PRIMARY KEY (`id`)
-);
+) COMMENT='Cadastro de Ramal de Ligação';
 
 CREATE TABLE `ramal_ligacao_dlo` (
   `id` int(11) NOT NULL,

@@ -120,6 +120,7 @@ Public Class Movement3Tests
         Assert.Equal("eq_medidor_dmv", Mod_Query.Get_Table_Name_Origin_Laudo(Id_Laudo).Replace("`", ""))
         Assert.All(Origins, Sub(O) Assert.Equal(O.Key, Mod_Query.Get_Table_Name_Origin_Laudo(O.Value).Replace("`", "")))
         Assert.Equal("Medidor", Mod_Query.Get_Table_Comment_Origin_Laudo(Id_Laudo))
+        Assert.Equal("Ramal de Ligação", Mod_Query.Get_Table_Comment_Origin_Laudo(Origins("ramal_ligacao_dmv")))
         Assert.Equal("", Mod_Query.Get_Table_Name_Origin_Laudo(-1))
     End Sub
 
