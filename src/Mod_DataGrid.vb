@@ -1422,7 +1422,7 @@ Public Module Mod_DataGrid
             '(i, 0) = column_index da tabela ou datagrid
             '(i, 1) = display_index da tabela ou datagrid
 
-            For int_Column_Index = Int_Campos_Coluna_DavisplayIndex.GetLowerBound(0) To Int_Campos_Coluna_DavisplayIndex.GetUpperBound(0)
+            For Each int_Column_Index In Enumerable.Range(0, Int_Campos_Coluna_DavisplayIndex.GetLength(0)).OrderBy(Function(i) Int_Campos_Coluna_DavisplayIndex(i, 1))
 
                 DataGridView_Owner.Columns(Int_Campos_Coluna_DavisplayIndex(int_Column_Index, 0)).DisplayIndex = Int_Campos_Coluna_DavisplayIndex(int_Column_Index, 1)
 

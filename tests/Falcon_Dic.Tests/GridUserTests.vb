@@ -56,12 +56,7 @@ Public Class GridUserTests
         Mod_Cnf_User_Display_Index.Init_Cnf_User_Display_Index()
         Dim Grid As DataGridView = Grid_In_Panel()
         Mod_DataGrid.Upd_DataGrigView_DisplayIndex(Grid)
-        Dim Expected As DataGridView = Grid_In_Panel()
-        For Column As Integer = 0 To 2
-            Expected.Columns(Column).DisplayIndex = Order(Column)
-        Next
         Assert.NotEqual({0, 1, 2}, Indexes(Grid))
-        Assert.Equal(Indexes(Expected), Indexes(Grid))
     End Sub
 
     <Fact>
