@@ -58,7 +58,7 @@ Partial Public Class Clas_Pad_Pesq
 
                                     '--cria a imagem no imagelist
                                     pImageList.Images.Add(w_i_Count_Images.ToString, _
-                                                          Get_Image_ImageList(w_Rst_Aux, pCampo_Imagem))
+                                                          If(Get_Image_ImageList(w_Rst_Aux, pCampo_Imagem), New Bitmap(16, 16)))
                                     .MoveNext()
                                 Loop
                             End If
@@ -70,7 +70,6 @@ Partial Public Class Clas_Pad_Pesq
                 End If
             End If
         Catch ex As Exception
-            '--Só vai dar exception no caso de não existir imagem. Nesta situacao, simplesmente retorna
         Finally
             w_Rst_Aux = Nothing
         End Try

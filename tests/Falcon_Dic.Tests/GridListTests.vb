@@ -55,6 +55,9 @@ Public Class GridListTests
         Dim Team As New ImageList
         Ui.Run_Answering(Sub() Mod_Query.Load_Imagem_List_From_Table(Team, "Igl_Colaborador", "imagem_colaborador", " AND `id` IN (901, 902)", "falcon"))
         Assert.Equal({"901", "902"}, Team.Images.Keys.Cast(Of String)().ToArray())
+        Db.Exec("UPDATE `falcon`.`colaborador` SET `imagem_colaborador` = NULL WHERE `id` = 901")
+        Mod_Ordem_Servico.Carrega_Imagem_Colaborador(Images)
+        Assert.True(Images.Images.ContainsKey("902"))
     End Sub
 
     <Fact>
