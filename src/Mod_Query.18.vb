@@ -66,15 +66,14 @@ Partial Public Module Mod_Query
             ' situation id, code and description.
             Sigla_Na_Situacao_Inclusao_Eq = Get_Value_Field_Table("`sigla`", CO_Table_Tipo_Situacao_Dmv, "`id` = " & Id_Type_Movement_Situation_Include, "", Integracao.BD_Falcon)
             Desc_Na_Situacao_Inclusao_Eq = Get_Value_Field_Table("`descricao`", CO_Table_Tipo_Situacao_Dmv, "`id` = " & Id_Type_Movement_Situation_Include, "", Integracao.BD_Falcon)
+            ' Every row inserted below, including removal rows, takes its reason code and
+            ' description from these variables.
+            Sigla_Type_Reason_Movement = Get_Value_Field_Table("`sigla`", CO_Table_Tipo_Motivo_Movimento, "`id` = " & Id_Type_Reason_Movement, "", Integracao.BD_Falcon)
+            Desc_Type_Reason_Movement = Get_Value_Field_Table("`descricao`", CO_Table_Tipo_Motivo_Movimento, "`id` = " & Id_Type_Reason_Movement, "", Integracao.BD_Falcon)
             'pega os campos de novo eqr
             If Id_Eq_Regulator > 0 Then
                 Number_Eq = Get_Value_Field_Table("`nr_serie`", CO_Table_Eq_Regulador, "`id` = " & Id_Eq_Regulator, "", Integracao.BD_Falcon)
                 Desc_Eq = Get_Value_Field_Table("`descricao`", CO_Table_Eq_Regulador, "`id` = " & Id_Eq_Regulator, "", Integracao.BD_Falcon)
-                ' The reason lookups run only when a new equipment id is given. Every row inserted
-                ' below, including removal rows, takes its reason code and description from these
-                ' variables.
-                Sigla_Type_Reason_Movement = Get_Value_Field_Table("`sigla`", CO_Table_Tipo_Motivo_Movimento, "`id` = " & Id_Type_Reason_Movement, "", Integracao.BD_Falcon)
-                Desc_Type_Reason_Movement = Get_Value_Field_Table("`descricao`", CO_Table_Tipo_Motivo_Movimento, "`id` = " & Id_Type_Reason_Movement, "", Integracao.BD_Falcon)
                 Sigla_Region = Get_Value_Field_Table("`sigla`", CO_Table_Regiao, "`id` = " & Id_Region, "", Integracao.BD_Falcon)
                 Desc_Region = Get_Value_Field_Table("`descricao`", CO_Table_Regiao, "`id` = " & Id_Region, "", Integracao.BD_Falcon)
                 'situacao

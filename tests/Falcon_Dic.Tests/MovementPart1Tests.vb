@@ -207,6 +207,8 @@ Public Class MovementPart1Tests
         Assert.Equal("S-1", Text_Of(F, "Txt_Nr_Serie"))
         Mod_Query.Create_Job_Upd_Eq_Regulator(10001)
         Assert.Equal("10001", Wait_For("SELECT `id_ponto_notavel` FROM `falcon`.`eq_regulador_dlo` WHERE `id` = 10001", "10001"))
+        Ui.Run_Answering(Sub() Ok = Mod_Query.Add_Eq_Regulator_Dmv(0, 10001, 10001, Day, Day, Clas_Objetos.CO_Rule_Mov_Eq_Remove, 2, 2, False, 0, 0))
+        Assert.Equal("Queima", Str("SELECT `ds_tipo_motivo_movimento` FROM `falcon`.`eq_regulador_dmv` WHERE `id_eq_regulador` = 10001 AND `id_tipo_eq_movimento` = 2"))
     End Sub
 
     <Fact>
