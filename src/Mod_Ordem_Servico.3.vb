@@ -31,7 +31,7 @@ Partial Public Module Mod_Ordem_Servico
 									' A NULL column clears the text box.
 									CType(pCampos(intLinha), TextBox).Text = IIf(IsDBNull(.Fields(Normalize_Column_Name(CType(pCampos(intLinha), TextBox).Name.ToString)).Value), "", .Fields(Normalize_Column_Name(CType(pCampos(intLinha), TextBox).Name.ToString)).Value)
 								ElseIf TypeOf pCampos(intLinha) Is DateTimePicker Then
-									CType(pCampos(intLinha), DateTimePicker).Value = IIf(IsDBNull(.Fields(Normalize_Column_Name(CType(pCampos(intLinha), DateTimePicker).Name.ToString)).Value), Nothing, .Fields(Normalize_Column_Name(CType(pCampos(intLinha), DateTimePicker).Name.ToString)).Value)
+									CType(pCampos(intLinha), DateTimePicker).Value = IIf(IsDBNull(.Fields(Normalize_Column_Name(CType(pCampos(intLinha), DateTimePicker).Name.ToString)).Value), "01/01/1900", .Fields(Normalize_Column_Name(CType(pCampos(intLinha), DateTimePicker).Name.ToString)).Value)
 								End If
 							Next intLinha
 						End If

@@ -179,7 +179,7 @@ Partial Module Mod_Ordem_Servico
                                 pstr_Campo = Normaliza_Campo_Normal(_Campo.Name.ToString)
 
                                 If TypeOf _Campo Is DateTimePicker Then
-                                    CType(_Campo, DateTimePicker).Value = IIf(IsDBNull(.Fields(pstr_Campo).Value), Nothing, .Fields(pstr_Campo).Value)
+                                    CType(_Campo, DateTimePicker).Value = IIf(IsDBNull(.Fields(pstr_Campo).Value), "1900-01-01", .Fields(pstr_Campo).Value)
 
                                 ElseIf TypeOf _Campo Is TextBox Then
                                     CType(_Campo, TextBox).Text = IIf(IsDBNull(.Fields(pstr_Campo).Value), "", .Fields(pstr_Campo).Value)

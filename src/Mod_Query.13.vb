@@ -31,9 +31,8 @@ Partial Public Module Mod_Query
                 Set_Value_Field_Id(Form_Owner, "Txt_Id_Ponto_Notavel" & IIf(Alias_Value.Trim().Length > 0, "_" & Alias_Value, ""), IIf(IsDBNull(.Fields!id.Value), 0, .Fields!id.Value))
                 Set_Value_Field_Value_String(Form_Owner, "Txt_Sg_Ponto_Notavel" & IIf(Alias_Value.Trim().Length > 0, "_" & Alias_Value, ""), IIf(IsDBNull(.Fields!sigla.Value), "", .Fields!sigla.Value))
                 Set_Value_Field_Value_String(Form_Owner, "Txt_Ds_Ponto_Notavel" & IIf(Alias_Value.Trim().Length > 0, "_" & Alias_Value, ""), IIf(IsDBNull(.Fields!descricao.Value), "", .Fields!descricao.Value))
-                ' A NULL installation date is passed as Nothing, so the picker helper decides how
-                ' to show a missing date.
-                Set_Value_Field_Value_DateTimePicker(Form_Owner, "Dtp_Dt_Instalacao" & IIf(Alias_Value.Trim().Length > 0, "_" & Alias_Value, ""), IIf(IsDBNull(.Fields!dt_instalacao.Value), Nothing, .Fields!Dt_Instalacao.Value))
+                ' A NULL installation date is shown as 01/01/1900, the no-date value.
+                Set_Value_Field_Value_DateTimePicker(Form_Owner, "Dtp_Dt_Instalacao" & IIf(Alias_Value.Trim().Length > 0, "_" & Alias_Value, ""), IIf(IsDBNull(.Fields!dt_instalacao.Value), "01/01/1900", .Fields!Dt_Instalacao.Value))
                 Set_Value_Field_Id(Form_Owner, "Txt_Id_Regiao" & IIf(Alias_Value.Trim().Length > 0, "_" & Alias_Value, ""), IIf(IsDBNull(.Fields!id_regiao.Value), 0, .Fields!id_regiao.Value))
                 Set_Value_Field_Value_String(Form_Owner, "Txt_Sg_Regiao" & IIf(Alias_Value.Trim().Length > 0, "_" & Alias_Value, ""), IIf(IsDBNull(.Fields!sg_regiao.Value), "", .Fields!sg_regiao.Value))
                 Set_Value_Field_Value_String(Form_Owner, "Txt_Ds_Regiao" & IIf(Alias_Value.Trim().Length > 0, "_" & Alias_Value, ""), IIf(IsDBNull(.Fields!ds_regiao.Value), "", .Fields!ds_regiao.Value))

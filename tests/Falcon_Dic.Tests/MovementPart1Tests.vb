@@ -83,10 +83,13 @@ Public Class MovementPart1Tests
     Public Sub F1_Set_Dmv_And_FromTo_Fill_The_Form_And_The_Nickname_Job_Runs()
         Dim F = Form_With("Txt_Sg_Ponto_Notavel", "Txt_Ds_Ponto_Notavel", "Txt_Id_Regiao", "Txt_Sg_Regiao", "Txt_Dt_Instalacao",
                           "Txt_Id_Ponto_Notavel_Origem", "Txt_Sg_Ponto_Notavel_Origem", "Txt_Ds_Regiao_Origem")
+        Dim Picker As New DateTimePicker With {.Name = "Dtp_Dt_Instalacao_Destino"}
+        F.Controls.Add(Picker)
         Dim Found As Boolean
         Ui.Run_Answering(Sub()
                              Found = Mod_Query.Set_Dmv_Notable_Point(F, 10001)
                              Mod_Query.Set_FromTo_Notable_Point(F, 10001, "Origem")
+                             Mod_Query.Set_FromTo_Notable_Point(F, 10002, "Destino")
                          End Sub)
         Assert.True(Found, String.Join(" | ", Ui.Messages))
         Assert.Equal("Poste um", Text_Of(F, "Txt_Ds_Ponto_Notavel"))
@@ -94,6 +97,7 @@ Public Class MovementPart1Tests
         Assert.Equal("02/01/2020", Text_Of(F, "Txt_Dt_Instalacao"))
         Assert.Equal("10001", Text_Of(F, "Txt_Id_Ponto_Notavel_Origem"))
         Assert.Equal("Regiao 4", Text_Of(F, "Txt_Ds_Regiao_Origem"))
+        Assert.Equal(New Date(1900, 1, 1), Picker.Value)
         Mod_Query.Create_Job_Notable_Point(10001)
         Assert.Equal("P1 - Poste um", Wait_For("SELECT `apelido` FROM `falcon`.`ponto_notavel` WHERE `id` = 10001", "P1 - Poste um"))
     End Sub

@@ -87,13 +87,15 @@ Public Class ServiceOrderTests
         Dim Ds As TextBox = Box(Of TextBox)("Txt_Ds_Tipo_Servico", "velho")
         Dim Sg As TextBox = Box(Of TextBox)("Txt_Sg_Tipo_Servico", "velho")
         Dim Dt As New DateTimePicker With {.Name = "Dtp_Dt_Os"}
+        Dim Null_Dt As New DateTimePicker With {.Name = "Dtp_Dt_Projeto_Ini"}
 
-        Ui.Run_Answering(Sub() Mod_Ordem_Servico.Select_Os(Id, 1, New Control() {Ds, Sg, Dt}))
+        Ui.Run_Answering(Sub() Mod_Ordem_Servico.Select_Os(Id, 1, New Control() {Null_Dt, Ds, Sg, Dt}))
 
         Assert.Empty(Ui.Messages)
         Assert.Equal("Poda", Ds.Text)
         Assert.Equal("", Sg.Text)
         Assert.Equal(New Date(2024, 6, 1, 10, 0, 0), Dt.Value)
+        Assert.Equal(New Date(1900, 1, 1), Null_Dt.Value)
     End Sub
 
     <Fact>
@@ -156,7 +158,7 @@ Public Class ServiceOrderTests
         Dim Obs As TextBox = Box(Of TextBox)("Txt_Observacao")
         Dim Ok As Boolean = False
 
-        Ui.Run_Answering(Sub() Ok = Mod_Ordem_Servico.Load_Os_Projeto(Second, Form, New Control() {Obs}, New ToolStripStatusLabel() {}, "", "Previous"))
+        Ui.Run_Answering(Sub() Ok = Mod_Ordem_Servico.Load_Os_Projeto(Second, Form, New Control() {New DateTimePicker With {.Name = "Dtp_Dt_Projeto"}, Obs}, New ToolStripStatusLabel() {}, "", "Previous"))
         Assert.True(Ok)
         Assert.Equal("primeiro", Obs.Text)
 
