@@ -83,10 +83,13 @@ Public Class MovementPart1Tests
     Public Sub F1_Set_Dmv_And_FromTo_Fill_The_Form_And_The_Nickname_Job_Runs()
         Dim F = Form_With("Txt_Sg_Ponto_Notavel", "Txt_Ds_Ponto_Notavel", "Txt_Id_Regiao", "Txt_Sg_Regiao", "Txt_Dt_Instalacao",
                           "Txt_Id_Ponto_Notavel_Origem", "Txt_Sg_Ponto_Notavel_Origem", "Txt_Ds_Regiao_Origem")
+        Dim Picker As New DateTimePicker With {.Name = "Dtp_Dt_Instalacao_Destino"}
+        F.Controls.Add(Picker)
         Dim Found As Boolean
         Ui.Run_Answering(Sub()
                              Found = Mod_Query.Set_Dmv_Notable_Point(F, 10001)
                              Mod_Query.Set_FromTo_Notable_Point(F, 10001, "Origem")
+                             Mod_Query.Set_FromTo_Notable_Point(F, 10002, "Destino")
                          End Sub)
         Assert.True(Found, String.Join(" | ", Ui.Messages))
         Assert.Equal("Poste um", Text_Of(F, "Txt_Ds_Ponto_Notavel"))
@@ -94,6 +97,7 @@ Public Class MovementPart1Tests
         Assert.Equal("02/01/2020", Text_Of(F, "Txt_Dt_Instalacao"))
         Assert.Equal("10001", Text_Of(F, "Txt_Id_Ponto_Notavel_Origem"))
         Assert.Equal("Regiao 4", Text_Of(F, "Txt_Ds_Regiao_Origem"))
+        Assert.Equal(New Date(1900, 1, 1), Picker.Value)
         Mod_Query.Create_Job_Notable_Point(10001)
         Assert.Equal("P1 - Poste um", Wait_For("SELECT `apelido` FROM `falcon`.`ponto_notavel` WHERE `id` = 10001", "P1 - Poste um"))
     End Sub
@@ -207,6 +211,8 @@ Public Class MovementPart1Tests
         Assert.Equal("S-1", Text_Of(F, "Txt_Nr_Serie"))
         Mod_Query.Create_Job_Upd_Eq_Regulator(10001)
         Assert.Equal("10001", Wait_For("SELECT `id_ponto_notavel` FROM `falcon`.`eq_regulador_dlo` WHERE `id` = 10001", "10001"))
+        Ui.Run_Answering(Sub() Ok = Mod_Query.Add_Eq_Regulator_Dmv(0, 10001, 10001, Day, Day, Clas_Objetos.CO_Rule_Mov_Eq_Remove, 2, 2, False, 0, 0))
+        Assert.Equal("Queima", Str("SELECT `ds_tipo_motivo_movimento` FROM `falcon`.`eq_regulador_dmv` WHERE `id_eq_regulador` = 10001 AND `id_tipo_eq_movimento` = 2"))
     End Sub
 
     <Fact>
