@@ -34,7 +34,7 @@ Public Class Clas_Config
             .BD_Orcamento = Falcon_Sup.Clas_MySQL.Get_Config("integracao.bd.orcamento", "", Falcon_Sup.Clas_Main.Integracao.BD_Falcon, Tabela_Config)
             .BD_Mcpse_Nss = Falcon_Sup.Clas_MySQL.Get_Config("integracao.bd.mcpse_nss", "", Falcon_Sup.Clas_Main.Integracao.BD_Falcon, Tabela_Config)
             .BD_Audit_Nss = Falcon_Sup.Clas_MySQL.Get_Config("integracao.bd.auditoria", "", Falcon_Sup.Clas_Main.Integracao.BD_Falcon, Tabela_Config)
-            .BD_Fornecedor = Falcon_Sup.Clas_MySQL.Get_Config("integracao.bd.almox", "", Falcon_Sup.Clas_Main.Integracao.BD_Falcon, Tabela_Config)
+            .BD_Fornecedor = Falcon_Sup.Clas_MySQL.Get_Config("integracao.bd.fornecedor", "", Falcon_Sup.Clas_Main.Integracao.BD_Falcon, Tabela_Config)
             .BD_LinkCenter = Falcon_Sup.Clas_MySQL.Get_Config("integracao.bd.linkcenter", "", Falcon_Sup.Clas_Main.Integracao.BD_Falcon, Tabela_Config)
             .BD_FatGeracao = Falcon_Sup.Clas_MySQL.Get_Config("integracao.bd.fat_geracao", "", Falcon_Sup.Clas_Main.Integracao.BD_Falcon, Tabela_Config)
             .BD_Financeiro = Falcon_Sup.Clas_MySQL.Get_Config("integracao.bd.financeiro", "", Falcon_Sup.Clas_Main.Integracao.BD_Falcon, Tabela_Config)
@@ -75,6 +75,9 @@ Public Class Clas_Config
             End If
             If .BD_LinkCenter.Trim.Length = 0 Then
                 .BD_LinkCenter = Falcon_Sup.Clas_MySQL.Get_Config("bd.integracao.linkcenter", "", Falcon_Sup.Clas_Main.Integracao.BD_Falcon, Tabela_Config)
+            End If
+            If .BD_Fornecedor.Trim.Length = 0 Then
+                .BD_Fornecedor = .BD_Almox
             End If
 
             ' Table and column names are read with no fallback keys, so a missing key leaves
