@@ -471,7 +471,7 @@ Public Class Clas_Layer_Dsh
 
             Dim Fn_layer_Dsh As Clas_Layer_Dsh = Clas_Objetos.Layer_Dsh.FirstOrDefault(Function(fn_layer) fn_layer.Id_Cnf_Layer = Id_Cnf_Layer And fn_layer.Id_Cnf_Layer_Rules = Id_Cnf_Layer_Rules)
 
-            Valor = If(Fn_layer_Dsh IsNot Nothing, Fn_layer_Dsh.Lb_Font_Name, 0)
+            Valor = If(Fn_layer_Dsh IsNot Nothing, Fn_layer_Dsh.Lb_Font_Name, String.Empty)
 
         End If
 
@@ -604,7 +604,7 @@ Public Class Clas_Layer_Dsh
 
             Dim Fn_layer_Dsh As Clas_Layer_Dsh = Clas_Objetos.Layer_Dsh.FirstOrDefault(Function(fn_layer) fn_layer.Id_Cnf_Layer = Id_Cnf_Layer And fn_layer.Id_Cnf_Layer_Rules = Id_Cnf_Layer_Rules)
 
-            Valor = If(Fn_layer_Dsh IsNot Nothing, Fn_layer_Dsh.Lb_Field, 0)
+            Valor = If(Fn_layer_Dsh IsNot Nothing, Fn_layer_Dsh.Lb_Field, String.Empty)
 
         End If
 
