@@ -406,11 +406,12 @@ Public Class Clas_Mcpse
 
                                 ' The reset happens only while the id box is enabled. It puts "0"
                                 ' in the id box, empties the code box and returns focus so another
-                                ' id can be typed. The description box is not touched here.
+                                ' id can be typed. The description box is emptied as well.
                                 If CType(pCampos(0), TextBox).Enabled Then
                                     CType(pCampos(0), TextBox).Text = "0"
 
                                     CType(pCampos(1), TextBox).Clear()
+                                    CType(pCampos(2), TextBox).Clear()
 
                                     CType(pCampos(0), TextBox).Focus()
                                 End If
