@@ -493,7 +493,7 @@ Partial Public Class Clas_Objetos
     Public Overloads Shared Function Valid_Schema_Warehouse(Schema_Name As String) As Boolean
         ' This is a substring match, so any schema name containing the warehouse database name
         ' returns True.
-        Return Schema_Name.ToLower.Contains(Clas_Main.Integracao.BD_Almox)
+        Return Schema_Name.ToLower.Contains(Clas_Main.Integracao.BD_Almox.ToLower)
     End Function
 
 
