@@ -164,12 +164,12 @@ Partial Public Class Clas_Objetos
                     ' therefore needs at least five entries and each button array four slots
                     ' (cidade to logradouro).
                     Fields_Id(i + 1).ReadOnly = Not Value > 0
-                    If Fields_Bt_Search IsNot Nothing Then Fields_Bt_Search(i).Enabled = Value > 0
-                    If Fields_Bt_First IsNot Nothing Then Fields_Bt_First(i).Enabled = Value > 0
-                    If Fields_Bt_Next IsNot Nothing Then Fields_Bt_Next(i).Enabled = Value > 0
-                    If Fields_Bt_Previous IsNot Nothing Then Fields_Bt_Previous(i).Enabled = Value > 0
-                    If Fields_Bt_Last IsNot Nothing Then Fields_Bt_Last(i).Enabled = Value > 0
-                    If Fields_Bt_Registration IsNot Nothing Then Fields_Bt_Registration(i).Enabled = Value > 0
+                    If Fields_Bt_Search IsNot Nothing AndAlso Fields_Bt_Search(i) IsNot Nothing Then Fields_Bt_Search(i).Enabled = Value > 0
+                    If Fields_Bt_First IsNot Nothing AndAlso Fields_Bt_First(i) IsNot Nothing Then Fields_Bt_First(i).Enabled = Value > 0
+                    If Fields_Bt_Next IsNot Nothing AndAlso Fields_Bt_Next(i) IsNot Nothing Then Fields_Bt_Next(i).Enabled = Value > 0
+                    If Fields_Bt_Previous IsNot Nothing AndAlso Fields_Bt_Previous(i) IsNot Nothing Then Fields_Bt_Previous(i).Enabled = Value > 0
+                    If Fields_Bt_Last IsNot Nothing AndAlso Fields_Bt_Last(i) IsNot Nothing Then Fields_Bt_Last(i).Enabled = Value > 0
+                    If Fields_Bt_Registration IsNot Nothing AndAlso Fields_Bt_Registration(i) IsNot Nothing Then Fields_Bt_Registration(i).Enabled = Value > 0
                 End If
             Next
             'if 0 is clear descriptor fields
@@ -438,7 +438,7 @@ Partial Public Class Clas_Objetos
                         CType(Item, ToolStripButton).Enabled = True
                 End Select
             ElseIf TypeOf Item Is ToolStripSeparator Then
-                Select Case Item.ToString.ToLower.Replace("&", "")
+                Select Case CType(Item, ToolStripSeparator).Name.ToLower.Replace("&", "")
                     Case "separator2"
                         ' This separator shows when Value is blank and hides otherwise.
                         CType(Item, ToolStripSeparator).Visible = Value.Trim.Length = 0
