@@ -352,6 +352,7 @@ Partial Public Class Clas_Pad_Pesq
         ' With pForm as owner, ShowDialog blocks here until the audit window closes and keeps that
         ' window above the registration screen.
         vfrmAuditoria.ShowDialog(pForm)
+        vfrmAuditoria.Dispose()
 
     End Sub
 
