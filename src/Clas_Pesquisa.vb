@@ -91,7 +91,7 @@ Public Class Clas_Pesquisa
         ' index i means the same column in all three.
         For iCount As Integer = Arr_Columns.GetLowerBound(0) To Arr_Columns.GetUpperBound(0)
             lColumns_Name &= IIf(lColumns_Name.Trim.Length > 0, ",", "") & Arr_Columns(iCount)
-            lColumns_Alignment &= IIf(lColumns_Alignment.Trim.Length > 0, ",", "") & Mod_Search_Setting.Get_Alignment(IIf(lView_Name.Trim.Length = 0, Table_Name, lView_Name).Replace("`", ""), Arr_Keys(iCount), Schema_Name)
+            lColumns_Alignment &= IIf(iCount > 0, ",", "") & Mod_Search_Setting.Get_Alignment(IIf(lView_Name.Trim.Length = 0, Table_Name, lView_Name).Replace("`", ""), Arr_Keys(iCount), Schema_Name)
             lColumns_Friend &= IIf(lColumns_Friend.Trim.Length > 0, ",", "") & Mod_Search_Setting.Get_Column_Friend(IIf(lView_Name.Trim.Length = 0, Table_Name, lView_Name).Replace("`", ""), Arr_Keys(iCount), Schema_Name)
             ' The filter list is a subset of the search columns, so its indexes do not line up
             ' with the other lists.
@@ -321,7 +321,7 @@ Public Class Clas_Pesquisa
                                     If lVisible_Grid = True Then
                                         'Armazena todas as colunas de retorno
                                         lColunas_Tabela_Friend = lColunas_Tabela_Friend & IIf(lColunas_Tabela_Friend.Trim <> "", ",", "") & lColumn_friend
-                                        lColunas_Tabela_Alignment = lColunas_Tabela_Alignment & IIf(lColunas_Tabela_Alignment.Trim <> "", ",", "") & lalignment
+                                        lColunas_Tabela_Alignment = lColunas_Tabela_Alignment & IIf(lColunas_Name.Trim <> "", ",", "") & lalignment
                                         lColunas_Name = lColunas_Name & IIf(lColunas_Name.Trim <> "", ",", "") & lColumn_Name
                                     End If
 
