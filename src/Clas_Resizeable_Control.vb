@@ -96,6 +96,7 @@ Public Class Clas_Resizeable_Control
                     ibln_Outline_Drawn = False
                 End If
         End Select
+        graph.Dispose()
 
         ' If mouse button down AND on edge
         ' size the control
