@@ -53,11 +53,11 @@ Partial Public Module Mod_Business_Rules
 #Region "Regras de Busca de Unidades Seccionador "
     Public Function Get_Criterion_Un_Seccionador_Search_Sub_Tables(ByRef Form_Owner As Form, ByRef sender As Object) As String
         Dim Criterion_Field_Reference As String = String.Empty
-        ' Only the unit group table yields a criterion; any other focused table gives an empty
+        ' Only the unit type table yields a criterion; any other focused table gives an empty
         ' string.
         Dim Name_Table_Focus As String = Normalize_Table_Name(sender.Name.ToString)
 
-        If Name_Table_Focus = CO_Table_Tipo_Unidade_Grupo Then
+        If Name_Table_Focus = CO_Table_Tipo_Unidade Then
             Criterion_Field_Reference = CO_Criterion_Tipo_Unidade_Grupo_Seccionador
         End If
 
