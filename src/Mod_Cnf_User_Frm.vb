@@ -144,7 +144,7 @@ Public Module Mod_Cnf_User_Frm
                                  False)
 
 
-      SQL = IIf(Id > 0, "UPDATE ", "INSERT INTO ") & ".`cnf_user_frm` SET " &
+      SQL = IIf(Id > 0, "UPDATE ", "INSERT INTO ") & MySql_Schema_Name & ".`cnf_user_frm` SET " &
                            "  `id_user` = " & Usuario.Id &
                            ", `ds_user` = '" & Set_String_MySql(Usuario.Name, False) & "'" &
                            ", `fr_name` = '" & Set_String_MySql(Crypt(Fr_Name.Name), False) & "'" &
