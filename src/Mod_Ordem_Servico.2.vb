@@ -57,23 +57,23 @@ Partial Public Module Mod_Ordem_Servico
 
                     If str_Tabela.ToLower = "tipo_servico" Then
                         'ANEXA O QUE ESTA NO TEXTO (ID)
-                        istrSQL &= ", `id_" & str_Tabela & "` = " & IIf(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0) > 0, DirectCast(objControl, TextBox).Text, "NULL")
+                        istrSQL &= ", `id_" & str_Tabela & "` = " & IIf(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0) > 0, Clas_Main.Set_Double_MySql(Convert.ToDouble(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0))), "NULL")
 
                         'SIGLA
-                        istrSQL &= ", `sg_" & str_Tabela & "` = " & Clas_Main.Set_String_MySql_Id(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0), Clas_Main.GetValorCampoTabela("`sigla`", Clas_Main.Integracao.BD_Falcon & "." & Clas_Pad_Pesq.Get_Table_Name(DirectCast(objControl, System.Windows.Forms.TextBox).Name.ToString), "`id` = " & IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0)))
+                        istrSQL &= ", `sg_" & str_Tabela & "` = " & Clas_Main.Set_String_MySql_Id(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0), Clas_Main.GetValorCampoTabela("`sigla`", Clas_Main.Integracao.BD_Falcon & "." & Clas_Pad_Pesq.Get_Table_Name(DirectCast(objControl, System.Windows.Forms.TextBox).Name.ToString), "`id` = " & Clas_Main.Set_Double_MySql(Convert.ToDouble(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0)))))
 
                         'DESCRICAO
-                        istrSQL &= ", `ds_" & str_Tabela & "` = " & Clas_Main.Set_String_MySql_Id(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0), Clas_Main.GetValorCampoTabela("`descricao`", Clas_Main.Integracao.BD_Falcon & "." & Clas_Pad_Pesq.Get_Table_Name(DirectCast(objControl, System.Windows.Forms.TextBox).Name.ToString), "`id` = " & IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0)))
+                        istrSQL &= ", `ds_" & str_Tabela & "` = " & Clas_Main.Set_String_MySql_Id(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0), Clas_Main.GetValorCampoTabela("`descricao`", Clas_Main.Integracao.BD_Falcon & "." & Clas_Pad_Pesq.Get_Table_Name(DirectCast(objControl, System.Windows.Forms.TextBox).Name.ToString), "`id` = " & Clas_Main.Set_Double_MySql(Convert.ToDouble(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0)))))
 
                     ElseIf str_Tabela.ToLower = "tipo_prazo" Then
                         'ANEXA O QUE ESTA NO TEXTO (ID)
-                        istrSQL &= ", `id_" & str_Tabela & "` = " & IIf(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0) > 0, DirectCast(objControl, TextBox).Text, "NULL")
+                        istrSQL &= ", `id_" & str_Tabela & "` = " & IIf(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0) > 0, Clas_Main.Set_Double_MySql(Convert.ToDouble(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0))), "NULL")
 
                         'SIGLA
-                        istrSQL &= ", `sg_" & str_Tabela & "` = " & Clas_Main.Set_String_MySql_Id(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0), Clas_Main.GetValorCampoTabela("`sigla`", Clas_Main.Integracao.BD_Falcon & "." & Clas_Pad_Pesq.Get_Table_Name(DirectCast(objControl, System.Windows.Forms.TextBox).Name.ToString), "`id` = " & IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0)))
+                        istrSQL &= ", `sg_" & str_Tabela & "` = " & Clas_Main.Set_String_MySql_Id(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0), Clas_Main.GetValorCampoTabela("`sigla`", Clas_Main.Integracao.BD_Falcon & "." & Clas_Pad_Pesq.Get_Table_Name(DirectCast(objControl, System.Windows.Forms.TextBox).Name.ToString), "`id` = " & Clas_Main.Set_Double_MySql(Convert.ToDouble(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0)))))
 
                         'DESCRICAO
-                        istrSQL &= ", `ds_" & str_Tabela & "` = " & Clas_Main.Set_String_MySql_Id(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0), Clas_Main.GetValorCampoTabela("`descricao`", Clas_Main.Integracao.BD_Falcon & "." & Clas_Pad_Pesq.Get_Table_Name(DirectCast(objControl, System.Windows.Forms.TextBox).Name.ToString), "`id` = " & IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0)))
+                        istrSQL &= ", `ds_" & str_Tabela & "` = " & Clas_Main.Set_String_MySql_Id(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0), Clas_Main.GetValorCampoTabela("`descricao`", Clas_Main.Integracao.BD_Falcon & "." & Clas_Pad_Pesq.Get_Table_Name(DirectCast(objControl, System.Windows.Forms.TextBox).Name.ToString), "`id` = " & Clas_Main.Set_Double_MySql(Convert.ToDouble(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0)))))
 
                     ElseIf Left(str_Tabela.ToLower, 6) = "prazo_" Then
 
@@ -173,38 +173,38 @@ Partial Public Module Mod_Ordem_Servico
                         ' NULL unless the text is numeric and above zero.
                         If str_Tabela.ToLower = "cep_uf" Then
                             'ANEXA O QUE ESTA NO TEXTO (ID)
-                            istrSQLTotal &= ", `id_" & str_Tabela.Replace("cep_", "") & "` = " & IIf(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0) > 0, DirectCast(objControl, TextBox).Text, "NULL")
+                            istrSQLTotal &= ", `id_" & str_Tabela.Replace("cep_", "") & "` = " & IIf(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0) > 0, Clas_Main.Set_Double_MySql(Convert.ToDouble(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0))), "NULL")
 
                             'SIGLA
-                            istrSQLTotal &= ", `sg_" & str_Tabela.Replace("cep_", "") & "` = " & Clas_Main.Set_String_MySql_Id(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0), Clas_Main.GetValorCampoTabela("`sigla`", Clas_Main.Integracao.BD_Cep_Nss & "." & Clas_Pad_Pesq.Get_Table_Name(DirectCast(objControl, System.Windows.Forms.TextBox).Name.ToString), "`id` = " & IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0)))
+                            istrSQLTotal &= ", `sg_" & str_Tabela.Replace("cep_", "") & "` = " & Clas_Main.Set_String_MySql_Id(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0), Clas_Main.GetValorCampoTabela("`sigla`", Clas_Main.Integracao.BD_Cep_Nss & "." & Clas_Pad_Pesq.Get_Table_Name(DirectCast(objControl, System.Windows.Forms.TextBox).Name.ToString), "`id` = " & Clas_Main.Set_Double_MySql(Convert.ToDouble(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0)))))
 
                             'DESCRICAO
-                            istrSQLTotal &= ", `ds_" & str_Tabela.Replace("cep_", "") & "` = " & Clas_Main.Set_String_MySql_Id(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0), Clas_Main.GetValorCampoTabela("`descricao`", Clas_Main.Integracao.BD_Cep_Nss & "." & Clas_Pad_Pesq.Get_Table_Name(DirectCast(objControl, System.Windows.Forms.TextBox).Name.ToString), "`id` = " & IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0)))
+                            istrSQLTotal &= ", `ds_" & str_Tabela.Replace("cep_", "") & "` = " & Clas_Main.Set_String_MySql_Id(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0), Clas_Main.GetValorCampoTabela("`descricao`", Clas_Main.Integracao.BD_Cep_Nss & "." & Clas_Pad_Pesq.Get_Table_Name(DirectCast(objControl, System.Windows.Forms.TextBox).Name.ToString), "`id` = " & Clas_Main.Set_Double_MySql(Convert.ToDouble(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0)))))
 
                         ElseIf str_Tabela.ToLower = "cep_cidade" Then
                             'ANEXA O QUE ESTA NO TEXTO (ID)
-                            istrSQLTotal &= ", `id_" & str_Tabela.Replace("cep_", "") & "` = " & IIf(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0) > 0, DirectCast(objControl, TextBox).Text, "NULL")
+                            istrSQLTotal &= ", `id_" & str_Tabela.Replace("cep_", "") & "` = " & IIf(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0) > 0, Clas_Main.Set_Double_MySql(Convert.ToDouble(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0))), "NULL")
 
                             'DESCRICAO
-                            istrSQLTotal &= ", `ds_" & str_Tabela.Replace("cep_", "") & "` = " & Clas_Main.Set_String_MySql_Id(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0), Clas_Main.GetValorCampoTabela("`descricao`", Clas_Main.Integracao.BD_Cep_Nss & "." & Clas_Pad_Pesq.Get_Table_Name(DirectCast(objControl, System.Windows.Forms.TextBox).Name.ToString), "`id` = " & IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0)))
+                            istrSQLTotal &= ", `ds_" & str_Tabela.Replace("cep_", "") & "` = " & Clas_Main.Set_String_MySql_Id(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0), Clas_Main.GetValorCampoTabela("`descricao`", Clas_Main.Integracao.BD_Cep_Nss & "." & Clas_Pad_Pesq.Get_Table_Name(DirectCast(objControl, System.Windows.Forms.TextBox).Name.ToString), "`id` = " & Clas_Main.Set_Double_MySql(Convert.ToDouble(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0)))))
                         ElseIf str_Tabela.ToLower = "cep_distrito" Then
                             'ANEXA O QUE ESTA NO TEXTO (ID)
-                            istrSQLTotal &= ", `id_" & str_Tabela.Replace("cep_", "") & "` = " & IIf(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0) > 0, DirectCast(objControl, TextBox).Text, "NULL")
+                            istrSQLTotal &= ", `id_" & str_Tabela.Replace("cep_", "") & "` = " & IIf(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0) > 0, Clas_Main.Set_Double_MySql(Convert.ToDouble(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0))), "NULL")
 
                             'DESCRICAO
-                            istrSQLTotal &= ", `ds_" & str_Tabela.Replace("cep_", "") & "` = " & Clas_Main.Set_String_MySql_Id(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0), Clas_Main.GetValorCampoTabela("`descricao`", Clas_Main.Integracao.BD_Cep_Nss & "." & Clas_Pad_Pesq.Get_Table_Name(DirectCast(objControl, System.Windows.Forms.TextBox).Name.ToString), "`id` = " & IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0)))
+                            istrSQLTotal &= ", `ds_" & str_Tabela.Replace("cep_", "") & "` = " & Clas_Main.Set_String_MySql_Id(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0), Clas_Main.GetValorCampoTabela("`descricao`", Clas_Main.Integracao.BD_Cep_Nss & "." & Clas_Pad_Pesq.Get_Table_Name(DirectCast(objControl, System.Windows.Forms.TextBox).Name.ToString), "`id` = " & Clas_Main.Set_Double_MySql(Convert.ToDouble(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0)))))
                         ElseIf str_Tabela.ToLower = "cep_bairro" Then
                             'ANEXA O QUE ESTA NO TEXTO (ID)
-                            istrSQLTotal &= ", `id_" & str_Tabela.Replace("cep_", "") & "` = " & IIf(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0) > 0, DirectCast(objControl, TextBox).Text, "NULL")
+                            istrSQLTotal &= ", `id_" & str_Tabela.Replace("cep_", "") & "` = " & IIf(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0) > 0, Clas_Main.Set_Double_MySql(Convert.ToDouble(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0))), "NULL")
 
                             'DESCRICAO
-                            istrSQLTotal &= ", `ds_" & str_Tabela.Replace("cep_", "") & "` = " & Clas_Main.Set_String_MySql_Id(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0), Clas_Main.GetValorCampoTabela("`descricao`", Clas_Main.Integracao.BD_Cep_Nss & "." & Clas_Pad_Pesq.Get_Table_Name(DirectCast(objControl, System.Windows.Forms.TextBox).Name.ToString), "`id` = " & IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0)))
+                            istrSQLTotal &= ", `ds_" & str_Tabela.Replace("cep_", "") & "` = " & Clas_Main.Set_String_MySql_Id(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0), Clas_Main.GetValorCampoTabela("`descricao`", Clas_Main.Integracao.BD_Cep_Nss & "." & Clas_Pad_Pesq.Get_Table_Name(DirectCast(objControl, System.Windows.Forms.TextBox).Name.ToString), "`id` = " & Clas_Main.Set_Double_MySql(Convert.ToDouble(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0)))))
                         ElseIf str_Tabela.ToLower = "cep_logradouro" Then
                             'ANEXA O QUE ESTA NO TEXTO (ID)
-                            istrSQLTotal &= ", `id_" & str_Tabela.Replace("cep_", "") & "` = " & IIf(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0) > 0, DirectCast(objControl, TextBox).Text, "NULL")
+                            istrSQLTotal &= ", `id_" & str_Tabela.Replace("cep_", "") & "` = " & IIf(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0) > 0, Clas_Main.Set_Double_MySql(Convert.ToDouble(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0))), "NULL")
 
                             'DESCRICAO
-                            istrSQLTotal &= ", `ds_" & str_Tabela.Replace("cep_", "") & "` = " & Clas_Main.Set_String_MySql_Id(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0), Clas_Main.GetValorCampoTabela("`descricao`", Clas_Main.Integracao.BD_Cep_Nss & "." & Clas_Pad_Pesq.Get_Table_Name(DirectCast(objControl, System.Windows.Forms.TextBox).Name.ToString), "`id` = " & IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0)))
+                            istrSQLTotal &= ", `ds_" & str_Tabela.Replace("cep_", "") & "` = " & Clas_Main.Set_String_MySql_Id(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0), Clas_Main.GetValorCampoTabela("`descricao`", Clas_Main.Integracao.BD_Cep_Nss & "." & Clas_Pad_Pesq.Get_Table_Name(DirectCast(objControl, System.Windows.Forms.TextBox).Name.ToString), "`id` = " & Clas_Main.Set_Double_MySql(Convert.ToDouble(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0)))))
                         ElseIf str_Tabela.ToLower = "complemento_logradouro" Then
                             ' Free text, passed whole to Set_String_MySql.
                             istrSQLTotal &= ", `" & str_Tabela & "` = '" & Clas_Main.Set_String_MySql(DirectCast(objControl, TextBox).Text) & "'"
@@ -217,70 +217,70 @@ Partial Public Module Mod_Ordem_Servico
                         ElseIf str_Tabela.ToLower = "regiao" Then
 
                             'ANEXA O QUE ESTA NO TEXTO (ID)
-                            istrSQLTotal &= ", `id_" & str_Tabela & "` = " & IIf(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0) > 0, DirectCast(objControl, TextBox).Text, "NULL")
+                            istrSQLTotal &= ", `id_" & str_Tabela & "` = " & IIf(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0) > 0, Clas_Main.Set_Double_MySql(Convert.ToDouble(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0))), "NULL")
 
                             'SIGLA
-                            istrSQLTotal &= ", `sg_" & str_Tabela & "` = " & Clas_Main.Set_String_MySql_Id(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0), Clas_Main.GetValorCampoTabela("`sigla`", Clas_Main.Integracao.BD_Falcon & "." & Clas_Pad_Pesq.Get_Table_Name(DirectCast(objControl, System.Windows.Forms.TextBox).Name.ToString), "`id` = " & IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0)))
+                            istrSQLTotal &= ", `sg_" & str_Tabela & "` = " & Clas_Main.Set_String_MySql_Id(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0), Clas_Main.GetValorCampoTabela("`sigla`", Clas_Main.Integracao.BD_Falcon & "." & Clas_Pad_Pesq.Get_Table_Name(DirectCast(objControl, System.Windows.Forms.TextBox).Name.ToString), "`id` = " & Clas_Main.Set_Double_MySql(Convert.ToDouble(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0)))))
 
                             'DESCRICAO
-                            istrSQLTotal &= ", `ds_" & str_Tabela & "` = " & Clas_Main.Set_String_MySql_Id(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0), Clas_Main.GetValorCampoTabela("`descricao`", Clas_Main.Integracao.BD_Falcon & "." & Clas_Pad_Pesq.Get_Table_Name(DirectCast(objControl, System.Windows.Forms.TextBox).Name.ToString), "`id` = " & IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0)))
+                            istrSQLTotal &= ", `ds_" & str_Tabela & "` = " & Clas_Main.Set_String_MySql_Id(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0), Clas_Main.GetValorCampoTabela("`descricao`", Clas_Main.Integracao.BD_Falcon & "." & Clas_Pad_Pesq.Get_Table_Name(DirectCast(objControl, System.Windows.Forms.TextBox).Name.ToString), "`id` = " & Clas_Main.Set_Double_MySql(Convert.ToDouble(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0)))))
 
 
                         ElseIf str_Tabela.ToLower = "distribuidora" Then
 
                             'ANEXA O QUE ESTA NO TEXTO (ID)
-                            istrSQLTotal &= ", `id_" & str_Tabela & "` = " & IIf(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0) > 0, DirectCast(objControl, TextBox).Text, "NULL")
+                            istrSQLTotal &= ", `id_" & str_Tabela & "` = " & IIf(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0) > 0, Clas_Main.Set_Double_MySql(Convert.ToDouble(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0))), "NULL")
 
                             'SIGLA
-                            istrSQLTotal &= ", `sg_" & str_Tabela & "` = " & Clas_Main.Set_String_MySql_Id(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0), Clas_Main.GetValorCampoTabela("`sigla`", Clas_Main.Integracao.BD_Falcon & "." & Clas_Pad_Pesq.Get_Table_Name(DirectCast(objControl, System.Windows.Forms.TextBox).Name.ToString), "`id` = " & IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0)))
+                            istrSQLTotal &= ", `sg_" & str_Tabela & "` = " & Clas_Main.Set_String_MySql_Id(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0), Clas_Main.GetValorCampoTabela("`sigla`", Clas_Main.Integracao.BD_Falcon & "." & Clas_Pad_Pesq.Get_Table_Name(DirectCast(objControl, System.Windows.Forms.TextBox).Name.ToString), "`id` = " & Clas_Main.Set_Double_MySql(Convert.ToDouble(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0)))))
 
                             'DESCRICAO
-                            istrSQLTotal &= ", `ds_" & str_Tabela & "` = " & Clas_Main.Set_String_MySql_Id(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0), Clas_Main.GetValorCampoTabela("`descricao`", Clas_Main.Integracao.BD_Falcon & "." & Clas_Pad_Pesq.Get_Table_Name(DirectCast(objControl, System.Windows.Forms.TextBox).Name.ToString), "`id` = " & IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0)))
+                            istrSQLTotal &= ", `ds_" & str_Tabela & "` = " & Clas_Main.Set_String_MySql_Id(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0), Clas_Main.GetValorCampoTabela("`descricao`", Clas_Main.Integracao.BD_Falcon & "." & Clas_Pad_Pesq.Get_Table_Name(DirectCast(objControl, System.Windows.Forms.TextBox).Name.ToString), "`id` = " & Clas_Main.Set_Double_MySql(Convert.ToDouble(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0)))))
 
 
                         ElseIf str_Tabela.ToLower = "conjunto_eletrico" Then
 
                             'ANEXA O QUE ESTA NO TEXTO (ID)
-                            istrSQLTotal &= ", `id_" & str_Tabela & "` = " & IIf(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0) > 0, DirectCast(objControl, TextBox).Text, "NULL")
+                            istrSQLTotal &= ", `id_" & str_Tabela & "` = " & IIf(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0) > 0, Clas_Main.Set_Double_MySql(Convert.ToDouble(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0))), "NULL")
 
                             'SIGLA
-                            istrSQLTotal &= ", `sg_" & str_Tabela & "` = " & Clas_Main.Set_String_MySql_Id(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0), Clas_Main.GetValorCampoTabela("`sigla`", Clas_Main.Integracao.BD_Falcon & "." & Clas_Pad_Pesq.Get_Table_Name(DirectCast(objControl, System.Windows.Forms.TextBox).Name.ToString), "`id` = " & IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0)))
+                            istrSQLTotal &= ", `sg_" & str_Tabela & "` = " & Clas_Main.Set_String_MySql_Id(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0), Clas_Main.GetValorCampoTabela("`sigla`", Clas_Main.Integracao.BD_Falcon & "." & Clas_Pad_Pesq.Get_Table_Name(DirectCast(objControl, System.Windows.Forms.TextBox).Name.ToString), "`id` = " & Clas_Main.Set_Double_MySql(Convert.ToDouble(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0)))))
 
                             'DESCRICAO
-                            istrSQLTotal &= ", `ds_" & str_Tabela & "` = " & Clas_Main.Set_String_MySql_Id(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0), Clas_Main.GetValorCampoTabela("`descricao`", Clas_Main.Integracao.BD_Falcon & "." & Clas_Pad_Pesq.Get_Table_Name(DirectCast(objControl, System.Windows.Forms.TextBox).Name.ToString), "`id` = " & IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0)))
+                            istrSQLTotal &= ", `ds_" & str_Tabela & "` = " & Clas_Main.Set_String_MySql_Id(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0), Clas_Main.GetValorCampoTabela("`descricao`", Clas_Main.Integracao.BD_Falcon & "." & Clas_Pad_Pesq.Get_Table_Name(DirectCast(objControl, System.Windows.Forms.TextBox).Name.ToString), "`id` = " & Clas_Main.Set_Double_MySql(Convert.ToDouble(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0)))))
 
                         ElseIf str_Tabela.ToLower = "subestacao" Then
 
                             'ANEXA O QUE ESTA NO TEXTO (ID)
-                            istrSQLTotal &= ", `id_" & str_Tabela & "` = " & IIf(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0) > 0, DirectCast(objControl, TextBox).Text, "NULL")
+                            istrSQLTotal &= ", `id_" & str_Tabela & "` = " & IIf(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0) > 0, Clas_Main.Set_Double_MySql(Convert.ToDouble(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0))), "NULL")
 
                             'SIGLA
-                            istrSQLTotal &= ", `sg_" & str_Tabela & "` = " & Clas_Main.Set_String_MySql_Id(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0), Clas_Main.GetValorCampoTabela("`sigla`", Clas_Main.Integracao.BD_Falcon & "." & Clas_Pad_Pesq.Get_Table_Name(DirectCast(objControl, System.Windows.Forms.TextBox).Name.ToString), "`id` = " & IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0)))
+                            istrSQLTotal &= ", `sg_" & str_Tabela & "` = " & Clas_Main.Set_String_MySql_Id(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0), Clas_Main.GetValorCampoTabela("`sigla`", Clas_Main.Integracao.BD_Falcon & "." & Clas_Pad_Pesq.Get_Table_Name(DirectCast(objControl, System.Windows.Forms.TextBox).Name.ToString), "`id` = " & Clas_Main.Set_Double_MySql(Convert.ToDouble(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0)))))
 
                             'DESCRICAO
-                            istrSQLTotal &= ", `ds_" & str_Tabela & "` = " & Clas_Main.Set_String_MySql_Id(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0), Clas_Main.GetValorCampoTabela("`descricao`", Clas_Main.Integracao.BD_Falcon & "." & Clas_Pad_Pesq.Get_Table_Name(DirectCast(objControl, System.Windows.Forms.TextBox).Name.ToString), "`id` = " & IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0)))
+                            istrSQLTotal &= ", `ds_" & str_Tabela & "` = " & Clas_Main.Set_String_MySql_Id(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0), Clas_Main.GetValorCampoTabela("`descricao`", Clas_Main.Integracao.BD_Falcon & "." & Clas_Pad_Pesq.Get_Table_Name(DirectCast(objControl, System.Windows.Forms.TextBox).Name.ToString), "`id` = " & Clas_Main.Set_Double_MySql(Convert.ToDouble(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0)))))
 
                         ElseIf str_Tabela.ToLower = "alimentador" Then
 
                             'ANEXA O QUE ESTA NO TEXTO (ID)
-                            istrSQLTotal &= ", `id_" & str_Tabela & "` = " & IIf(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0) > 0, DirectCast(objControl, TextBox).Text, "NULL")
+                            istrSQLTotal &= ", `id_" & str_Tabela & "` = " & IIf(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0) > 0, Clas_Main.Set_Double_MySql(Convert.ToDouble(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0))), "NULL")
 
                             'SIGLA
-                            istrSQLTotal &= ", `sg_" & str_Tabela & "` = " & Clas_Main.Set_String_MySql_Id(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0), Clas_Main.GetValorCampoTabela("`sigla`", Clas_Main.Integracao.BD_Falcon & "." & Clas_Pad_Pesq.Get_Table_Name(DirectCast(objControl, System.Windows.Forms.TextBox).Name.ToString), "`id` = " & IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0)))
+                            istrSQLTotal &= ", `sg_" & str_Tabela & "` = " & Clas_Main.Set_String_MySql_Id(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0), Clas_Main.GetValorCampoTabela("`sigla`", Clas_Main.Integracao.BD_Falcon & "." & Clas_Pad_Pesq.Get_Table_Name(DirectCast(objControl, System.Windows.Forms.TextBox).Name.ToString), "`id` = " & Clas_Main.Set_Double_MySql(Convert.ToDouble(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0)))))
 
                             'DESCRICAO
-                            istrSQLTotal &= ", `ds_" & str_Tabela & "` = " & Clas_Main.Set_String_MySql_Id(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0), Clas_Main.GetValorCampoTabela("`descricao`", Clas_Main.Integracao.BD_Falcon & "." & Clas_Pad_Pesq.Get_Table_Name(DirectCast(objControl, System.Windows.Forms.TextBox).Name.ToString), "`id` = " & IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0)))
+                            istrSQLTotal &= ", `ds_" & str_Tabela & "` = " & Clas_Main.Set_String_MySql_Id(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0), Clas_Main.GetValorCampoTabela("`descricao`", Clas_Main.Integracao.BD_Falcon & "." & Clas_Pad_Pesq.Get_Table_Name(DirectCast(objControl, System.Windows.Forms.TextBox).Name.ToString), "`id` = " & Clas_Main.Set_Double_MySql(Convert.ToDouble(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0)))))
 
                         ElseIf str_Tabela.ToLower = "ponto_notavel" Then
 
                             'ANEXA O QUE ESTA NO TEXTO (ID)
-                            istrSQLTotal &= ", `id_" & str_Tabela & "` = " & IIf(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0) > 0, DirectCast(objControl, TextBox).Text, "NULL")
+                            istrSQLTotal &= ", `id_" & str_Tabela & "` = " & IIf(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0) > 0, Clas_Main.Set_Double_MySql(Convert.ToDouble(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0))), "NULL")
 
                             'SIGLA
-                            istrSQLTotal &= ", `sg_" & str_Tabela & "` = " & Clas_Main.Set_String_MySql_Id(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0), Clas_Main.GetValorCampoTabela("`sigla`", Clas_Main.Integracao.BD_Falcon & "." & Clas_Pad_Pesq.Get_Table_Name(DirectCast(objControl, System.Windows.Forms.TextBox).Name.ToString), "`id` = " & IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0)))
+                            istrSQLTotal &= ", `sg_" & str_Tabela & "` = " & Clas_Main.Set_String_MySql_Id(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0), Clas_Main.GetValorCampoTabela("`sigla`", Clas_Main.Integracao.BD_Falcon & "." & Clas_Pad_Pesq.Get_Table_Name(DirectCast(objControl, System.Windows.Forms.TextBox).Name.ToString), "`id` = " & Clas_Main.Set_Double_MySql(Convert.ToDouble(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0)))))
 
                             'DESCRICAO
-                            istrSQLTotal &= ", `ds_" & str_Tabela & "` = " & Clas_Main.Set_String_MySql_Id(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0), Clas_Main.GetValorCampoTabela("`descricao`", Clas_Main.Integracao.BD_Falcon & "." & Clas_Pad_Pesq.Get_Table_Name(DirectCast(objControl, System.Windows.Forms.TextBox).Name.ToString), "`id` = " & IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0)))
+                            istrSQLTotal &= ", `ds_" & str_Tabela & "` = " & Clas_Main.Set_String_MySql_Id(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0), Clas_Main.GetValorCampoTabela("`descricao`", Clas_Main.Integracao.BD_Falcon & "." & Clas_Pad_Pesq.Get_Table_Name(DirectCast(objControl, System.Windows.Forms.TextBox).Name.ToString), "`id` = " & Clas_Main.Set_Double_MySql(Convert.ToDouble(IIf(IsNumeric(DirectCast(objControl, TextBox).Text), DirectCast(objControl, TextBox).Text, 0)))))
 
                         End If
 
@@ -348,6 +348,7 @@ Partial Public Module Mod_Ordem_Servico
 
                 ' Exceptions without a provider error show the .NET message instead.
                 MessageBox.Show("Erro: " & ex.Message, Clas_Main.Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Clas_MySQL.Adodb_Connection.Execute("ROLLBACK") 'Desfaz as operações
 
             End If
 
