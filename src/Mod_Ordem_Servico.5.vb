@@ -58,14 +58,14 @@ Partial Public Module Mod_Ordem_Servico
                 ElseIf TypeOf Campo Is TextBox Then
 
                     If strNomeCampo.ToLower = "id_os" Then
-                        strSQL &= ", `" & strNomeCampo & "` = " & IIf(IIf(IsNumeric(CType(Campo, TextBox).Text) = True, CType(Campo, TextBox).Text, 0) > 0, CType(Campo, TextBox).Text, "NULL")
+                        strSQL &= ", `" & strNomeCampo & "` = " & IIf(IIf(IsNumeric(CType(Campo, TextBox).Text) = True, CType(Campo, TextBox).Text, 0) > 0, Set_Double_MySql(Convert.ToDouble(IIf(IsNumeric(CType(Campo, TextBox).Text) = True, CType(Campo, TextBox).Text, 0))), "NULL")
                     ElseIf strNomeCampo.ToLower = "id_os_sub" Then
-                        strSQL &= ", `" & strNomeCampo & "` = " & IIf(IIf(IsNumeric(CType(Campo, TextBox).Text) = True, CType(Campo, TextBox).Text, 0) > 0, CType(Campo, TextBox).Text, "NULL")
+                        strSQL &= ", `" & strNomeCampo & "` = " & IIf(IIf(IsNumeric(CType(Campo, TextBox).Text) = True, CType(Campo, TextBox).Text, 0) > 0, Set_Double_MySql(Convert.ToDouble(IIf(IsNumeric(CType(Campo, TextBox).Text) = True, CType(Campo, TextBox).Text, 0))), "NULL")
                     ElseIf strNomeCampo.ToLower = "id_tipo_motivo_liberar" Then
 
-                        strSQL &= ", `id" & strNomeCampo.Replace("id", "") & "` = " & IIf(IIf(IsNumeric(CType(Campo, TextBox).Text) = True, CType(Campo, TextBox).Text, 0) > 0, CType(Campo, TextBox).Text, "NULL")
+                        strSQL &= ", `id" & strNomeCampo.Replace("id", "") & "` = " & IIf(IIf(IsNumeric(CType(Campo, TextBox).Text) = True, CType(Campo, TextBox).Text, 0) > 0, Set_Double_MySql(Convert.ToDouble(IIf(IsNumeric(CType(Campo, TextBox).Text) = True, CType(Campo, TextBox).Text, 0))), "NULL")
 
-                        strSQL &= ", `ds" & strNomeCampo.Replace("id", "") & "` = " & Set_String_MySql_Id(IIf(IsNumeric(CType(Campo, TextBox).Text) = True, CType(Campo, TextBox).Text, 0), GetValorCampoTabela("`descricao`", Integracao.BD_Falcon & "." & Clas_Pad_Pesq.Get_Table_Name(CType(Campo, TextBox).Name.ToString), "`id` = " & IIf(IsNumeric(CType(Campo, TextBox).Text) = True, CType(Campo, TextBox).Text, 0)))
+                        strSQL &= ", `ds" & strNomeCampo.Replace("id", "") & "` = " & Set_String_MySql_Id(IIf(IsNumeric(CType(Campo, TextBox).Text) = True, CType(Campo, TextBox).Text, 0), GetValorCampoTabela("`descricao`", Integracao.BD_Falcon & "." & Clas_Pad_Pesq.Get_Table_Name(CType(Campo, TextBox).Name.ToString), "`id` = " & Set_Double_MySql(Convert.ToDouble(IIf(IsNumeric(CType(Campo, TextBox).Text) = True, CType(Campo, TextBox).Text, 0)))))
 
                     ElseIf strNomeCampo.ToLower = "observacao" Then
                         strSQL &= ", `" & strNomeCampo & "` = '" & Set_String_MySql(CType(Campo, TextBox).Text) & "'"
@@ -106,6 +106,7 @@ Partial Public Module Mod_Ordem_Servico
                 Adodb_Connection.Execute("ROLLBACK")
             Else
                 MessageBox.Show("Erro: " & ex.Message, Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Adodb_Connection.Execute("ROLLBACK")
             End If
 
             Return False
@@ -164,11 +165,11 @@ Partial Public Module Mod_Ordem_Servico
                 ElseIf TypeOf Campo Is TextBox Then
 
                     If strNomeCampo.ToLower = "id_os" Then
-                        strSQL &= ", `" & strNomeCampo & "` = " & IIf(IIf(IsNumeric(CType(Campo, TextBox).Text) = True, CType(Campo, TextBox).Text, 0) > 0, CType(Campo, TextBox).Text, "NULL")
+                        strSQL &= ", `" & strNomeCampo & "` = " & IIf(IIf(IsNumeric(CType(Campo, TextBox).Text) = True, CType(Campo, TextBox).Text, 0) > 0, Set_Double_MySql(Convert.ToDouble(IIf(IsNumeric(CType(Campo, TextBox).Text) = True, CType(Campo, TextBox).Text, 0))), "NULL")
                     ElseIf strNomeCampo.ToLower = "id_os_sub" Then
-                        strSQL &= ", `" & strNomeCampo & "` = " & IIf(IIf(IsNumeric(CType(Campo, TextBox).Text) = True, CType(Campo, TextBox).Text, 0) > 0, CType(Campo, TextBox).Text, "NULL")
+                        strSQL &= ", `" & strNomeCampo & "` = " & IIf(IIf(IsNumeric(CType(Campo, TextBox).Text) = True, CType(Campo, TextBox).Text, 0) > 0, Set_Double_MySql(Convert.ToDouble(IIf(IsNumeric(CType(Campo, TextBox).Text) = True, CType(Campo, TextBox).Text, 0))), "NULL")
                     ElseIf strNomeCampo.ToLower = "tempo_estimado" Then
-                        strSQL &= ", `" & strNomeCampo & "` = " & IIf(IIf(IsNumeric(CType(Campo, TextBox).Text) = True, CType(Campo, TextBox).Text, 0) > 0, CType(Campo, TextBox).Text, "NULL")
+                        strSQL &= ", `" & strNomeCampo & "` = " & IIf(IIf(IsNumeric(CType(Campo, TextBox).Text) = True, CType(Campo, TextBox).Text, 0) > 0, Set_Double_MySql(Convert.ToDouble(IIf(IsNumeric(CType(Campo, TextBox).Text) = True, CType(Campo, TextBox).Text, 0))), "NULL")
                     ElseIf strNomeCampo.ToLower = "observacao" Then
                         strSQL &= ", `" & strNomeCampo & "` = '" & Set_String_MySql(CType(Campo, TextBox).Text) & "'"
 
@@ -205,6 +206,7 @@ Partial Public Module Mod_Ordem_Servico
                 Adodb_Connection.Execute("ROLLBACK")
             Else
                 MessageBox.Show("Erro: " & ex.Message, Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Adodb_Connection.Execute("ROLLBACK")
             End If
 
             Return False
