@@ -230,6 +230,8 @@ Partial Public Module Mod_Ordem_Servico
 
                     MessageBox.Show("Erro: " & lExcep.Message, Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
+                    Adodb_Connection.Execute("ROLLBACK")
+
                 End If
 
             End With
@@ -565,6 +567,8 @@ Partial Public Module Mod_Ordem_Servico
                 Else
 
                     MessageBox.Show("Erro: " & lExcep.Message, Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
+
+                    Adodb_Connection.Execute("ROLLBACK")
 
                 End If
 
