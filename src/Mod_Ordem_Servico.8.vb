@@ -242,6 +242,9 @@ Partial Public Module Mod_Ordem_Servico
         Catch ex As Exception
             Return False
         Finally
+            If dtrConsulta IsNot Nothing AndAlso dtrConsulta.State = ADODB.ObjectStateEnum.adStateOpen Then
+                dtrConsulta.Close()
+            End If
             dtrConsulta = Nothing
         End Try
     End Function
@@ -332,7 +335,7 @@ Partial Public Module Mod_Ordem_Servico
                                     Optional ByVal pCriterio_Veiculo_Operacao As String = "")
         Load_Veiculo_ListView(plvw_Vw_Veiculo_Operacao_Em_Uso, _
                               pCriterio_Processo_Equipe & _
-                              IIf(pCriterio_Veiculo_Operacao.Trim <> "", " AND " & pCriterio_Veiculo_Operacao, ""))
+                              IIf(pCriterio_Veiculo_Operacao.Trim <> "", IIf(pCriterio_Processo_Equipe.Trim <> "", " AND ", "") & pCriterio_Veiculo_Operacao, ""))
     End Sub
 
     Public Sub Load_Veiculo_ListView(ByRef plvw_Veiculo As ListView, ByVal pCriterio As String)
