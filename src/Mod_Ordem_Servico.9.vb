@@ -190,9 +190,9 @@ Partial Public Module Mod_Ordem_Servico
             strSQL = "SELECT * FROM " & BD_Falcon & "." & istrTabela_Processo_Veiculo_Mov & " `pvm` "
             strSQL &= " WHERE `pvm`.`id_veiculo` = " & pId_Veiculo
             strSQL &= "  AND EXISTS (SELECT 1 FROM " & BD_Falcon & "." & istrTabela_Processo_Equipe_Vei & " `pev` WHERE `pev`.`id_veiculo` = `pvm`.`id_veiculo` AND `pev`.`situacao` = 1)"
-            ' Sorted by ascending id_processo_operacao and then descending id, so this picks the
-            ' newest movement of the lowest operation id, not the newest overall.
-            strSQL &= " ORDER BY `pvm`.`id_processo_operacao` ASC, `pvm`.`id` DESC LIMIT 0, 1"
+            ' Sorted by descending id, so this picks the newest movement overall, whatever its
+            ' operation.
+            strSQL &= " ORDER BY `pvm`.`id` DESC LIMIT 0, 1"
 
             With adoRst
                 If Query_Consult(strSQL, adoRst, True, True) Then
