@@ -199,8 +199,9 @@ Partial Public Module Mod_Query
             ' signals the error.
             Return False
         Finally
-            ' Drops the reference in every exit path. Closing happens only in the success path
-            ' above.
+            ' Drops the reference in every exit path. A recordset still open after a failure is
+            ' closed here first.
+            If TmpRecordSet IsNot Nothing AndAlso TmpRecordSet.State = ADODB.ObjectStateEnum.adStateOpen Then TmpRecordSet.Close()
             TmpRecordSet = Nothing
         End Try
 
