@@ -148,12 +148,12 @@ Partial Public Module Mod_Query
       With Clas_MySQL.Adodb_Connection
         If .Errors.Count > 0 Then
           MessageBox.Show("Erro: " & .Errors.Item(.Errors.Count - 1).Description.ToString, Clas_Main.Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
-          ' ROLLBACK is issued only when the connection reports an ADO error. An exception without
-          ' one shows its message and sends no rollback.
-          .Execute("ROLLBACK")
         Else
           MessageBox.Show("Erro: " & ex.Message, Clas_Main.Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End If
+        ' ROLLBACK is issued after the message, whether or not the connection reports an ADO
+        ' error.
+        .Execute("ROLLBACK")
       End With
       Upd_Eq_Transformer_Situation = False
     End Try
@@ -161,19 +161,18 @@ Partial Public Module Mod_Query
   Sub Create_Job_Upd_Eq_Transformer(Optional ByVal Id_Eq_Transformer As Double = 0)
     Dim Sql As String = String.Empty
     Try
-      ' The event name combines the table name, the current time to the second and the user id. A
-      ' second call by the same user within the same second reuses the name, CREATE EVENT rejects
-      ' it, and the Catch discards the error.
-      Sql = "CREATE DEFINER=`" & Clas_MySQL.MySql_User_Name.Replace("`", "") & "`@`%` EVENT `job_tup_" & CO_Table_Eq_Transformador.ToLower.Replace("`", "") & "_" & Format(Now, "yyyyMMddHHmmss") & "_" & Clas_Main.Usuario.Id & "` " &
+      ' The event name combines the table name, the current time to the second, the user id and
+      ' the equipment id. If CREATE EVENT fails, the Catch shows the error.
+      Sql = "CREATE DEFINER=`" & Clas_MySQL.MySql_User_Name.Replace("`", "") & "`@`%` EVENT `job_tup_" & CO_Table_Eq_Transformador.ToLower.Replace("`", "") & "_" & Format(Now, "yyyyMMddHHmmss") & "_" & Clas_Main.Usuario.Id & "_" & CLng(Id_Eq_Transformer) & "` " &
         "ON SCHEDULE AT CURRENT_TIMESTAMP + INTERVAL 2 SECOND " & vbNewLine &
         "DO BEGIN " & vbNewLine &
         "  CALL `upd_eq_transformer_dlo`(" & Id_Eq_Transformer & ");" & vbNewLine &
         "  CALL `upd_eq_transformer_type_install`(" & Id_Eq_Transformer & ");" & vbNewLine &
         "END;"
-      ' Any failure here is swallowed without a message.
+      ' Any failure here is shown in a message.
       Clas_MySQL.Adodb_Connection.Execute(Sql)
     Catch ex As Exception
-
+      MessageBox.Show("Erro: " & ex.Message, Clas_Main.Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
     End Try
   End Sub
 
