@@ -212,7 +212,7 @@ Partial Public Module Mod_Query
                & "EVENT `job_tup_" & _
                CO_Table_Eq_Seccionador.ToLower.Replace("`", "") _
                & "_" & Format(Now(), "yyyyMMddHHmmss") _
-               & "_" & Usuario.Id & "` ON SCHEDULE " _
+               & "_" & Usuario.Id & "_" & CLng(Id_Eq_Disconnector) & "` ON SCHEDULE " _
                & "AT CURRENT_TIMESTAMP + INTERVAL 2 SECOND " & vbCrLf _
                & "DO BEGIN " & vbCrLf _
                & "  CALL `upd_eq_disconnector_dlo`(" & Id_Eq_Disconnector & ");" & vbCrLf _
@@ -222,6 +222,8 @@ Partial Public Module Mod_Query
       Adodb_Connection.Execute(StrSQL)
       '----------------------------------------------------------------------------------------------------
     Catch Ex As Exception
+      '----------------------------------------------------------------------------------------------------
+      MessageBox.Show("Erro: " & Ex.Message, Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
       '----------------------------------------------------------------------------------------------------
     End Try
     '----------------------------------------------------------------------------------------------------
