@@ -50,6 +50,7 @@ Partial Public Module Mod_Query
         Dim _ReturnSaved As Integer = -1
 
         Dim Valid_Commit As Boolean = True
+        Dim _In_Transaction As Boolean = False
 
         Try
 
@@ -157,7 +158,7 @@ Partial Public Module Mod_Query
                         ''Acrescenta criterion clause adicional
                         If Criterion_Save.Trim.Length > 0 Then
                             If Microsoft.VisualBasic.Left(Criterion_Save.Trim, 5) = "WHERE" Then Criterion_Save = Criterion_Save.Replace("WHERE", "AND")
-                            Mount_sqlMajor &= Criterion_Save
+                            Mount_sqlMajor &= " " & Criterion_Save
                         End If
 
                         _Last_Insert_ID = Id
@@ -166,6 +167,7 @@ Partial Public Module Mod_Query
 
                     ''Ini. Transation
                     Adodb_Connection.Execute("START TRANSACTION")
+                    _In_Transaction = True
 
                     ''Executa Query Major
                     If Valid_Commit Then Adodb_Connection.Execute(Save_Complement & Mount_sqlMajor)
@@ -289,12 +291,13 @@ Partial Public Module Mod_Query
 
                     ''Commit
                     Adodb_Connection.Execute("COMMIT")
+                    _In_Transaction = False
 
                     ''Sves Images_Picture_Box and Image List in hdd
                     If Not Image_List Is Nothing And Not Combobox_Image_Key Is Nothing And Not Image_Field Is Nothing Then
 
                         For x As Integer = Image_Field.GetLowerBound(0) To Image_Field.GetUpperBound(0)
-                            Falcon_Sup.Mod_Hand.Save_Image_Image_List(_Last_Insert_ID, Image_List(x), DirectCast(Combobox_Image_Key, ComboBox).Items(DirectCast(Combobox_Image_Key, ComboBox).SelectedIndex).ToString, Image_Field(x), Table_Name, Schema_Name)
+                            Falcon_Sup.Mod_Hand.Save_Image_Image_List(_Last_Insert_ID, Image_List(x), Convert.ToString(DirectCast(Combobox_Image_Key, ComboBox).SelectedItem), Image_Field(x), Table_Name, Schema_Name)
                         Next
 
                     End If
@@ -359,6 +362,8 @@ Partial Public Module Mod_Query
 
                 Else
 
+                    If _In_Transaction Then Adodb_Connection.Execute("ROLLBACK")
+
                     MessageBox.Show("Erro: " & ex.Message, Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                 End If
@@ -412,7 +417,7 @@ Partial Public Module Mod_Query
 
                         Case "integer"
 
-                            Mount_sqlMajor &= IIf(Mount_sqlMajor.Trim <> "", ", ", "") & "`" & _Column_Name & "` = " & Convert.ToInt64(IIf(IsNumeric(DirectCast(x, TextBox).Text), DirectCast(x, TextBox).Text, 0))
+                            Mount_sqlMajor &= IIf(Mount_sqlMajor.Trim <> "", ", ", "") & "`" & _Column_Name & "` = " & Convert.ToInt64(Convert.ToDouble(IIf(IsNumeric(DirectCast(x, TextBox).Text), DirectCast(x, TextBox).Text, 0)))
 
                         Case "double"
 
@@ -428,12 +433,12 @@ Partial Public Module Mod_Query
 
                     If _Column_Name.ToLower = "imagem_key" Then
 
-                        Mount_sqlMajor &= IIf(Mount_sqlMajor.Trim <> "", ", ", "") & "`" & _Column_Name & "` = '" & Crypt(Set_String_MySql(DirectCast(x, ComboBox).Items(DirectCast(x, ComboBox).SelectedIndex).ToString, False)) & "'"
+                        Mount_sqlMajor &= IIf(Mount_sqlMajor.Trim <> "", ", ", "") & "`" & _Column_Name & "` = '" & Crypt(Set_String_MySql(Convert.ToString(DirectCast(x, ComboBox).SelectedItem), False)) & "'"
                         Cbx_Imagem_Key = DirectCast(x, ComboBox)
 
                     Else
 
-                        Mount_sqlMajor &= IIf(Mount_sqlMajor.Trim <> "", ", ", "") & "`" & _Column_Name & "` = '" & Set_String_MySql(DirectCast(x, ComboBox).Items(DirectCast(x, ComboBox).SelectedIndex).ToString, False) & "'"
+                        Mount_sqlMajor &= IIf(Mount_sqlMajor.Trim <> "", ", ", "") & "`" & _Column_Name & "` = '" & Set_String_MySql(Convert.ToString(DirectCast(x, ComboBox).SelectedItem), False) & "'"
 
                     End If
 
