@@ -562,12 +562,12 @@ Partial Public Module Mod_Query
                     '----------------------------------------------
                     ' ATUALIZA SITUACAO DO EQUIPAMENTO
                     '----------------------------------------------
-                    Result = Upd_Eq_Meterage_Situation(Id_Eq_Meterage, Mod_Business_Rules.Id_Eq_Meterage_Situation_Installed, Date_Value_Install, 0, False)
+                    Result = Upd_Eq_Meterage_Situation(Id_Eq_Meterage, Mod_Business_Rules.Id_Eq_Meterage_Situation_Installed, Date_Value_Install, 0, False) AndAlso Result
 
             End Select
 
-            ' In a replacement, Result holds only the outcome of the last status update, the one
-            ' for the installed meter. The earlier update for the removed meter is overwritten.
+            ' In a replacement, Result is True only when both status updates succeed, the one
+            ' for the removed meter and the one for the installed meter.
             Res = Result
 
         Catch ex As Exception
@@ -590,7 +590,7 @@ Partial Public Module Mod_Query
             Res = False
         End Try
 
-        ' False only after an exception or when the last status update reports failure. An
+        ' False only after an exception or when a status update reports failure. An
         ' Id_Situation that matches no case writes nothing and still returns True.
         Return Res
 
