@@ -269,11 +269,17 @@ Partial Public Module Mod_Query
             "  CALL upd_segment_medium_voltage_nickname_mod_01" & IIf(Id > 0, "(" & CStr(Id) & ")", "") & ";" & vbNewLine &
             "END;"
 
-            ' Any error here is discarded, so the caller receives no sign that the job was not
-            ' created.
+            ' Any error here is shown to the user, so a job that was not created does not pass
+            ' unnoticed.
             Adodb_Connection.Execute(SQL)
 
         Catch ex As Exception
+
+            If Adodb_Connection.Errors.Count > 0 Then
+                MessageBox.Show("Erro: " & Adodb_Connection.Errors.Item(Adodb_Connection.Errors.Count - 1).Description.ToString, Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Else
+                MessageBox.Show("Erro: " & ex.Message, Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            End If
 
         End Try
 
