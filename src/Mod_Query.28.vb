@@ -89,10 +89,9 @@ Partial Public Module Mod_Query
     Dim Query = String.Empty
 
     Try
-      ' The event name carries the time to the second and the user id, so the same user scheduling
-      ' twice within one second gets a duplicate name; CREATE then fails and the error is
-      ' swallowed below.
-      Query = "CREATE DEFINER=`" & Clas_MySQL.MySql_User_Name.Replace("`", "") & "`@`%` EVENT `job_tup_" & Clas_Objetos.CO_Table_Segmento_Media_Tensao.ToLower.Replace("`", "") & "_" & Format(Now, "yyyyMMddHHmmss") & "_" & Clas_Main.Usuario.Id & "` ON SCHEDULE AT CURRENT_TIMESTAMP + INTERVAL 2 SECOND " & vbCrLf &
+      ' The event name carries the time to the second, the user id and the segment id; a failure
+      ' is shown below.
+      Query = "CREATE DEFINER=`" & Clas_MySQL.MySql_User_Name.Replace("`", "") & "`@`%` EVENT `job_tup_" & Clas_Objetos.CO_Table_Segmento_Media_Tensao.ToLower.Replace("`", "") & "_" & Format(Now, "yyyyMMddHHmmss") & "_" & Clas_Main.Usuario.Id & "_" & CLng(Id_Segment_Medium_Voltage) & "` ON SCHEDULE AT CURRENT_TIMESTAMP + INTERVAL 2 SECOND " & vbCrLf &
               "DO BEGIN " & vbCrLf &
               "  CALL `upd_segment_medium_voltage_dlo`(" & Id_Segment_Medium_Voltage & ");" & vbCrLf &
               "  CALL `upd_segment_medium_voltage_type_install`(" & Id_Segment_Medium_Voltage & ");" & vbCrLf &
@@ -100,6 +99,7 @@ Partial Public Module Mod_Query
 
       Clas_MySQL.Adodb_Connection.Execute(Query)
     Catch ex As Exception
+      MessageBox.Show("Erro: " & ex.Message, Clas_Main.Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
     End Try
   End Sub
 
