@@ -255,7 +255,7 @@ Partial Public Module Mod_Query
                 If Criterion_Save.Trim.Length > 0 Then
                     If Microsoft.VisualBasic.Left(Criterion_Save.Trim, 5) = "WHERE" Then Criterion_Save = Criterion_Save.Replace("WHERE", "AND")
 
-                    Sql_Manager &= Criterion_Save
+                    Sql_Manager &= IIf(Microsoft.VisualBasic.Left(Criterion_Save.Trim, 3) <> "AND", " AND ", " ") & Criterion_Save.Trim
                 End If
 
                 Adodb_Connection.Execute(Sql_Manager)
@@ -321,7 +321,7 @@ Partial Public Module Mod_Query
                                          Table_Name,
                                 "`id` = " & Id & IIf(Criterion_Exclude.Trim.Length > 0, _
                                                      IIf(Microsoft.VisualBasic.Left(Criterion_Exclude.Trim, 3) <> "AND", _
-                                                         " AND ", "") & Criterion_Exclude, _
+                                                         " AND ", " ") & Criterion_Exclude, _
                                                      ""), _
                                          Schema_Name) Then
 
@@ -338,7 +338,7 @@ Partial Public Module Mod_Query
                             sql_Excluir = "DELETE FROM `" & Schema_Name.Replace("`", "") & "`.`" & Table_Name.Replace("`", "") & "` WHERE `id` = " & Id
 
                             If Criterion_Exclude.Trim.Length > 0 Then sql_Excluir &= IIf(Microsoft.VisualBasic.Left(Criterion_Exclude.Trim, 3) <> "AND", _
-                                                                                         " AND ", "") & Criterion_Exclude.Trim
+                                                                                         " AND ", " ") & Criterion_Exclude.Trim
 
                             Adodb_Connection.Execute(sql_Excluir)
                             Adodb_Connection.Execute("COMMIT")
@@ -376,7 +376,7 @@ Partial Public Module Mod_Query
                                 sql_Excluir = "UPDATE " & Schema_Name.Replace("`", "") & "." & Table_Name.Replace("`", "") & " SET `ativo` = 0 WHERE `id` = " & Id
 
                                 If Criterion_Exclude.Trim.Length > 0 Then sql_Excluir &= IIf(Microsoft.VisualBasic.Left(Criterion_Exclude.Trim, 3) <> "AND", _
-                                                                                             " AND ", "") & Criterion_Exclude.Trim
+                                                                                             " AND ", " ") & Criterion_Exclude.Trim
 
                                 Adodb_Connection.Execute(sql_Excluir)
                                 Adodb_Connection.Execute("COMMIT")
