@@ -15,10 +15,12 @@ Partial Public Module Mod_Query
     ''' <returns>True para executado com sucesso.</returns>
     Public Function Divide_Segmento_Media_Tensao(ByVal Id_Segmento_Media_Tensao As Double, ByVal New_Id_Ponto_Notavel As Double) As Boolean
 
+        Dim Rst As New ADODB.Recordset
+        Dim In_Transaction As Boolean = False
+
         Try
             Dim New_Segment_Medium_Voltage As Double = 0.0
             Dim Sql As String = String.Empty
-            Dim Rst As New ADODB.Recordset
             Dim S_Nox As Double = 0.0
             Dim S_Noy As Double = 0.0
             Dim F_Nox As Double = 0.0
@@ -102,7 +104,7 @@ Partial Public Module Mod_Query
                 With Rst
                     If .State = 1 Then
                         ' When the segment is not found or the query fails, nothing is written and
-                        ' the function still returns True. Only an exception returns False.
+                        ' the function returns False.
                         If .RecordCount > 0 Then
 
                             Vl_X1 = IIf(IsDBNull(.Fields("x1").Value), "", .Fields("x1").Value)
@@ -149,8 +151,8 @@ Partial Public Module Mod_Query
 
                             ' Each part's share is its difference over the total, 5/15 and 10/15
                             ' in the example. If both end points have equal sums, Distance_Total
-                            ' is 0 and Double division yields Infinity or NaN instead of throwing,
-                            ' so the lengths and weights below carry that value.
+                            ' is 0 and the function returns False before writing anything.
+                            If Distance_Total = 0 Then Return False
                             F_Vl_Total_Length_1 = Distance_1 / Distance_Total
                             F_Vl_Total_Length_2 = Distance_2 / Distance_Total
 
@@ -198,6 +200,8 @@ Partial Public Module Mod_Query
                                   ")"
 
                             ' Grava o novo segmento
+                            Clas_MySQL.Adodb_Connection.Execute("START TRANSACTION")
+                            In_Transaction = True
                             Clas_MySQL.Adodb_Connection.Execute(Sql)
                             ' Resgata o ultimo Id
                             New_Segment_Medium_Voltage = Mod_Hand.Get_Last_Insert_ID(Clas_Objetos.CO_Table_Segmento_Media_Tensao, "")
@@ -261,22 +265,13 @@ Partial Public Module Mod_Query
                             Sql = "UPDATE `" & Clas_Main.Integracao.BD_Falcon.Replace("`", "") & "`.`" & Clas_Objetos.CO_Table_Segmento_Media_Tensao.Replace("`", "") & "` SET " & _
                                   "  `s_nox` = " & Clas_Main.Set_Double_MySql(New_Notable_Point_X) & _
                                   ", `s_noy` = " & Clas_Main.Set_Double_MySql(New_Notable_Point_Y) & _
-                                  ", `vl_comprimento` = " & Clas_Main.Set_Double_MySql(Ajust_Vl_Length_2) & _
-                                  ", `vl_total_comprimento` = " & Clas_Main.Set_Double_MySql(Vl_Total_Length_2) & _
-                                  ", `vl_total_kg_fase` = " & Clas_Main.Set_Double_MySql(Vl_Total_Kg_Phase_2) & _
-                                  ", `vl_total_kg_neutro` = " & Clas_Main.Set_Double_MySql(Vl_Total_Kg_Neutral_2) & _
+                                  ", `vl_comprimento` = " & Clas_Main.Set_Double_MySql(IIf(Way = 1, Ajust_Vl_Length_1, Ajust_Vl_Length_2)) & _
+                                  ", `vl_total_comprimento` = " & Clas_Main.Set_Double_MySql(IIf(Way = 1, Vl_Total_Length_1, Vl_Total_Length_2)) & _
+                                  ", `vl_total_kg_fase` = " & Clas_Main.Set_Double_MySql(IIf(Way = 1, Vl_Total_Kg_Phase_1, Vl_Total_Kg_Phase_2)) & _
+                                  ", `vl_total_kg_neutro` = " & Clas_Main.Set_Double_MySql(IIf(Way = 1, Vl_Total_Kg_Neutral_1, Vl_Total_Kg_Neutral_2)) & _
                                   " WHERE `id` = " & New_Segment_Medium_Voltage
                             Clas_MySQL.Adodb_Connection.Execute(Sql)
                             '.END
-
-
-                            If New_Segment_Medium_Voltage > 0.0 Then
-
-                                ' Follow-up jobs are queued for the new segment as "New" and for
-                                ' the original as "Old", each after that segment's own updates.
-                                Call Create_Job_Segment_Medium_Voltage(New_Segment_Medium_Voltage, "New")
-
-                            End If
 
                             ' Altera o segmento original
                             'BEGIN
@@ -303,13 +298,24 @@ Partial Public Module Mod_Query
                             Sql = "UPDATE `" & Clas_Main.Integracao.BD_Falcon.Replace("`", "") & "`.`" & Clas_Objetos.CO_Table_Segmento_Media_Tensao.Replace("`", "") & "` SET " & _
                                   "  `f_nox` = " & Clas_Main.Set_Double_MySql(New_Notable_Point_X) & _
                                   ", `f_noy` = " & Clas_Main.Set_Double_MySql(New_Notable_Point_Y) & _
-                                  ", `vl_comprimento` = " & Clas_Main.Set_Double_MySql(Ajust_Vl_Length_1) & _
-                                  ", `vl_total_comprimento` = " & Clas_Main.Set_Double_MySql(Vl_Total_Length_1) & _
-                                  ", `vl_total_kg_fase` = " & Clas_Main.Set_Double_MySql(Vl_Total_Kg_Phase_1) & _
-                                  ", `vl_total_kg_neutro` = " & Clas_Main.Set_Double_MySql(Vl_Total_Kg_Neutral_1) & _
+                                  ", `vl_comprimento` = " & Clas_Main.Set_Double_MySql(IIf(Way = 1, Ajust_Vl_Length_2, Ajust_Vl_Length_1)) & _
+                                  ", `vl_total_comprimento` = " & Clas_Main.Set_Double_MySql(IIf(Way = 1, Vl_Total_Length_2, Vl_Total_Length_1)) & _
+                                  ", `vl_total_kg_fase` = " & Clas_Main.Set_Double_MySql(IIf(Way = 1, Vl_Total_Kg_Phase_2, Vl_Total_Kg_Phase_1)) & _
+                                  ", `vl_total_kg_neutro` = " & Clas_Main.Set_Double_MySql(IIf(Way = 1, Vl_Total_Kg_Neutral_2, Vl_Total_Kg_Neutral_1)) & _
                                   " WHERE `id` = " & Id_Segmento_Media_Tensao
                             Clas_MySQL.Adodb_Connection.Execute(Sql)
                             '.END
+                            Clas_MySQL.Adodb_Connection.Execute("COMMIT")
+                            In_Transaction = False
+
+                            ' Follow-up jobs are queued for the new segment as "New" and for the
+                            ' original as "Old" only after the commit, as CREATE EVENT would commit
+                            ' the open transaction.
+                            If New_Segment_Medium_Voltage > 0.0 Then
+
+                                Call Create_Job_Segment_Medium_Voltage(New_Segment_Medium_Voltage, "New")
+
+                            End If
 
                             If Id_Segmento_Media_Tensao > 0.0 Then
 
@@ -317,6 +323,8 @@ Partial Public Module Mod_Query
 
 
                             End If
+
+                            Return True
 
 
                         End If
@@ -327,13 +335,15 @@ Partial Public Module Mod_Query
             End If
 
 
-            ' This method opens no transaction, so statements that ran before an exception stay
-            ' applied even though False is returned.
-            Return True
+            Return False
 
         Catch ex As Exception
 
+            ' The statements from the copy on run in one transaction, undone here.
+            If In_Transaction Then Clas_MySQL.Adodb_Connection.Execute("ROLLBACK")
             Return False
+        Finally
+            If Rst.State = 1 Then Rst.Close()
         End Try
 
     End Function
