@@ -53,11 +53,11 @@ Partial Public Module Mod_Query
 
             Select Case Id_Situation
 
-                Case Mod_Business_Rules.Id_Segment_Medium_Voltage_Situation_Installed
+                Case Mod_Business_Rules.Id_Segment_Lower_Voltage_Situation_Installed
                     _Sql &= ", `t1`.`dt_instalacao` = '" & Falcon_Sup.Clas_Main.Set_Date_MySql(Date_Value, False) & "'" & vbCrLf &
                             ", `t3`.`dt_imobilizacao` = '" & Falcon_Sup.Clas_Main.Set_Date_MySql(Date_Value, False) & "'" & vbCrLf
 
-                Case Mod_Business_Rules.Id_Segment_Medium_Voltage_Situation_Retired
+                Case Mod_Business_Rules.Id_Segment_Lower_Voltage_Situation_Retired
                     _Sql &= ", `t1`.`dt_retirado` = '" & Falcon_Sup.Clas_Main.Set_Date_MySql(Date_Value, False) & "'" & vbCrLf &
                             ", `t3`.`dt_desativacao` = '" & Falcon_Sup.Clas_Main.Set_Date_MySql(Date_Value, False) & "'" & vbCrLf
 
@@ -92,18 +92,19 @@ Partial Public Module Mod_Query
 
             ' The event name is made unique by the current second, the user id and the optional
             ' alias. If the same user creates two jobs with the same alias within one second, the
-            ' second CREATE EVENT fails. That failure is swallowed below.
+            ' second CREATE EVENT fails. That failure is shown below.
             Sql = "CREATE DEFINER=`" & Falcon_Sup.Clas_MySQL.MySql_User_Name.Replace("`", "") & "`@`%` EVENT `job_tup_" & Clas_Objetos.CO_Table_Segmento_Baixa_Tensao.ToLower.Replace("`", "") & "_" & Format(Now, "yyyyMMddHHmmss") & "_" & Falcon_Sup.Clas_Main.Usuario.Id & IIf(Alias_Execute.Trim.Length > 0, "_" & Alias_Execute.Replace("`", ""), "") & "`" &
                   " ON SCHEDULE AT CURRENT_TIMESTAMP + INTERVAL 2 SECOND " & vbCrLf &
                   "DO BEGIN " & vbCrLf &
                   "  CALL upd_segment_lower_voltage_nickname_mod_01" & IIf(Id > 0, "(" & Id & ")", "") & ";" & vbCrLf &
                   "END;"
 
-            ' Any failure, including a name clash, is swallowed. The caller gets no signal that
-            ' the job was not scheduled.
+            ' Any failure, including a name clash, is shown to the user.
             Falcon_Sup.Clas_MySQL.Adodb_Connection.Execute(Sql)
 
         Catch __Erro As Exception
+
+            MessageBox.Show("Erro: " & __Erro.Message, Falcon_Sup.Clas_Main.Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
         End Try
 
@@ -229,7 +230,7 @@ Partial Public Module Mod_Query
 
         Try
 
-            Sql = "CREATE DEFINER=`" & Falcon_Sup.Clas_MySQL.MySql_User_Name.Replace("`", "") & "`@`%` EVENT `job_tup_" & Clas_Objetos.CO_Table_Segmento_Baixa_Tensao.ToLower.Replace("`", "") & "_" & Format(Now, "yyyyMMddHHmmss") & "_" & Falcon_Sup.Clas_Main.Usuario.Id & "` ON SCHEDULE AT CURRENT_TIMESTAMP + INTERVAL 2 SECOND " & vbCrLf &
+            Sql = "CREATE DEFINER=`" & Falcon_Sup.Clas_MySQL.MySql_User_Name.Replace("`", "") & "`@`%` EVENT `job_tup_" & Clas_Objetos.CO_Table_Segmento_Baixa_Tensao.ToLower.Replace("`", "") & "_" & Format(Now, "yyyyMMddHHmmss") & "_" & Falcon_Sup.Clas_Main.Usuario.Id & "_" & CLng(Id_Segment_Lower_Voltage) & "` ON SCHEDULE AT CURRENT_TIMESTAMP + INTERVAL 2 SECOND " & vbCrLf &
                   "DO BEGIN " & vbCrLf &
                   "  CALL `upd_segment_lower_voltage_dlo`(" & Id_Segment_Lower_Voltage & ");" & vbCrLf &
                   "  CALL `upd_segment_lower_voltage_type_install`(" & Id_Segment_Lower_Voltage & ");" & vbCrLf &
@@ -238,6 +239,8 @@ Partial Public Module Mod_Query
             Falcon_Sup.Clas_MySQL.Adodb_Connection.Execute(Sql)
 
         Catch __Erro As Exception
+
+            MessageBox.Show("Erro: " & __Erro.Message, Falcon_Sup.Clas_Main.Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
         End Try
 
