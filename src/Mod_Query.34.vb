@@ -172,7 +172,9 @@ Partial Public Module Mod_Query
             ' error from a missing row.
             Return False
         Finally
-            ' Runs on every path. The recordset reference is dropped here, after any Close above.
+            ' Runs on every path. A recordset still open is closed here, then the reference is
+            ' dropped.
+            If Rs IsNot Nothing AndAlso Rs.State = 1 Then Rs.Close()
             Rs = Nothing
         End Try
     End Function
