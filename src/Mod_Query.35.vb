@@ -9,7 +9,7 @@ Partial Public Module Mod_Query
                                                  ByVal New_Id_Ponto_Notavel As Double) As Boolean
         ' Splits segment Id_Segmento_Baixa_Tensao at point New_Id_Ponto_Notavel. The original row
         ' keeps its id and is cut to one part. A copy of it, with its _dlo and _pat rows, becomes
-        ' the other part. Returns False only when an exception is thrown.
+        ' the other part. Returns False when nothing was split.
         Dim Id As Double = 0
         Dim Query As String = String.Empty
         Dim Resultado As New ADODB.Recordset
@@ -58,6 +58,7 @@ Partial Public Module Mod_Query
         Dim Bu_id_ponto_notavel_1 As String = String.Empty
         Dim Bu_id_ponto_notavel_2 As String = String.Empty
         Dim Bu_id_ponto_notavel_n As String = String.Empty
+        Dim Em_Transacao As Boolean = False
         Try
 
             ' Column lists are read from the live schema, so the copies below follow the table
@@ -93,7 +94,7 @@ Partial Public Module Mod_Query
                   & " WHERE `id` = " & Id_Segmento_Baixa_Tensao
 
             ' When the query fails, or the segment is missing or the recordset is not open,
-            ' nothing is written and the function still returns True.
+            ' nothing is written and the function returns False.
             If Clas_MySQL.Query_Consult(Query, Resultado, True, True) Then
                 With Resultado
                     If .State = 1 Then
@@ -175,8 +176,9 @@ Partial Public Module Mod_Query
                             ' (point 1), 60 (point 2) and 30 (new point) give 50, 20 and 30, so
                             ' the ratios are 0.4 and 0.6. The two ratios add to 1 only when the
                             ' new point's sum lies between the two end sums. If both ends have the
-                            ' same sum, u_lado1 is 0 and Double division gives Infinity or NaN
-                            ' instead of raising an exception.
+                            ' same sum, u_lado1 is 0 and the function returns False before anything
+                            ' is written.
+                            If u_lado1 = 0 Then Return False
                             w_raio = u_lado2 / u_lado1
                             bu_angulo_cos = v_raio / u_lado1
 
@@ -238,6 +240,8 @@ Partial Public Module Mod_Query
                                   & "   FROM `" & Clas_Main.Integracao.BD_Falcon.Replace("`", "") _
                                   & "`.`" & Clas_Objetos.CO_Table_Segmento_Baixa_Tensao.Replace("`", "") _
                                   & "`  WHERE `id` = " & Id_Segmento_Baixa_Tensao & ")"
+                            Clas_MySQL.Adodb_Connection.Execute("START TRANSACTION")
+                            Em_Transacao = True
                             Clas_MySQL.Adodb_Connection.Execute(Query)
 
                             ' Read directly after the insert, before any other insert, so it
@@ -300,25 +304,19 @@ Partial Public Module Mod_Query
                             Clas_MySQL.Adodb_Connection.Execute(Query)
 
                             ' The copy starts at the new point (s coordinates) and takes the
-                            ' second length, which comes from the distance between point 2 and the
-                            ' new point.
+                            ' length of the part it spans, between the new point and the point
+                            ' kept at its other end.
                             Query = "UPDATE `" & Clas_Main.Integracao.BD_Falcon.Replace("`", "") _
                                     & "`.`" & Clas_Objetos.CO_Table_Segmento_Baixa_Tensao.Replace("`", "") _
                                     & "` SET " _
                                     & "  `s_nox` = " & Clas_Main.Set_Double_MySql(r_nox_n) _
                                     & ", `s_noy` = " & Clas_Main.Set_Double_MySql(r_noy_n) _
-                                    & ", `vl_comprimento` = " & Clas_Main.Set_Double_MySql(Comprimento_Total2) _
-                                    & ", `vl_total_comprimento` = " & Clas_Main.Set_Double_MySql(Comprimento_Total_Trecho_Opcao2) _
-                                    & ", `vl_total_kg_fase` = " & Clas_Main.Set_Double_MySql(Quilometro_Total_Condutor_Fase2) _
-                                    & ", `vl_total_kg_neutro` = " & Clas_Main.Set_Double_MySql(Quilometro_Total_Condutor_Neutro2) _
+                                    & ", `vl_comprimento` = " & Clas_Main.Set_Double_MySql(IIf(DeltaX1 = 1, Comprimento_Total, Comprimento_Total2)) _
+                                    & ", `vl_total_comprimento` = " & Clas_Main.Set_Double_MySql(IIf(DeltaX1 = 1, Comprimento_Total_Trecho_Opcao1, Comprimento_Total_Trecho_Opcao2)) _
+                                    & ", `vl_total_kg_fase` = " & Clas_Main.Set_Double_MySql(IIf(DeltaX1 = 1, Quilometro_Total_Condutor_Fase, Quilometro_Total_Condutor_Fase2)) _
+                                    & ", `vl_total_kg_neutro` = " & Clas_Main.Set_Double_MySql(IIf(DeltaX1 = 1, Quilometro_Total_Condutor_Neutro, Quilometro_Total_Condutor_Neutro2)) _
                                     & " WHERE `id` = " & Id
                             Clas_MySQL.Adodb_Connection.Execute(Query)
-
-                            ' The "New" job is queued only after the copy's geometry and totals
-                            ' are written.
-                            If Id > 0 Then
-                                Create_Job_Segment_Lower_Voltage(Id, "New")
-                            End If
 
                             ' On the original, the f-matched point column is replaced with the new
                             ' point, mirroring the choice made for the copy.
@@ -350,23 +348,32 @@ Partial Public Module Mod_Query
                             Clas_MySQL.Adodb_Connection.Execute(Query)
 
                             ' The original now ends at the new point (f coordinates) and takes the
-                            ' first length, which comes from the distance between point 1 and the
-                            ' new point.
+                            ' length of the part it spans, between the new point and the point
+                            ' kept at its other end.
                             Query = "UPDATE `" & Clas_Main.Integracao.BD_Falcon.Replace("`", "") _
                                     & "`.`" & Clas_Objetos.CO_Table_Segmento_Baixa_Tensao.Replace("`", "") _
                                     & "` SET " _
                                     & "  `f_nox` = " & Clas_Main.Set_Double_MySql(r_nox_n) _
                                     & ", `f_noy` = " & Clas_Main.Set_Double_MySql(r_noy_n) _
-                                    & ", `vl_comprimento` = " & Clas_Main.Set_Double_MySql(Comprimento_Total) _
-                                    & ", `vl_total_comprimento` = " & Clas_Main.Set_Double_MySql(Comprimento_Total_Trecho_Opcao1) _
-                                    & ", `vl_total_kg_fase` = " & Clas_Main.Set_Double_MySql(Quilometro_Total_Condutor_Fase) _
-                                    & ", `vl_total_kg_neutro` = " & Clas_Main.Set_Double_MySql(Quilometro_Total_Condutor_Neutro) _
+                                    & ", `vl_comprimento` = " & Clas_Main.Set_Double_MySql(IIf(DeltaX1 = 1, Comprimento_Total2, Comprimento_Total)) _
+                                    & ", `vl_total_comprimento` = " & Clas_Main.Set_Double_MySql(IIf(DeltaX1 = 1, Comprimento_Total_Trecho_Opcao2, Comprimento_Total_Trecho_Opcao1)) _
+                                    & ", `vl_total_kg_fase` = " & Clas_Main.Set_Double_MySql(IIf(DeltaX1 = 1, Quilometro_Total_Condutor_Fase2, Quilometro_Total_Condutor_Fase)) _
+                                    & ", `vl_total_kg_neutro` = " & Clas_Main.Set_Double_MySql(IIf(DeltaX1 = 1, Quilometro_Total_Condutor_Neutro2, Quilometro_Total_Condutor_Neutro)) _
                                     & " WHERE `id` = " & Id_Segmento_Baixa_Tensao
                             Clas_MySQL.Adodb_Connection.Execute(Query)
+                            Clas_MySQL.Adodb_Connection.Execute("COMMIT")
+                            Em_Transacao = False
 
+                            ' The jobs are queued only after the commit, as CREATE EVENT would
+                            ' commit the open transaction.
+                            If Id > 0 Then
+                                Create_Job_Segment_Lower_Voltage(Id, "New")
+                            End If
                             If (Id_Segmento_Baixa_Tensao > 0) Then
                                 Create_Job_Segment_Lower_Voltage(Id_Segmento_Baixa_Tensao, "Old")
                             End If
+
+                            Return True
 
                         End If
                         ' Closed only when the recordset was open.
@@ -375,10 +382,15 @@ Partial Public Module Mod_Query
                 End With
             End If
 
-            Return True
+            Return False
 
         Catch ex As Exception
+            If Em_Transacao Then
+                Clas_MySQL.Adodb_Connection.Execute("ROLLBACK")
+            End If
             Return False
+        Finally
+            If Resultado.State = 1 Then Resultado.Close()
         End Try
 
     End Function
