@@ -165,7 +165,10 @@ Partial Public Module Mod_Query
 
         Catch Ex As Exception
 
-            ' Failures are silently ignored and the caller gets no signal.
+            ' Failures are reported to the user with a message.
+            MessageBox.Show("Erro: " & Ex.Message, _
+                            Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
+
             Exit Sub
 
             '
