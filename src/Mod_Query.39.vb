@@ -124,6 +124,7 @@ Partial Public Module Mod_Query
                                     Clas_Main.Default_MessageBox_System,
                                     MessageBoxButtons.OK,
                                     MessageBoxIcon.Error)
+                    .Execute("ROLLBACK")
                 End If
             End With
             Return False
