@@ -21,13 +21,13 @@ Partial Public Module Mod_Query
                     SQL_Texto = "UPDATE `" & Schema_Name.Replace("`", "") & "`.`" & Table_Name.Replace("`", "") & "` SET `padrao` = 0 WHERE `padrao` = 1 AND `id` <> " & Id
                     If Criterion_Save.Trim.Length > 0 Then
                         If Left(Criterion_Save.Trim, 5) = "WHERE" Then Criterion_Save = Criterion_Save.Replace("WHERE", "AND")
-                        SQL_Texto &= Criterion_Save
+                        SQL_Texto &= " " & Criterion_Save
                     End If
                     Adodb_Connection.Execute(SQL_Texto)
                     SQL_Texto = "UPDATE `" & Schema_Name.Replace("`", "") & "`.`" & Table_Name.Replace("`", "") & "` SET `padrao` = 1 WHERE `id` = " & Id
                     If Criterion_Save.Trim.Length > 0 Then
                         If Left(Criterion_Save.Trim, 5) = "WHERE" Then Criterion_Save = Criterion_Save.Replace("WHERE", "AND")
-                        SQL_Texto &= Criterion_Save
+                        SQL_Texto &= " " & Criterion_Save
                     End If
                     Adodb_Connection.Execute(SQL_Texto)
                     Adodb_Connection.Execute("COMMIT")
@@ -93,6 +93,7 @@ Partial Public Module Mod_Query
                                     If TypeOf Ctrl_Item Is DateTimePicker Then
                                         If Field_Name.ToLower = "dt_cadastro" Then
                                             Field_Value_Date = IIf(IsDBNull(.Fields("dt_cadastro").Value), "1900-01-01", .Fields("dt_cadastro").Value)
+                                            DirectCast(Ctrl_Item, DateTimePicker).Value = Field_Value_Date
                                         Else
                                             DirectCast(Ctrl_Item, DateTimePicker).Value = IIf(IsDBNull(.Fields(Field_Name).Value), "1900-01-01", .Fields(Field_Name).Value)
                                         End If
@@ -155,6 +156,7 @@ Partial Public Module Mod_Query
             MessageBox.Show("Erro: " & ex.Message, Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
             Return -1
         Finally
+            If Recordset_Temporary IsNot Nothing AndAlso Recordset_Temporary.State = ADODB.ObjectStateEnum.adStateOpen Then Recordset_Temporary.Close()
             Recordset_Temporary = Nothing
             Frm_Aguarde.Close()
             Frm_Aguarde = Nothing
