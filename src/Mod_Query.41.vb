@@ -227,11 +227,12 @@ Partial Public Module Mod_Query
 
         Try
 
-            ' The event name includes the user identifier, so each user has at most one such event
-            ' pending. Creating it again before the previous one has run and been dropped fails,
+            ' The event name includes the user identifier and the client Id, so each user has at
+            ' most one such event pending per client. Creating it again for the same client before
+            ' the previous one has run and been dropped fails,
             ' because an event with that name already exists. Events run only while the MySQL
             ' event scheduler is on, and with the privileges of the DEFINER account.
-            Sql = "CREATE DEFINER=`" & MySql_User_Name.Replace("`", "") & "`@`%` EVENT `job_tup_cp_" & Usuario.Identify & "` ON SCHEDULE AT CURRENT_TIMESTAMP + INTERVAL 2 SECOND " & vbNewLine & _
+            Sql = "CREATE DEFINER=`" & MySql_User_Name.Replace("`", "") & "`@`%` EVENT `job_tup_cp_" & Usuario.Identify & "_" & Id & "` ON SCHEDULE AT CURRENT_TIMESTAMP + INTERVAL 2 SECOND " & vbNewLine & _
                   "DO BEGIN " & vbNewLine
 
             ' The same Id keys both the pending row and the LinkCenter `uc` row, so the two ids
@@ -281,7 +282,7 @@ Partial Public Module Mod_Query
 
         Try
 
-            Sql = "CREATE DEFINER=`" & MySql_User_Name.Replace("`", "") & "`@`%` EVENT `job_tup_cpl_" & Usuario.Identify & "` ON SCHEDULE AT CURRENT_TIMESTAMP + INTERVAL 2 SECOND " & vbNewLine & _
+            Sql = "CREATE DEFINER=`" & MySql_User_Name.Replace("`", "") & "`@`%` EVENT `job_tup_cpl_" & Usuario.Identify & "_" & Id & "` ON SCHEDULE AT CURRENT_TIMESTAMP + INTERVAL 2 SECOND " & vbNewLine & _
                   "DO BEGIN " & vbNewLine
 
             ' The pending row is matched on Id plus Id_Seq_Fatd. The `uc` update below uses Id
@@ -329,7 +330,7 @@ Partial Public Module Mod_Query
 
         Try
 
-            Sql = "CREATE DEFINER=`" & MySql_User_Name.Replace("`", "") & "`@`%` EVENT `job_tup_cpo_" & Usuario.Identify & "` ON SCHEDULE AT CURRENT_TIMESTAMP + INTERVAL 2 SECOND " & vbNewLine & _
+            Sql = "CREATE DEFINER=`" & MySql_User_Name.Replace("`", "") & "`@`%` EVENT `job_tup_cpo_" & Usuario.Identify & "_" & Id & "` ON SCHEDULE AT CURRENT_TIMESTAMP + INTERVAL 2 SECOND " & vbNewLine & _
                   "DO BEGIN " & vbNewLine
 
             Sql &= "  UPDATE `" & Integracao.BD_Falcon.Replace("`", "") & "`.`" & Clas_Objetos.CO_Table_Clientes_Pendentes_Outros.Replace("`", "") & "` SET `verifica` = 1 WHERE `id` = " & Id & " AND `id_seq_fatd` = " & Id_Seq_Fatd & ";"
@@ -373,7 +374,7 @@ Partial Public Module Mod_Query
 
         Try
 
-            Sql = "CREATE DEFINER=`" & MySql_User_Name.Replace("`", "") & "`@`%` EVENT `job_tup_cpc_" & Usuario.Identify & "` ON SCHEDULE AT CURRENT_TIMESTAMP + INTERVAL 2 SECOND " & vbNewLine & _
+            Sql = "CREATE DEFINER=`" & MySql_User_Name.Replace("`", "") & "`@`%` EVENT `job_tup_cpc_" & Usuario.Identify & "_" & Id & "` ON SCHEDULE AT CURRENT_TIMESTAMP + INTERVAL 2 SECOND " & vbNewLine & _
                   "DO BEGIN " & vbNewLine
 
             Sql &= "  UPDATE `" & Integracao.BD_Falcon.Replace("`", "") & "`.`" & Clas_Objetos.CO_Table_Clientes_Pendentes_Troca.Replace("`", "") & "` SET `verifica` = 1 WHERE `id` = " & Id & " AND `id_seq_fatd` = " & Id_Seq_Fatd & " AND `id_seq_sub_fatd` = " & Id_Seq_Sub_Fatd & ";"
@@ -416,7 +417,7 @@ Partial Public Module Mod_Query
 
         Try
 
-            Sql = "CREATE DEFINER=`" & MySql_User_Name.Replace("`", "") & "`@`%` EVENT `job_tup_crp_" & Usuario.Identify & "` ON SCHEDULE AT CURRENT_TIMESTAMP + INTERVAL 2 SECOND " & vbNewLine & _
+            Sql = "CREATE DEFINER=`" & MySql_User_Name.Replace("`", "") & "`@`%` EVENT `job_tup_crp_" & Usuario.Identify & "_" & Id & "` ON SCHEDULE AT CURRENT_TIMESTAMP + INTERVAL 2 SECOND " & vbNewLine & _
                   "DO BEGIN " & vbNewLine
 
             Sql &= "  UPDATE `" & Integracao.BD_Falcon.Replace("`", "") & "`.`" & Clas_Objetos.CO_Table_Clientes_Ramal_Pendentes.Replace("`", "") & "` SET `verifica` = 1 WHERE `id` = " & Id & " AND `id_seq_fatd` = " & Id_Seq_Fatd & ";"
@@ -467,7 +468,7 @@ Partial Public Module Mod_Query
 
         Try
 
-            Sql = "CREATE DEFINER=`" & MySql_User_Name.Replace("`", "") & "`@`%` EVENT `job_tup_cmp_" & Usuario.Identify & "` ON SCHEDULE AT CURRENT_TIMESTAMP + INTERVAL 2 SECOND " & vbNewLine & _
+            Sql = "CREATE DEFINER=`" & MySql_User_Name.Replace("`", "") & "`@`%` EVENT `job_tup_cmp_" & Usuario.Identify & "_" & Id & "` ON SCHEDULE AT CURRENT_TIMESTAMP + INTERVAL 2 SECOND " & vbNewLine & _
                   "DO BEGIN " & vbNewLine
 
             ' The row is matched on Id, both meter ids and an exact `dt_movimento`. Dt_Moviment
