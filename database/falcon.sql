@@ -359,8 +359,6 @@ CREATE TABLE `cnf_user_obj_pip` (
   `id` int(11) NOT NULL AUTO_INCREMENT,
   `id_tipo_eq_partida_iluminacao` int(11) DEFAULT NULL,
   `id_tipo_lampada` int(11) DEFAULT NULL,
-  `id_tipo_compensador_reativo` int(11) DEFAULT NULL,
-  `id_tipo_unidade` int(11) DEFAULT NULL,
   `arq_simb_atv` varchar(120) DEFAULT NULL,
   PRIMARY KEY (`id`)
 );
@@ -382,6 +380,14 @@ CREATE TABLE `cnf_user_obj_pnt` (
 CREATE TABLE `cnf_user_obj_ppt` (
   `id` int(11) NOT NULL AUTO_INCREMENT,
   `id_pn_estrutura_protecao` int(11) DEFAULT NULL,
+  `arq_simb_atv` varchar(120) DEFAULT NULL,
+  PRIMARY KEY (`id`)
+);
+
+CREATE TABLE `cnf_user_obj_ucr` (
+  `id` int(11) NOT NULL AUTO_INCREMENT,
+  `id_tipo_compensador_reativo` int(11) DEFAULT NULL,
+  `id_tipo_unidade` int(11) DEFAULT NULL,
   `arq_simb_atv` varchar(120) DEFAULT NULL,
   PRIMARY KEY (`id`)
 );

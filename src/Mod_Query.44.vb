@@ -256,7 +256,7 @@ Partial Public Module Mod_Query
                                                             ByVal Id_Tipo_Unidade As Long) As String
         ' Both the compensator type and the unit type must match one row for its file to be used.
         Return CStr(Mod_Hand.Get_Value_Field_Table("`arq_simb_atv`",
-                                "`cnf_user_obj_pip`",
+                                "`cnf_user_obj_ucr`",
                                 "`id_tipo_compensador_reativo` = " & Id_Tipo_Compensador_Reativo & " AND" &
                                 " `id_tipo_unidade` = " & Id_Tipo_Unidade, "Capacitor.svg",
                                 Clas_Main.Integracao.BD_Falcon, False, False))

@@ -195,7 +195,7 @@ Public Class MapTests
     Public Sub Symbol_Files_Of_Units_Are_Written_From_Their_Own_Settings()
         Db.Exec("DELETE FROM `falcon`.`cnf_user_obj_ure` WHERE `id_tipo_unidade` = 95")
         Db.Exec("DELETE FROM `falcon`.`cnf_user_obj_usc` WHERE `id_tipo_unidade` = 95")
-        Db.Exec("DELETE FROM `falcon`.`cnf_user_obj_pip` WHERE `id_tipo_unidade` = 95")
+        Db.Exec("DELETE FROM `falcon`.`cnf_user_obj_ucr` WHERE `id_tipo_unidade` = 95")
         Db.Exec("DELETE FROM `falcon`.`cnf_user_obj_utr` WHERE `id_tipo_unidade_transformador` = 95")
         For Each T As String In {"un_regulador", "un_seccionador", "un_compensador_reativo", "un_transformador"}
             Db.Exec("DELETE FROM `falcon`.`" & T & "` WHERE `id` = 9501")
@@ -203,7 +203,7 @@ Public Class MapTests
         Db.Exec("DELETE FROM `falcon`.`eq_transformador` WHERE `id_un_transformador` = 9501")
         Db.Exec("INSERT INTO `falcon`.`cnf_user_obj_ure` (`id_tipo_unidade`, `arq_simb_atv`) VALUES (95, 'Regulador 95.svg')")
         Db.Exec("INSERT INTO `falcon`.`cnf_user_obj_usc` (`id_tipo_unidade`, `arq_simb_atv`) VALUES (95, 'Chave 95.svg')")
-        Db.Exec("INSERT INTO `falcon`.`cnf_user_obj_pip` (`id_tipo_compensador_reativo`, `id_tipo_unidade`, `arq_simb_atv`) VALUES (3, 95, 'Banco 3.svg')")
+        Db.Exec("INSERT INTO `falcon`.`cnf_user_obj_ucr` (`id_tipo_compensador_reativo`, `id_tipo_unidade`, `arq_simb_atv`) VALUES (3, 95, 'Banco 3.svg')")
         Db.Exec("INSERT INTO `falcon`.`cnf_user_obj_utr` (`id_tipo_unidade_transformador`, `id_tipo_posto_transformacao`, `cia`, `equipamento`, `arq_simb_atv`) VALUES (95, 2, 1, 1, 'Trafo d''Ávila.svg')")
         Db.Exec("INSERT INTO `falcon`.`un_regulador` (`id`, `id_tipo_unidade`) VALUES (9501, 95)")
         Db.Exec("INSERT INTO `falcon`.`un_seccionador` (`id`, `id_tipo_unidade`) VALUES (9501, 95)")
