@@ -272,6 +272,7 @@ Partial Public Module Mod_Query
             ' from an empty table.
             MessageBox.Show("Erro: " & ex.Message, Clas_Main.Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
+            If _Rst IsNot Nothing AndAlso _Rst.State = 1 Then _Rst.Close()
             _Rst = Nothing
         End Try
     End Sub
@@ -329,6 +330,7 @@ Partial Public Module Mod_Query
             ' Errors are shown in a message box and swallowed, like in Load_ListView_Single.
             MessageBox.Show("Erro: " & ex.Message, Clas_Main.Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
+            If _Rst IsNot Nothing AndAlso _Rst.State = 1 Then _Rst.Close()
             _Rst = Nothing
         End Try
     End Sub
