@@ -149,6 +149,7 @@ Partial Public Module Mod_Query
         Catch ex As Exception
             MessageBox.Show("Erro: " & ex.Message, Clas_Main.Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
+            If rs IsNot Nothing AndAlso rs.State = 1 Then rs.Close()
             rs = Nothing
         End Try
 
@@ -189,6 +190,7 @@ Partial Public Module Mod_Query
                                     If TypeOf ctrl Is DateTimePicker Then
                                         If Field_Name.ToLower = "dt_cadastro" Then
                                             Date_Test = IIf(IsDBNull(.Fields("dt_cadastro").Value), "1900-01-01", .Fields("dt_cadastro").Value)
+                                            DirectCast(ctrl, DateTimePicker).Value = Date_Test
                                         Else
                                             DirectCast(ctrl, DateTimePicker).Value = IIf(IsDBNull(.Fields(Field_Name).Value), "1900-01-01", .Fields(Field_Name).Value)
                                         End If
@@ -248,6 +250,7 @@ Partial Public Module Mod_Query
         Catch ex As Exception
             MessageBox.Show("Erro: " & ex.Message, Clas_Main.Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
+            If rs IsNot Nothing AndAlso rs.State = 1 Then rs.Close()
             rs = Nothing
         End Try
 
@@ -274,6 +277,7 @@ Partial Public Module Mod_Query
             End If
 
         Catch ex As Exception
+            MessageBox.Show("Erro: " & ex.Message, Clas_Main.Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
     End Sub
