@@ -35,7 +35,7 @@ Partial Public Module Mod_Query
                                 _Id_Cnf_Layer = IIf(IsDBNull(.Fields("id_cnf_layer").Value), 0, .Fields("id_cnf_layer").Value)
                                 ' Only t1 columns are selected, so ds_cnf_layer must be a column
                                 ' of the rules table itself, or the field lookup fails.
-                                _Ds_Cnf_Layer = IIf(IsDBNull(.Fields("ds_cnf_layer").Value), 0, .Fields("ds_cnf_layer").Value)
+                                _Ds_Cnf_Layer = IIf(IsDBNull(.Fields("ds_cnf_layer").Value), "", .Fields("ds_cnf_layer").Value)
 
                                 ' Rows are appended to the list emptied above.
                                 With Clas_Objetos.Layer_Rules
@@ -72,9 +72,9 @@ Partial Public Module Mod_Query
                             Do While Not .EOF
                                 _Id = IIf(IsDBNull(.Fields("id").Value), 0, .Fields("id").Value)
                                 _Id_Cnf_Layer = IIf(IsDBNull(.Fields("id_cnf_layer").Value), 0, .Fields("id_cnf_layer").Value)
-                                _Ds_Cnf_Layer = IIf(IsDBNull(.Fields("ds_cnf_layer").Value), 0, .Fields("ds_cnf_layer").Value)
+                                _Ds_Cnf_Layer = IIf(IsDBNull(.Fields("ds_cnf_layer").Value), "", .Fields("ds_cnf_layer").Value)
                                 _Id_Cnf_Layer_Rules = IIf(IsDBNull(.Fields("id_cnf_layer_rules").Value), 0, .Fields("id_cnf_layer_rules").Value)
-                                _Ds_Cnf_Layer_Rules = IIf(IsDBNull(.Fields("ds_cnf_layer_rules").Value), 0, .Fields("ds_cnf_layer_rules").Value)
+                                _Ds_Cnf_Layer_Rules = IIf(IsDBNull(.Fields("ds_cnf_layer_rules").Value), "", .Fields("ds_cnf_layer_rules").Value)
                                 _Column_Name = IIf(IsDBNull(.Fields("column_name").Value), "", .Fields("column_name").Value)
                                 _Id_Column_Name = IIf(IsDBNull(.Fields("id_column_name").Value), 0, .Fields("id_column_name").Value)
                                 _Math_Operator = IIf(IsDBNull(.Fields("operador").Value), "", .Fields("operador").Value)
@@ -101,6 +101,7 @@ Partial Public Module Mod_Query
         Finally
             ' There is no Catch block, so query or conversion errors reach the caller. Rows loaded
             ' before the error stay in the lists.
+            If Rs IsNot Nothing AndAlso Rs.State = ADODB.ObjectStateEnum.adStateOpen Then Rs.Close()
             Rs = Nothing
         End Try
     End Sub
