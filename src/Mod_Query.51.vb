@@ -92,9 +92,9 @@ Partial Public Module Mod_Query
                             Do Until .EOF
                                 _VId_Lay = IIf(IsDBNull(.Fields("id").Value), 0, .Fields("id").Value)
                                 _VId_Dsh = IIf(IsDBNull(.Fields("id_cnf_layer").Value), 0, .Fields("id_cnf_layer").Value)
-                                _VDs_Lay = IIf(IsDBNull(.Fields("ds_cnf_layer").Value), 0, .Fields("ds_cnf_layer").Value)
+                                _VDs_Lay = IIf(IsDBNull(.Fields("ds_cnf_layer").Value), "", .Fields("ds_cnf_layer").Value)
                                 _VId_Rule = IIf(IsDBNull(.Fields("id_cnf_layer_rules").Value), 0, .Fields("id_cnf_layer_rules").Value)
-                                _VDs_Ru = IIf(IsDBNull(.Fields("ds_cnf_layer_rules").Value), 0, .Fields("ds_cnf_layer_rules").Value)
+                                _VDs_Ru = IIf(IsDBNull(.Fields("ds_cnf_layer_rules").Value), "", .Fields("ds_cnf_layer_rules").Value)
                                 _VScale_Min = IIf(IsDBNull(.Fields("minscale").Value), 0, .Fields("minscale").Value)
                                 _VScale_Max = IIf(IsDBNull(.Fields("maxscale").Value), 0, .Fields("maxscale").Value)
                                 _VZoom_Min = IIf(IsDBNull(.Fields("minzoom").Value), 0, .Fields("minzoom").Value)
@@ -179,8 +179,9 @@ Partial Public Module Mod_Query
                 End With
             End If
         Finally
-            ' Only the reference is dropped here; a recordset left open by an exception is not
-            ' closed in this block.
+            ' A recordset left open by an exception is closed here, and then the reference is
+            ' dropped.
+            If _MRec IsNot Nothing AndAlso _MRec.State = 1 Then _MRec.Close()
             _MRec = Nothing
         End Try
     End Sub
