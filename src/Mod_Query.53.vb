@@ -58,6 +58,8 @@ Partial Public Module Mod_Query
                     ' The LIKE matches the number as text, so 123 also matches a description
                     ' holding 1234.
                     Sql &= "(`t1`.`id_os` = " & Sequence_Os & " OR `t1`.`descricao` LIKE '%" & Sequence_Os & "%')" & IIf(Id_Report > 0 And Other, " AND `t1`.`id` <> " & Id_Report, "")
+                Else
+                    Sql &= "1 = 0"
                 End If
 
                 'Executa o comando SQL
