@@ -50,6 +50,8 @@ Partial Public Module Mod_Query
                     Sql &= "(`t1`.`sequencia_os` = " & Sequence_Os & " OR `t1`.`descricao` LIKE '%" & Sequence_Os & "%')" & IIf((Id_Out > 0) And (Other = True), " AND `t1`.`id` <> " & Id_Out, "")
                 ElseIf (Protocol > 0) And (Sub_Protocol > 0) Then
                     Sql &= "`t1`.`protocolo` = " & Protocol & " AND `t1`.`sub_protocolo` = " & Sub_Protocol
+                Else
+                    Sql &= "1 = 0"
                 End If
                 If Clas_MySQL.Query_Consult(Sql, Rst, True, True) Then
                     With Rst
@@ -228,7 +230,7 @@ Partial Public Module Mod_Query
                                                     Z_Qdt = Quantidade_Origem
                                                 End If
                                                 Vl_Total_Kg = Z_Qdt
-                                                Vl_Total_Comprimento = Z_Qdt / Vl_Fator_Conversao_Fase
+                                                Vl_Total_Comprimento = If(Vl_Fator_Conversao_Fase <> 0, Z_Qdt / Vl_Fator_Conversao_Fase, 0)
                                             Else
                                                 ' Units other than MT and KG get zero totals.
                                                 Vl_Total_Kg = 0
