@@ -101,7 +101,7 @@ Partial Public Module Mod_Query
                                                 ' With KG the length is the weight divided by the
                                                 ' factor, e.g. 50 kg with a factor of 0.5 gives 100
                                                 ' m.
-                                                Vl_Total_Comprimento = Qt_Out / Vl_Fator_Conversao
+                                                Vl_Total_Comprimento = If(Vl_Fator_Conversao <> 0, Qt_Out / Vl_Fator_Conversao, 0)
                                             Else
                                                 Vl_Total_KG = 0
                                                 Vl_Total_Comprimento = 0
@@ -182,7 +182,10 @@ Partial Public Module Mod_Query
             Sg_Eq_Medidor = Get_Value_Field_Table("`sigla`", "`" & Clas_Objetos.CO_Table_Eq_Medidor.Replace("`", ""), "`id` = " & Id_Eq_Medidor, "", "", False, False)
             Ds_Eq_Medidor = Get_Value_Field_Table("`descricao`", "`" & Clas_Objetos.CO_Table_Eq_Medidor.Replace("`", ""), "`id` = " & Id_Eq_Medidor, "", "", False, False)
         Catch Exc As Exception
-
+            With Clas_MySQL.Adodb_Connection
+                If .Errors.Count > 0 Then MessageBox.Show("Erro: " & .Errors(.Errors.Count - 1).Description.ToString, Clas_Main.Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                If .Errors.Count <= 0 Then MessageBox.Show("Erro: " & Exc.Message, Clas_Main.Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            End With
         End Try
     End Sub
     '''<summary>
