@@ -95,7 +95,6 @@ Partial Public Module Mod_Query
             Space(5) & ", `t2`.`ds_ponto_notavel` = `t3`.`descricao`" & vbNewLine & _
             Space(5) & Set_User_Table_Name("", "`t1`") & vbNewLine & _
             Space(5) & Set_User_Table_Name("", "`t2`") & vbNewLine & _
-            Space(5) & Set_User_Table_Name("", "`t3`") & vbNewLine & _
             Space(1) & "WHERE `t2`.`id` = `t1`.`id`" & vbNewLine & _
             Space(3) & "AND `t2`.`" & Clas_Objetos.CO_Column_Id_Ponto_Notavel.Replace("`", "") & "` = " & Id_Notable_Point_Old & vbNewLine & _
             Space(3) & "AND `t3`.`id` = " & Id_Notable_Point_New & ";"
