@@ -123,7 +123,7 @@ Partial Public Module Mod_Query
             End If
             ' Without a table name or a positive ID there is nothing to copy, and no statement is
             ' run.
-            If Not (Parameters_Prj.Table_Name IsNot Nothing And Parameters_Prj.Id_Table > 0) Then
+            If Not (Not String.IsNullOrEmpty(Parameters_Prj.Table_Name) And Parameters_Prj.Id_Table > 0) Then
                 Exit Sub
             End If
 
