@@ -178,11 +178,10 @@ Partial Public Module Mod_Query
         Try
             ' Backticks are stripped from the user and table names before they are wrapped, so a
             ' name stored with or without quotes gives exactly one pair. The event name carries a
-            ' 14-digit timestamp and the user id, so a second call by the same user within the
-            ' same second collides, CREATE fails and the error is swallowed.
+            ' 14-digit timestamp, the user id and the point id; a failure is shown to the user.
             _Query = "CREATE DEFINER=`" & MySql_User_Name.Replace("`", "") & "`@`%` EVENT `job_tup_" &
                      CO_Table_Ponto_Notavel.ToLower.Replace("`", "") & "_" &
-                     Format(Now(), "yyyyMMddHHmmss") & "_" & Usuario.Id & "` ON SCHEDULE AT CURRENT_TIMESTAMP + INTERVAL 2 SECOND " & vbCrLf &
+                     Format(Now(), "yyyyMMddHHmmss") & "_" & Usuario.Id & "_" & CLng(Id) & "` ON SCHEDULE AT CURRENT_TIMESTAMP + INTERVAL 2 SECOND " & vbCrLf &
                      "DO BEGIN " & vbCrLf &
                      "  CALL upd_notable_point_nickname_mod_01" & IIf(Id > 0, "(" & Id & ")", "") & ";" & vbCrLf &
                      "END;"
@@ -191,6 +190,7 @@ Partial Public Module Mod_Query
             Adodb_Connection.Execute(_Query)
 
         Catch ex As Exception
+            MessageBox.Show("Erro: " & ex.Message, Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
         End Try
 
