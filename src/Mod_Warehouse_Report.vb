@@ -64,16 +64,15 @@ Public Module Mod_Warehouse_Report
                             End If
                             If Id_Material_Neutral > 0 Then
                                 '-- Válido existe o cógigo do material no laudo
-                                bln_IsValid_Mtrl = IsValid_Id_Material_Report(Id_Material_Neutral, DataGridView_Owner)
-                                If Not bln_IsValid_Mtrl Then Call Set_Message(Message_Code_Neutral(str_Local))
+                                If Not IsValid_Id_Material_Report(Id_Material_Neutral, DataGridView_Owner) Then Call Set_Message(Message_Code_Neutral(str_Local)) Else bln_IsValid_Mtrl = True
 
                             End If
                         End If
                     End If
 
                     ' In the branch where phase and neutral differ and both are set, this flag
-                    ' holds the result of the last code check, which is the neutral one. That
-                    ' result alone decides whether quantities are compared.
+                    ' is True when either code was found. A code that was not found gives a
+                    ' quantity of 0, so its comparison is skipped.
                     If bln_IsValid_Mtrl Then
                         If Id_Material_Phase = Id_Material_Neutral Then
                             '-- Pego a quantidade do material no laudo
@@ -168,8 +167,7 @@ Public Module Mod_Warehouse_Report
                             End If
                             If Id_Material_Neutral > 0 Then
                                 '-- Válido existe o cógigo do material no laudo
-                                bln_IsValid_Mtrl = IsValid_Id_Material_Report(Id_Report, Id_Material_Neutral)
-                                If Not bln_IsValid_Mtrl Then Call Set_Message(Message_Code_Neutral(str_Local))
+                                If Not IsValid_Id_Material_Report(Id_Report, Id_Material_Neutral) Then Call Set_Message(Message_Code_Neutral(str_Local)) Else bln_IsValid_Mtrl = True
 
                             End If
                         End If
@@ -419,7 +417,7 @@ Public Module Mod_Warehouse_Report
 
                     If Clas_MySQL.Query_Consult(str_Cmd_Sql, rst_Recordset, True, True) Then
                         With rst_Recordset
-                            If .State = 1 Then
+                            If .State = 1 AndAlso Not .EOF Then
                                 Dt_Retired = IIf(IsDBNull(.Fields("dt_movimento").Value), Nothing, .Fields("dt_movimento").Value)
                                 Sequence_Os = IIf(IsDBNull(.Fields("id_seq_fatd").Value), 0, .Fields("id_seq_fatd").Value)
                                 Protocol = IIf(IsDBNull(.Fields("id_os_fatd").Value), 0, .Fields("id_os_fatd").Value)
@@ -452,6 +450,7 @@ Public Module Mod_Warehouse_Report
         Catch ex As Exception
             ' Any failure also returns an empty string, so callers cannot tell an error apart from
             ' a missing motive.
+            If rst_Recordset IsNot Nothing AndAlso rst_Recordset.State = 1 Then rst_Recordset.Close()
             Get_Text_Conductor_Technical_Report = String.Empty
         End Try
 
