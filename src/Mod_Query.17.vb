@@ -101,14 +101,14 @@ Partial Public Module Mod_Query
   End Function
   ''' <summary>
   ''' Schedules a one-time MySQL event that runs both procedures about 2 seconds later. The event
-  ''' name carries the time to the second plus the user id. A second call in the same second fails,
-  ''' and that error is discarded.
+  ''' name carries the time to the second, the user id and the equipment id. A failure is shown
+  ''' in a message.
   ''' </summary>
   Public Sub Create_Job_Upd_Eq_Regulator(Optional Id_Eq_Regulator As Double = 0)
     Dim sql As String = String.Empty
     Try
       sql = "CREATE DEFINER=`" & MySql_User_Name.Replace("`", "") & "`@`%` EVENT `" &
-        "job_tup_" & CO_Table_Eq_Regulador.ToLower.Replace("`", "") & "_" & Format(Now, "yyyyMMddHHmmss") & "_" & Usuario.Id & "" &
+        "job_tup_" & CO_Table_Eq_Regulador.ToLower.Replace("`", "") & "_" & Format(Now, "yyyyMMddHHmmss") & "_" & Usuario.Id & "_" & CLng(Id_Eq_Regulator) &
         "` ON SCHEDULE AT CURRENT_TIMESTAMP + INTERVAL 2 SECOND " & vbNewLine &
         "DO BEGIN " & vbNewLine &
         "  CALL `upd_eq_regulator_dlo`(" & Id_Eq_Regulator & ");" & vbNewLine &
@@ -116,6 +116,7 @@ Partial Public Module Mod_Query
         "END;"
       Adodb_Connection.Execute(sql)
     Catch ex As Exception
+      MessageBox.Show("Erro: " & ex.Message, Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
     End Try
   End Sub
 End Module

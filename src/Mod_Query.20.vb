@@ -12,10 +12,10 @@ Partial Public Module Mod_Query
 
         Try
 
-            ' The event name is unique per user per second, so a second call in the same second
-            ' fails to be created and the catch drops it.
+            ' The event name is unique per user, second and equipment. A failure is shown in a
+            ' message.
             Cmd_Nam = "CREATE DEFINER=`" & Clas_MySQL.MySql_User_Name.Replace("`", "") & "`@`%` " & _
-               "EVENT `job_tup_" & Clas_Objetos.CO_Table_Eq_Compensador_Reativo.ToLower.Replace("`", "") & "_" & Format(Now(), "yyyyMMddHHmmss") & "_" & Clas_Main.Usuario.Id & "` " & _
+               "EVENT `job_tup_" & Clas_Objetos.CO_Table_Eq_Compensador_Reativo.ToLower.Replace("`", "") & "_" & Format(Now(), "yyyyMMddHHmmss") & "_" & Clas_Main.Usuario.Id & "_" & CLng(Id_Eq_Compensator_Reactive) & "` " & _
               "ON SCHEDULE AT CURRENT_TIMESTAMP + INTERVAL 2 SECOND " & vbNewLine & _
               "DO BEGIN " & vbNewLine & _
               "  CALL `upd_eq_compensator_reactive_dlo`(" & Id_Eq_Compensator_Reactive & ");" & vbNewLine & _
@@ -27,6 +27,8 @@ Partial Public Module Mod_Query
 
 
         Catch EX As Exception
+
+            MessageBox.Show("Erro: " & EX.Message, Clas_Main.Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
         End Try
 
