@@ -32,10 +32,10 @@ Partial Public Module Mod_Query
     Public Sub Upd_Clients_Pending_Disable(ByVal Id As Double, ByVal Id_Meterage As Long, ByVal Id_Call_Extension As Long, ByVal Dt_Moviment As Date)
         Dim Sql_App As String = String.Empty
         Try
-            ' The event name is fixed per Usuario.Identify, so a second call within the two
-            ' seconds fails because an event of that name already exists. Backticks are stripped
-            ' so the names cannot end the quoted identifier.
-            Sql_App = "CREATE DEFINER=`" & MySql_User_Name.Replace("`", "") & "`@`%` EVENT `job_tup_cpd_" & Usuario.Identify & "` ON SCHEDULE AT CURRENT_TIMESTAMP + INTERVAL 2 SECOND " & vbNewLine & "DO BEGIN " & vbNewLine
+            ' The event name is fixed per Usuario.Identify and client Id, so a second call for the
+            ' same client within the two seconds fails because an event of that name already
+            ' exists. Backticks are stripped so the names cannot end the quoted identifier.
+            Sql_App = "CREATE DEFINER=`" & MySql_User_Name.Replace("`", "") & "`@`%` EVENT `job_tup_cpd_" & Usuario.Identify & "_" & Id & "` ON SCHEDULE AT CURRENT_TIMESTAMP + INTERVAL 2 SECOND " & vbNewLine & "DO BEGIN " & vbNewLine
             ' The schema is named explicitly so the update does not depend on the default database
             ' the event runs under.
             Sql_App = Sql_App & "  UPDATE `" & Integracao.BD_Falcon.Replace("`", "") & "`.`" & CO_Table_Clientes_Pendentes_Desativacao.Replace("`", "") & "` SET `verifica` = 1 WHERE `id` = " & Id & " AND `id_eq_medidor` = " & Id_Meterage & " AND `id_ramal_ligacao` = " & Id_Call_Extension & " AND `dt_movimento` = '" & Set_Date_MySql(Dt_Moviment, True) & "';"
