@@ -203,7 +203,7 @@ Trata_Erro:
             Adodb_Connection.Execute(Query)
             '
         Catch ex As Exception
-            '
+            MessageBox.Show("Erro: " & ex.Message, Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
         '
     End Sub

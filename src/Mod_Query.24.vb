@@ -491,12 +491,11 @@ Partial Public Module Mod_Query
                      "  CALL upd_eq_medidor_tipo_instalacao;" & vbNewLine &
                      "END;"
 
-            ' The empty Catch discards any failure, so callers get no signal when the event was
-            ' not created.
+            ' A failure is shown in a message.
             Call Clas_MySQL.Adodb_Connection.Execute(Strcmd)
 
         Catch ex As Exception
-
+            MessageBox.Show("Erro: " & ex.Message, Clas_Main.Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
     End Sub
