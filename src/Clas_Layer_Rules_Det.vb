@@ -38,16 +38,14 @@ Public Class Clas_Layer_Rules_Det
     ''' </summary>
     ''' <param name="Id_Cnf_Layer">Id de la capa</param>
     ''' <param name="Id_Cnf_Layer_Rules">Id de la regla</param>
-    ''' <returns>Nombre de columna, o "0" si no existe</returns>
+    ''' <returns>Nombre de columna, o vacío si no existe</returns>
     Public Shared Function Get_Clas_Layer_Rules_Det_Column_Name(ByVal Id_Cnf_Layer As Integer, ByVal Id_Cnf_Layer_Rules As Integer) As String
-        ' There are two not-found values: String.Empty when the list is missing or empty, and "0"
-        ' when no line matches. A caller that checks for only one will miss the other.
         Dim Column_Name As String = String.Empty
         If Clas_Objetos.Layer_Rules_Det IsNot Nothing AndAlso Clas_Objetos.Layer_Rules_Det.Count > 0 Then
             ' Only the first matching line in list order is read, so a rule with several lines
             ' gives just its first column.
             Dim Rule_Det = Clas_Objetos.Layer_Rules_Det.FirstOrDefault(Function(fn_layer) fn_layer.Id_Cnf_Layer = Id_Cnf_Layer And fn_layer.Id_Cnf_Layer_Rules = Id_Cnf_Layer_Rules)
-            Column_Name = If(Rule_Det Is Nothing, 0, Rule_Det.Column_Name)
+            Column_Name = If(Rule_Det Is Nothing, String.Empty, Rule_Det.Column_Name)
         End If
         Return Column_Name
     End Function
@@ -57,16 +55,14 @@ Public Class Clas_Layer_Rules_Det
     ''' </summary>
     ''' <param name="Id_Cnf_Layer">Id de la capa</param>
     ''' <param name="Id_Cnf_Layer_Rules">Id de la regla</param>
-    ''' <returns>Operador matematico, o "0" si no existe</returns>
+    ''' <returns>Operador matematico, o vacío si no existe</returns>
     Public Shared Function Get_Clas_Layer_Rules_Det_Math_Operator(ByVal Id_Cnf_Layer As Integer, ByVal Id_Cnf_Layer_Rules As Integer) As String
-        ' The results follow the column name: String.Empty for a missing or empty list, "0" for no
-        ' match.
         Dim Math_Operator As String = String.Empty
         If Clas_Objetos.Layer_Rules_Det IsNot Nothing AndAlso Clas_Objetos.Layer_Rules_Det.Count > 0 Then
             ' The operator comes from the same first line as Get_Clas_Layer_Rules_Det_Column_Name,
             ' so the two pair up.
             Dim Rule_Det = Clas_Objetos.Layer_Rules_Det.FirstOrDefault(Function(fn_layer) fn_layer.Id_Cnf_Layer = Id_Cnf_Layer And fn_layer.Id_Cnf_Layer_Rules = Id_Cnf_Layer_Rules)
-            Math_Operator = If(Rule_Det Is Nothing, 0, Rule_Det.Math_Operator)
+            Math_Operator = If(Rule_Det Is Nothing, String.Empty, Rule_Det.Math_Operator)
         End If
         Return Math_Operator
     End Function
