@@ -242,9 +242,9 @@ Public Class Clas_Dda
                                 If pCampos(0).Enabled Then
                                     pCampos(0).Text = "0"
                                     ' pCampos(1) must be a TextBox, or the cast throws and the
-                                    ' error message below is shown instead. The description in
-                                    ' pCampos(2) keeps its old text.
+                                    ' error message below is shown instead.
                                     DirectCast(pCampos(1), TextBox).Clear()
+                                    pCampos(2).Text = ""
                                     pCampos(0).Focus()
                                 End If
                             End If
