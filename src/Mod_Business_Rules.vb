@@ -595,10 +595,10 @@ Partial Public Module Mod_Business_Rules
 		Dim Criterion As String = String.Empty
 
 		Dim Table_Searched As String = Mod_Head.Normalize_Table_Name(sender.Name.ToString)
-		' Only the unit-group type lookup is restricted. It is limited to regulator groups, and
+		' Only the unit type lookup is restricted. It is limited to regulator groups, and
 		' every other table gets an empty criterion.
 		Select Case Table_Searched
-			Case CO_Table_Tipo_Unidade_Grupo
+			Case CO_Table_Tipo_Unidade
 				Criterion = CO_Criterion_Tipo_Unidade_Grupo_Regulador
 		End Select
 
