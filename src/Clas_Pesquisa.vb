@@ -76,7 +76,7 @@ Public Class Clas_Pesquisa
         If Prefix Then Schema_Name = Clas_Objetos.Get_Schema_Name_Prefix(Schema_Name)
         ' This schema always gets the prefixed form, even when Prefix is False. The comparison
         ' ignores case and surrounding spaces.
-        If Schema_Name.Trim.ToLower = Integracao.BD_Almox Then Schema_Name = Clas_Objetos.Get_Schema_Name_Prefix(Schema_Name)
+        If Schema_Name.Trim.ToLower = Integracao.BD_Almox.ToLower Then Schema_Name = Clas_Objetos.Get_Schema_Name_Prefix(Schema_Name)
 
         'Colunas de pesquisa e colunas de filtro combo
         Arr_Columns = Split(Mod_Search_Setting.Get_Columns_Name_Table_Name(IIf(lView_Name.Trim.Length = 0, Table_Name, lView_Name).Replace("`", ""), Type_Valid, Schema_Name, Object_Type, Special_Andress), ",")

@@ -583,7 +583,7 @@ Public Module Mod_Search_Setting
         ' For the schema equal to Clas_Main.Integracao.BD_Almox (trimmed and lower-cased), the
         ' lookup key comes from Clas_Objetos.Get_Schema_Name_Prefix. Only this Valid_ function
         ' does this.
-        If Schema_Name.Trim.ToLower = Clas_Main.Integracao.BD_Almox Then
+        If Schema_Name.Trim.ToLower = Clas_Main.Integracao.BD_Almox.ToLower Then
             Schema_Name = Clas_Objetos.Get_Schema_Name_Prefix(Schema_Name)
         End If
 
