@@ -467,9 +467,9 @@ Partial Public Module Mod_Query
                     Add_Laudo(CO_Table_Eq_Regulador_Dmv, Id, Date_value_Remove, Id_Laudo_Almox, Ds_Laudo_Almox, Parecer, Validacao, {Id_Material_Almox_Remove_Eq}, {Ds_Material_Almox_Remove_Eq}, IIf(Id_Type_Movement_Eq_Dmv = 3, 2, 1), 0, 0, 0, 0, 0, 0, Number_Eq_Old, Validacao.Trim.Length > 0)
 
 
-                    ' Runs after the old equipment's update, and its result overwrites ctrl, so a
-                    ' replacement returns only this last update's result.
-                    ctrl = Upd_Eq_Regulator_Situation(Id_Eq_Regulator, Id_Un_Regulator, CO_Rule_Mov_Eq_Install, Id_Eq_Regulator_Situation_In_Network, IIf(Id_Proprietario = 1, Id_Eq_Regulator_Position_Network_Company, Id_Eq_Regulator_Position_Network_Private), Date_Value_Install)
+                    ' Runs after the old equipment's update, so a replacement returns True only
+                    ' when both updates succeed.
+                    ctrl = Upd_Eq_Regulator_Situation(Id_Eq_Regulator, Id_Un_Regulator, CO_Rule_Mov_Eq_Install, Id_Eq_Regulator_Situation_In_Network, IIf(Id_Proprietario = 1, Id_Eq_Regulator_Position_Network_Company, Id_Eq_Regulator_Position_Network_Private), Date_Value_Install) AndAlso ctrl
 
             End Select
 

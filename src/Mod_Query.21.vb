@@ -565,12 +565,12 @@ Partial Public Module Mod_Query
 
                     'Update de Situacao Eq Compensador Reativo
                     'Atualiza o equipamento N1 para setar a nova situacao 
-                    Reg_Ok = Upd_Eq_Compensator_Reactive_Situation(Id_Eq_Compensator_Reactive, Id_Un_Compensator_Reactive, CO_Rule_Mov_Eq_Install, Id_Eq_Compensator_Reactive_Situation_In_Network, IIf(Id_Owner = 1, Id_Eq_Compensator_Reactive_Position_Network_Company, Id_Eq_Compensator_Reactive_Position_Network_Private), Date_Value_Install)
+                    Reg_Ok = Upd_Eq_Compensator_Reactive_Situation(Id_Eq_Compensator_Reactive, Id_Un_Compensator_Reactive, CO_Rule_Mov_Eq_Install, Id_Eq_Compensator_Reactive_Situation_In_Network, IIf(Id_Owner = 1, Id_Eq_Compensator_Reactive_Position_Network_Company, Id_Eq_Compensator_Reactive_Position_Network_Private), Date_Value_Install) AndAlso Reg_Ok
 
             End Select
 
-            ' Reg_Ok reflects only the situation update of the branch taken: the single update for
-            ' install or removal, and the second update for replacement. Add_Laudo's outcome does
+            ' Reg_Ok reflects the situation updates of the branch taken: the single update for
+            ' install or removal, and both updates for replacement. Add_Laudo's outcome does
             ' not change it unless it throws.
             Add_Eq_Compensator_Reactive_Dmv = Reg_Ok
 

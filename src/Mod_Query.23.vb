@@ -427,8 +427,7 @@ Partial Public Module Mod_Query
                     ' would otherwise change the last insert id.
                     Id_Add_Conjunct_Meterage = Get_Last_Insert_ID(CO_Table_Conjunto_Medicao_Dmv, Integracao.BD_Falcon)
 
-                    ' Res is reassigned at the end of this case. The value returned for a
-                    ' replacement reflects only the incoming set's status update.
+                    ' The value returned for a replacement reflects both sets' status updates.
                     Res = Upd_Conjunct_Meterage_Situation(Id_Conjunct_Meterage_Old, IIf(Deactive, Id_Conjunct_Meterage_Situation_Deactive, Id_Conjunct_Meterage_Situation_Retired), Date_Value_Remove, 0)
 
                     Add_Laudo(CO_Table_Conjunto_Medicao_Dmv, Id_Add_Conjunct_Meterage, Date_Value_Remove, Id_Laudo_Almox _
@@ -485,8 +484,7 @@ Partial Public Module Mod_Query
 
                     Adodb_Connection.Execute(Sql_Command)
 
-                    ' This overwrites the result of the outgoing set's status update.
-                    Res = Upd_Conjunct_Meterage_Situation(Id_Conjunct_Meterage, Id_Conjunct_Meterage_Situation_Installed, Date_Value_Install, 0)
+                    Res = Upd_Conjunct_Meterage_Situation(Id_Conjunct_Meterage, Id_Conjunct_Meterage_Situation_Installed, Date_Value_Install, 0) AndAlso Res
 
             End Select
 

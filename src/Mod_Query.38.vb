@@ -742,9 +742,9 @@ Partial Public Module Mod_Query
                     ' report, because it needs their id in `id_parent`.
                     Clas_MySQL.Adodb_Connection.Execute(Str_Query)
 
-                    ' In the replace branch only this update's result reaches the caller. Any
-                    ' result from the retire update above is overwritten here.
-                    ok = Upd_Call_Extension_Situation(Id_Call_Extension, Mod_Business_Rules.Id_Call_Extension_Situation_Installed, Date_Value_Install, 0, False)
+                    ' In the replace branch the caller gets True only when both this update and
+                    ' the retire update above succeed.
+                    ok = Upd_Call_Extension_Situation(Id_Call_Extension, Mod_Business_Rules.Id_Call_Extension_Situation_Installed, Date_Value_Install, 0, False) AndAlso ok
             End Select
 
             ' This is set only when the Select finishes without an exception.
