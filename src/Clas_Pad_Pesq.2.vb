@@ -421,9 +421,9 @@ Partial Public Class Clas_Pad_Pesq
             End If
 
         Catch ex As Exception
-            ' ROLLBACK is sent only when the connection's Errors collection is non-empty, which
-            ' means ADO reported a provider error; the message shows the last entry's description.
-            ' Any other exception only shows its message and sends nothing to the database.
+            ' When the connection's Errors collection is non-empty, ADO reported a provider error
+            ' and the message shows the last entry's description; any other exception shows its
+            ' own message. Both then send ROLLBACK.
             With Clas_MySQL.Adodb_Connection
                 If .Errors.Count > 0 Then
                     MessageBox.Show("Erro: " & .Errors(.Errors.Count - 1).Description.ToString,
@@ -435,6 +435,7 @@ Partial Public Class Clas_Pad_Pesq
                 Else
                     MessageBox.Show("Erro: " & ex.Message, Clas_Main.Default_MessageBox_System, MessageBoxButtons.OK,
                                     MessageBoxIcon.Error)
+                    Clas_MySQL.Adodb_Connection.Execute("ROLLBACK")
                 End If
             End With
         End Try

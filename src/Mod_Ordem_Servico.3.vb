@@ -143,6 +143,7 @@ Partial Public Module Mod_Ordem_Servico
 					Clas_MySQL.Adodb_Connection.Execute("ROLLBACK")
 				Else
 					MessageBox.Show("Erro: " & exError.Message, Clas_Main.Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
+     Clas_MySQL.Adodb_Connection.Execute("ROLLBACK")
 				End If
 			End With
 		End Try
@@ -168,6 +169,7 @@ Partial Public Module Mod_Ordem_Servico
 					Clas_MySQL.Adodb_Connection.Execute("ROLLBACK")
 				Else
 					MessageBox.Show("Erro: " & exError.Message, Clas_Main.Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
+     Clas_MySQL.Adodb_Connection.Execute("ROLLBACK")
 				End If
 			End With
 		End Try
@@ -274,6 +276,7 @@ Partial Public Module Mod_Ordem_Servico
 					Clas_MySQL.Adodb_Connection.Execute("ROLLBACK")
 				Else
 					MessageBox.Show("Erro: " & exError.Message, Clas_Main.Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
+     Clas_MySQL.Adodb_Connection.Execute("ROLLBACK")
 				End If
 			End With
 		End Try

@@ -86,14 +86,14 @@ Partial Module Mod_Ordem_Servico
             Return True
         Catch ex As Exception
             With Adodb_Connection
-                ' ROLLBACK is sent only when the connection's Errors collection is non-empty.
-                ' Otherwise only the .NET message is shown. The message shows the last provider
-                ' error.
+                ' ROLLBACK is sent in both branches. With provider errors the message shows the
+                ' last one; otherwise the .NET message is shown.
                 If .Errors.Count > 0 Then
                     MessageBox.Show("Erro: " & .Errors(.Errors.Count - 1).Description.ToString, Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
                     Adodb_Connection.Execute("ROLLBACK")
                 Else
                     MessageBox.Show("Erro: " & ex.Message, Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    Adodb_Connection.Execute("ROLLBACK")
                 End If
             End With
             Return False
@@ -135,6 +135,7 @@ Partial Module Mod_Ordem_Servico
                     Adodb_Connection.Execute("ROLLBACK")
                 Else
                     MessageBox.Show("Erro: " & ex.Message, Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    Adodb_Connection.Execute("ROLLBACK")
                 End If
                 Return False
             End With
@@ -241,6 +242,7 @@ Partial Module Mod_Ordem_Servico
                     Adodb_Connection.Execute("ROLLBACK")
                 Else
                     MessageBox.Show("Erro: " & ex.Message, Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    Adodb_Connection.Execute("ROLLBACK")
                 End If
             End With
         End Try

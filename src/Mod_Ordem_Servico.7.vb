@@ -169,8 +169,8 @@ Partial Public Module Mod_Ordem_Servico
 
         Catch ex As Exception
 
-            ' Only errors reported through the ADODB connection trigger the rollback. Any other
-            ' exception only shows its message.
+            ' Any failure rolls back. Only errors reported through the ADODB connection also reset
+            ' the AUTO_INCREMENT.
             If Adodb_Connection.Errors.Count > 0 Then
                 MessageBox.Show("Erro: " & Adodb_Connection.Errors(Adodb_Connection.Errors.Count - 1).Description.ToString, Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
@@ -179,6 +179,7 @@ Partial Public Module Mod_Ordem_Servico
                 Call Adodb_Connection.Execute("ALTER TABLE " & Integracao.BD_Falcon & "." & istrTabela_Processo_Equipe_Vei & " AUTO_INCREMENT = 1")
             Else
                 MessageBox.Show("Erro: " & ex.Message, Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Call Adodb_Connection.Execute("ROLLBACK")
             End If
             Return False
 

@@ -123,8 +123,6 @@ Partial Public Module Mod_Ordem_Servico
             With Adodb_Connection
                 If .Errors.Count > 0 Then
                     MessageBox.Show("Erro: " & .Errors(.Errors.Count - 1).Description.ToString, Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
-                    ' Only this branch, where the connection reports errors, issues ROLLBACK; the
-                    ' other branch just shows the message.
                     Adodb_Connection.Execute("ROLLBACK")
                     ' MySQL raises an AUTO_INCREMENT set below the current maximum to max+1, so
                     ' this takes back the ids used by the rolled-back insert without clashing with
@@ -132,6 +130,7 @@ Partial Public Module Mod_Ordem_Servico
                     Adodb_Connection.Execute("ALTER TABLE " & BD_Falcon & "." & istrTabela_Processo_Veiculo_Mov & " AUTO_INCREMENT = 1")
                 Else
                     MessageBox.Show("Erro: " & ex.Message, Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    Adodb_Connection.Execute("ROLLBACK")
                 End If
             End With
 

@@ -74,14 +74,15 @@ Partial Public Module Mod_Query
 
             Upd_Notable_Point_Situation = True
         Catch ex As Exception
-            ' ROLLBACK runs only when the connection has reported errors. The last error reported
-            ' is the one shown.
+            ' ROLLBACK runs after either message. When the connection has reported errors, the last
+            ' one is shown.
             If Adodb_Connection.Errors.Count > 0 Then
                 MessageBox.Show("Erro: " & Adodb_Connection.Errors(Adodb_Connection.Errors.Count - 1).Description.ToString,
                                 Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Adodb_Connection.Execute("ROLLBACK")
             Else
                 MessageBox.Show("Erro: " & ex.Message, Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Adodb_Connection.Execute("ROLLBACK")
             End If
             Upd_Notable_Point_Situation = False
         End Try

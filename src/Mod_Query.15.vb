@@ -189,6 +189,7 @@ Partial Public Module Mod_Query
         Else
           '----------------------------------------------------------------------------------------------------
           MessageBox.Show("Erro: " & Ex.Message, Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
+          Adodb_Connection.Execute("ROLLBACK")
           '----------------------------------------------------------------------------------------------------
         End If
         '----------------------------------------------------------------------------------------------------

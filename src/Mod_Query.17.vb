@@ -89,12 +89,13 @@ Partial Public Module Mod_Query
       End If
       Return U
     Catch ex As Exception
-      ' ROLLBACK is issued only when the connection reports an error.
+      ' ROLLBACK is issued whether or not the connection reports an error.
       If Adodb_Connection.Errors.Count > 0 Then
         MessageBox.Show("Erro: " & Adodb_Connection.Errors(Adodb_Connection.Errors.Count - 1).Description.ToString, Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
         Adodb_Connection.Execute("ROLLBACK")
       Else
         MessageBox.Show("Erro: " & ex.Message, Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
+        Adodb_Connection.Execute("ROLLBACK")
       End If
       Return False
     End Try

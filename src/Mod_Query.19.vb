@@ -253,11 +253,10 @@ Partial Public Module Mod_Query
             With Clas_MySQL.Adodb_Connection
                 If .Errors.Count > 0 Then
                     MessageBox.Show("Erro: " & .Errors(.Errors.Count - 1).Description.ToString, Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
-                    ' ROLLBACK is issued only when the connection's Errors collection has entries.
-                    ' Otherwise the message is shown without ROLLBACK.
                     .Execute("ROLLBACK")
                 Else
                     MessageBox.Show("Erro: " & ex.Message, Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    .Execute("ROLLBACK")
                 End If
             End With
             Upd_Eq_Compensator_Reactive_Situation = False

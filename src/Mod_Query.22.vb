@@ -173,6 +173,7 @@ Trata_Erro:
                 '
             Else
                 MessageBox.Show("Erro: " & ex.Message, Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Adodb_Connection.Execute("ROLLBACK")
             End If
             '
             Upd_Conjunct_Meterage_Situation = False

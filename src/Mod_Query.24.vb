@@ -71,7 +71,7 @@ Partial Public Module Mod_Query
         Catch ex As Exception
 
             ' The last ADODB provider error is shown when there is one, since it carries the
-            ' database's own message. ROLLBACK is issued only on that branch.
+            ' database's own message. ROLLBACK is issued on both branches.
             With Clas_MySQL.Adodb_Connection
 
                 If .Errors.Count > 0 Then
@@ -88,6 +88,7 @@ Partial Public Module Mod_Query
                                     Clas_Main.Default_MessageBox_System,
                                     MessageBoxButtons.OK,
                                     MessageBoxIcon.Error)
+                    Call Clas_MySQL.Adodb_Connection.Execute("ROLLBACK")
 
                 End If
 
@@ -437,7 +438,7 @@ Partial Public Module Mod_Query
 
         Catch ex As Exception
 
-            ' As in the other update, ROLLBACK is sent only when the provider recorded an error.
+            ' ROLLBACK is sent only when the provider recorded an error.
             With Clas_MySQL.Adodb_Connection
 
                 If .Errors.Count > 0 Then

@@ -227,6 +227,7 @@ Partial Public Module Mod_Query
                                     Default_MessageBox_System,
                                     MessageBoxButtons.OK,
                                     MessageBoxIcon.Error)
+                    Adodb_Connection.Execute("ROLLBACK")
                 End If
             End With
 
@@ -290,6 +291,7 @@ Partial Public Module Mod_Query
                                 Default_MessageBox_System,
                                 MessageBoxButtons.OK,
                                 MessageBoxIcon.Error)
+                    Adodb_Connection.Execute("ROLLBACK")
                 End If
             End With
 
@@ -421,6 +423,7 @@ Partial Public Module Mod_Query
                                 Default_MessageBox_System,
                                 MessageBoxButtons.OK,
                                 MessageBoxIcon.Error)
+                    Adodb_Connection.Execute("ROLLBACK")
                 End If
             End With
 

@@ -128,6 +128,11 @@ Partial Public Module Mod_Query
                 MessageBox.Show("Erro: " & Ex.Message, _
                                 Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
+                Adodb_Connection.Execute( _
+                                 "ROLLBACK", _
+                                 , _
+                                 -1)
+
             End If
 
             Exit Function

@@ -43,6 +43,7 @@ Partial Public Module Mod_Query
                     Adodb_Connection.Execute("ROLLBACK")
                 Else
                     MessageBox.Show("Erro: " & ex.Message, Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    Adodb_Connection.Execute("ROLLBACK")
                 End If
             End With
         End Try

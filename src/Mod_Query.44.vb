@@ -364,11 +364,10 @@ Partial Public Module Mod_Query
             With Clas_MySQL.Adodb_Connection
                 If .Errors.Count > 0 Then
                     MessageBox.Show("Erro: " & .Errors(.Errors.Count - 1).Description.ToString, Clas_Main.Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
-                    ' ROLLBACK is sent only in the branch where the connection reports provider
-                    ' errors.
                     .Execute("ROLLBACK")
                 Else
                     MessageBox.Show("Erro: " & ex.Message, Clas_Main.Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    .Execute("ROLLBACK")
                 End If
             End With
             Return False
@@ -413,6 +412,7 @@ Partial Public Module Mod_Query
                     .Execute("ROLLBACK")
                 Else
                     MessageBox.Show("Erro: " & ex.Message, Clas_Main.Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    .Execute("ROLLBACK")
                 End If
             End With
             Return False

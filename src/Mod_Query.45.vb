@@ -58,13 +58,12 @@ Partial Public Module Mod_Query
 
                     MessageBox.Show("Erro: " & .Errors(.Errors.Count - 1).Description.ToString, Clas_Main.Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
-                    ' ROLLBACK is issued only in this branch, where the connection reported
-                    ' errors.
                     Clas_MySQL.Adodb_Connection.Execute("ROLLBACK")
 
                 Else
 
                     MessageBox.Show("Erro: " & ex.Message, Clas_Main.Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    Clas_MySQL.Adodb_Connection.Execute("ROLLBACK")
 
                 End If
 
@@ -129,6 +128,7 @@ Partial Public Module Mod_Query
                 Else
 
                     MessageBox.Show("Erro: " & ex.Message, Clas_Main.Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    Clas_MySQL.Adodb_Connection.Execute("ROLLBACK")
 
                 End If
 

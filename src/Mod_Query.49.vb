@@ -86,6 +86,7 @@ Partial Public Module Mod_Query
                                     Default_MessageBox_System, _
                                     MessageBoxButtons.OK, _
                                     MessageBoxIcon.Error)
+                    Call Adodb_Connection.Execute("ROLLBACK")
                 End If
             End With
         Finally
@@ -233,6 +234,7 @@ Partial Public Module Mod_Query
                                     Default_MessageBox_System, _
                                     MessageBoxButtons.OK, _
                                     MessageBoxIcon.Error)
+                    Call Adodb_Connection.Execute("ROLLBACK")
                 End If
             End With
             Save_Cnf_User_Filter = False
@@ -269,6 +271,7 @@ Partial Public Module Mod_Query
                                     Default_MessageBox_System, _
                                     MessageBoxButtons.OK, _
                                     MessageBoxIcon.Error)
+                    Call Adodb_Connection.Execute("ROLLBACK")
                 End If
             End With
             Delete_Cnf_User_Filter = False

@@ -68,14 +68,14 @@ Partial Public Module Mod_Query
         Catch ex As Exception
             'Mensagem de erro
             With Adodb_Connection
-                ' ROLLBACK is sent only when the ADODB provider reported an error. An exception
-                ' with no provider error only shows its message.
+                ' ROLLBACK is sent whether or not the ADODB provider reported an error.
                 If .Errors.Count > 0 Then
                     ' The last entry in the Errors collection is the one shown.
                     MessageBox.Show("Erro: " & .Errors(.Errors.Count - 1).Description.ToString, Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
                     Adodb_Connection.Execute("ROLLBACK")
                 Else
                     MessageBox.Show("Erro: " & ex.Message, Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    Adodb_Connection.Execute("ROLLBACK")
                 End If
             End With
         End Try
@@ -154,12 +154,12 @@ Partial Public Module Mod_Query
         Catch ex As Exception
             'Mensagem de erro
             With Adodb_Connection
-                ' Rollback happens only when the provider reported an error.
                 If .Errors.Count > 0 Then
                     MessageBox.Show("Erro: " & .Errors(.Errors.Count - 1).Description.ToString, Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
                     Adodb_Connection.Execute("ROLLBACK")
                 Else
                     MessageBox.Show("Erro: " & ex.Message, Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    Adodb_Connection.Execute("ROLLBACK")
                 End If
             End With
         End Try
@@ -248,12 +248,12 @@ Partial Public Module Mod_Query
         Catch ex As Exception
             'Mensagem de erro
             With Adodb_Connection
-                ' Rollback happens only when the provider reported an error.
                 If .Errors.Count > 0 Then
                     MessageBox.Show("Erro: " & .Errors(.Errors.Count - 1).Description.ToString, Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
                     Adodb_Connection.Execute("ROLLBACK")
                 Else
                     MessageBox.Show("Erro: " & ex.Message, Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    Adodb_Connection.Execute("ROLLBACK")
                 End If
             End With
         End Try
@@ -336,12 +336,12 @@ Partial Public Module Mod_Query
         Catch ex As Exception
             'Mensagem de erro
             With Adodb_Connection
-                ' Rollback happens only when the provider reported an error.
                 If .Errors.Count > 0 Then
                     MessageBox.Show("Erro: " & .Errors(.Errors.Count - 1).Description.ToString, Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
                     Adodb_Connection.Execute("ROLLBACK")
                 Else
                     MessageBox.Show("Erro: " & ex.Message, Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    Adodb_Connection.Execute("ROLLBACK")
                 End If
             End With
         End Try

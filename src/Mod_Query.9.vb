@@ -213,6 +213,7 @@ Partial Public Module Mod_Query
 
                 Else
                     MessageBox.Show("Erro: " & ex.Message, Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    Adodb_Connection.Execute("ROLLBACK")
                 End If
 
             End With
@@ -278,6 +279,7 @@ Partial Public Module Mod_Query
 
                 Else
                     MessageBox.Show("Erro: " & ex.Message, Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    Adodb_Connection.Execute("ROLLBACK")
                 End If
 
             End With
@@ -343,6 +345,7 @@ Partial Public Module Mod_Query
 
                 Else
                     MessageBox.Show("Erro: " & ex.Message, Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    Adodb_Connection.Execute("ROLLBACK")
                 End If
 
             End With
