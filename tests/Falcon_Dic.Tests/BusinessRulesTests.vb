@@ -94,6 +94,16 @@ Public Class BusinessRulesTests
 
     ' K3: criteria run against the tables they filter
     <Fact>
+    Public Sub Disconnector_And_Regulator_Unit_Type_Searches_Are_Limited_To_Their_Groups()
+        Clas_Objetos.Criterion_Group_Unity.Id_tipo_unidade_grupo_seccionador = 5
+        Clas_Objetos.Criterion_Group_Unity.Id_tipo_unidade_grupo_regulador = 6
+        Using Owner As New Form
+            Assert.Equal("`id_tipo_unidade_grupo` = 5", Mod_Business_Rules.Get_Criterion_Un_Seccionador_Search_Sub_Tables(Owner, New Button With {.Name = "Btn_Localiza_Tipo_Unidade"}))
+            Assert.Equal("`id_tipo_unidade_grupo` = 6", Mod_Business_Rules.Get_Criterion_Un_Regulador_Search_Sub_Tables(Owner, New Button With {.Name = "Btn_Localiza_Tipo_Unidade"}))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub Disconnector_Movement_Criteria_And_Phase_Filter_Select_The_Right_Rows()
         Db.Exec("DELETE FROM `falcon`.`eq_seccionador` WHERE `id` IN (9901, 9902, 9903)")
         Db.Exec("INSERT INTO `falcon`.`eq_seccionador` (`id`, `id_situacao_eq_seccionador`, `id_posicao_eq_seccionador`) VALUES (9901, 2, 3), (9902, 1, 2), (9903, 1, 1)")

@@ -40,6 +40,7 @@ Public Class MapTests
         Assert.Equal(TGIS_LabelAlignment.Center, Clas_Layer_Dsh.Get_Layer_Dsh_Lb_Alignment(11, 21))
         Assert.Equal("Arial", Clas_Layer_Dsh.Get_Layer_Dsh_Lb_Font_Name(11, 21))
         Assert.Equal("descricao", Clas_Layer_Dsh.Get_Layer_Dsh_Lb_Field(11, 21))
+        Assert.Equal("", Clas_Layer_Dsh.Get_Layer_Dsh_Lb_Font_Name(11, 99) & Clas_Layer_Dsh.Get_Layer_Dsh_Lb_Field(11, 99))
         ' Styles stored as NULL or as text that names no style fall back to the defaults the conversions give.
         Assert.Equal(TGIS_PenStyle.Solid, Clas_Layer_Dsh.Get_Layer_Dsh_Ln_OutlineStyle(11, 21))
         Assert.Equal(TGIS_LabelPosition.UpRight, Clas_Layer_Dsh.Get_Layer_Dsh_Lb_Position(12, 0))

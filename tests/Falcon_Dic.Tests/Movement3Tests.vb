@@ -202,6 +202,18 @@ Public Class Movement3Tests
     End Sub
 
     <Fact>
+    Public Sub Two_Pending_Clients_Marked_Back_To_Back_Are_Both_Updated()
+        Db.Exec("REPLACE INTO `falcon`.`clientes_pendentes` (`id`, `descricao`, `verifica`, `id_falcon`) VALUES (9605, 'Um', 0, NULL), (9606, 'Dois', 0, NULL)")
+        Db.Exec("REPLACE INTO `linkcenter`.`uc` (`id`, `id_falcon`) VALUES (9605, NULL), (9606, NULL)")
+        Ui.Run_Answering(Sub()
+                             Mod_Query.Upd_Clients_Pending(9605, 4245)
+                             Mod_Query.Upd_Clients_Pending(9606, 4246)
+                         End Sub)
+        Assert.Empty(Ui.Messages)
+        Assert.True(Wait_For("SELECT GROUP_CONCAT(`id_falcon` ORDER BY `id`) FROM `linkcenter`.`uc` WHERE `id` IN (9605, 9606)", "4245,4246"))
+    End Sub
+
+    <Fact>
     Public Sub F17_Pending_Meter_Swaps_And_Connections_Are_Found_And_Unchecked_Back()
         Dim Culture As CultureInfo = Thread.CurrentThread.CurrentCulture
         Thread.CurrentThread.CurrentCulture = New CultureInfo("pt-BR")

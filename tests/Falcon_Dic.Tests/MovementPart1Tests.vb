@@ -193,6 +193,18 @@ Public Class MovementPart1Tests
     End Sub
 
     <Fact>
+    Public Sub Jobs_For_Two_Disconnectors_Created_Back_To_Back_Both_Run()
+        Equipment("seccionador", "id_ponto_notavel_1")
+        Db.Exec("UPDATE `falcon`.`eq_seccionador` SET `id_un_seccionador` = 10001, `tipo_instalacao` = NULL WHERE `id` IN (10001, 10002)")
+        Ui.Run_Answering(Sub()
+                             Mod_Query.Create_Job_Upd_Eq_Disconnector(10001)
+                             Mod_Query.Create_Job_Upd_Eq_Disconnector(10002)
+                         End Sub)
+        Assert.Empty(Ui.Messages)
+        Assert.Equal("R", Wait_For("SELECT `tipo_instalacao` FROM `falcon`.`eq_seccionador` WHERE `id` = 10002", "R"))
+    End Sub
+
+    <Fact>
     Public Sub F5_Regulator_Replacement_Removes_The_Old_Installs_The_New_And_Its_Job_Runs()
         Equipment("regulador", "id_ponto_notavel_1")
         Db.Exec("UPDATE `falcon`.`eq_regulador` SET `id_un_regulador` = 10001, `id_situacao_eq_regulador` = 2 WHERE `id` = 10002")

@@ -155,6 +155,7 @@ Public Class RegistrationHelpersTests
         Clas_Objetos.Rule_Inicialize_Tools_Bars_Criterion_Onwer(Bar, "")
         Assert.Equal({True, True, True, True, True}, Bar.Items.Cast(Of ToolStripItem)().Take(5).Select(Function(i) i.Available).ToArray())
         Assert.True(Button(Bar, 1).Enabled)
+        Assert.True(Bar.Items(5).Available)
         End Using
     End Sub
 
@@ -222,6 +223,17 @@ Public Class RegistrationHelpersTests
         Assert.Equal("", Clas_Objetos.Get_Criterion_Query_Address(Owner, "Txt_Id_Cep_Uf"))
         Clas_Objetos.Set_Clear_Fields_Address(Owner, "Txt_Id_Cep_Cidade")
         Assert.Equal("43|12|0|0|0", String.Join("|", {"Uf", "Cidade", "Distrito", "Bairro", "Logradouro"}.Select(Function(n) Text_Of(Owner, "Txt_Id_Cep_" & n))))
+    End Sub
+
+    <Fact>
+    Public Sub Set_Enable_Clear_Address_Works_On_A_Form_Without_Registration_Buttons()
+        Dim Owner As Form = Address_Form()
+        For Each Level As String In {"Cidade", "Distrito", "Bairro", "Logradouro"}
+            Owner.Controls(0).Controls.RemoveByKey("Btn_Cadastro_Cep_" & Level)
+        Next
+        Clas_Objetos.Set_Enable_Clear_Address(Owner)
+        Assert.True(Owner.Controls.Find("Btn_Localiza_Cep_Distrito", True)(0).Enabled)
+        Assert.True(CType(Owner.Controls.Find("Txt_Id_Cep_Bairro", True)(0), TextBox).ReadOnly)
     End Sub
 
     <Fact>

@@ -117,8 +117,30 @@ Public Class RegistrationTests
         Ui.Run_Answering(Sub() Result = Mod_Query.Save(F, "regiao", 901, True, Nothing, Nothing, Nothing, Nothing, "", " WHERE `sigla` = 'LES'", False))
         Assert.Equal(1, Result)
         Assert.Equal("Leste novo", CStr(Db.Scalar("SELECT `descricao` FROM `falcon`.`regiao` WHERE `id` = 901")))
+        Box(F, "Txt_Descricao").Text = "Leste"
+        Ui.Run_Answering(Sub() Result = Mod_Query.Save(F, "regiao", 901, True, Nothing, Nothing, Nothing, Nothing, "", "WHERE `sigla` = 'LES'", False))
+        Assert.Equal(1, Result)
+        Assert.Equal("Leste", CStr(Db.Scalar("SELECT `descricao` FROM `falcon`.`regiao` WHERE `id` = 901")))
         Ui.Run_Answering(Sub() Result = Mod_Query.Save(F, "regiao", 903, True, Nothing, Nothing, Nothing, Nothing, "", "", False))
         Assert.Equal(2, Result)
+    End Sub
+
+    <Fact>
+    Public Sub Save_Stores_An_Empty_Text_For_A_Combo_With_Nothing_Selected()
+        Db.Exec("CREATE TABLE IF NOT EXISTS `falcon`.`t_reg_cbx` (`id` INT AUTO_INCREMENT PRIMARY KEY, `grupo` VARCHAR(10) NULL, `ativo` TINYINT(1) NOT NULL DEFAULT 1, `dt_cadastro` DATETIME NULL, `id_usuario` INT NULL, `ds_usuario` VARCHAR(100) NULL)")
+        Db.Exec("DELETE FROM `falcon`.`search_setting` WHERE `table_name` = 't_reg_cbx'")
+        Db.Exec("INSERT INTO `falcon`.`search_setting` (`schema_name`, `table_name`, `column_name`, `type`, `order`, `control`) VALUES ('falcon', 't_reg_cbx', 'id', 'txt', 1, 1), ('falcon', 't_reg_cbx', 'grupo', 'cbx', 2, 1)")
+        Mod_Structure_Table.Init_Thread_Table_Structure()
+        Mod_Search_Setting.Init_Search_Setting()
+        Dim F As New Form
+        F.Controls.Add(New TextBox With {.Name = "Txt_Id", .Text = "0"})
+        Dim Combo As New ComboBox With {.Name = "Cbx_Grupo"}
+        Combo.Items.AddRange({"A", "B"})
+        F.Controls.Add(Combo)
+        Dim Result As Integer
+        Ui.Run_Answering(Sub() Result = Mod_Query.Save(F, "t_reg_cbx", 0, True, Nothing, Nothing, Nothing, Nothing, "", "", False))
+        Assert.Equal(1, Result)
+        Assert.Equal("", CStr(Db.Scalar("SELECT `grupo` FROM `falcon`.`t_reg_cbx` WHERE `id` = " & Box(F, "Txt_Id").Text)))
     End Sub
 
     <Fact>
@@ -198,6 +220,20 @@ Public Class RegistrationTests
         Ui.Run_Answering(Sub() Result = Mod_Query.Save_Reactivate({"regiao"}, 902))
         Assert.True(Result)
         Assert.Equal(1, CInt(Db.Scalar("SELECT `ativo` FROM `falcon`.`regiao` WHERE `id` = 902")))
+    End Sub
+
+    <Fact>
+    Public Sub Exclude_Reactivate_And_Default_Take_A_Criterion_Given_With_Where()
+        Dim Result As Boolean
+        Db.Exec("UPDATE `falcon`.`regiao` SET `ativo` = 0 WHERE `id` = 902")
+        Ui.Run_Answering(Sub() Result = Mod_Query.Save_Reactivate({"regiao"}, 902, "", "WHERE `sigla` = 'OES'"))
+        Assert.True(Result, String.Join(" | ", Ui.Messages))
+        Assert.Equal(1, CInt(Db.Scalar("SELECT `ativo` FROM `falcon`.`regiao` WHERE `id` = 902")))
+        Ui.Run_Answering(Sub() Result = Mod_Query.Exclude(Regiao_Form(), "regiao", 901, "", "WHERE `sigla` = 'LES'"), AddressOf Answer_Yes)
+        Assert.True(Result, String.Join(" | ", Ui.Messages))
+        Assert.Equal(0L, CLng(Db.Scalar("SELECT COUNT(*) FROM `falcon`.`regiao` WHERE `id` = 901")))
+        Ui.Run_Answering(Sub() Mod_Query.Set_Default_Registry("regiao", 902, "", "WHERE `ativo` = 1"), AddressOf Answer_Yes)
+        Assert.Equal("902", CStr(Db.Scalar("SELECT GROUP_CONCAT(`id`) FROM `falcon`.`regiao` WHERE `padrao` = 1")))
     End Sub
 
     <Fact>
@@ -345,7 +381,9 @@ Public Class RegistrationTests
         Assert.Equal("84|120", Mcpse(0).Text & "|" & Mcpse(1).Text)
         Ui.Run_Answering(Sub() Clas_Mcpse.Localizar_Tabelas(999, "`tuc`", Mcpse))
         Assert.Contains(Ui.Messages, Function(M) M.Contains("Registro inválido"))
-        Assert.Equal("0|", Mcpse(0).Text & "|" & Mcpse(1).Text)
+        Assert.Equal("0||", Mcpse(0).Text & "|" & Mcpse(1).Text & "|" & Mcpse(2).Text)
+        Ui.Run_Answering(Sub() Clas_Dda.Localizar_Tabelas(999, "`tuni`", Dda))
+        Assert.Equal("0||", Dda(0).Text & "|" & Dda(1).Text & "|" & Dda(2).Text)
     End Sub
 
     ' ---------------- B7 Required fields and decimal formats ----------------

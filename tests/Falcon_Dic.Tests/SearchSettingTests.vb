@@ -20,6 +20,15 @@ Public Class SearchSettingTests
     End Sub
 
     <Fact>
+    Public Sub Monta_Colunas_Keeps_A_Blank_Alignment_Of_The_First_Column()
+        Db.Exec("INSERT INTO `falcon`.`search_setting` (`schema_name`, `table_name`, `column_name`, `column_friend`, `alignment`, `order`, `visible_grid`, `filter`) VALUES " &
+                "('falcon', 'srch_alinha', 'id', 'Código', '', 1, 1, 0), ('falcon', 'srch_alinha', 'nome', 'Nome', 'E', 2, 1, 1)")
+        Dim Friend_Alignment(,) As String = Nothing, Names() As String = Nothing, Filters() As String = Nothing
+        Assert.True(Clas_Pesquisa.Monta_Colunas_Search_Setting("falcon", "falcon", "srch_alinha", Friend_Alignment, Names, Filters))
+        Assert.Equal(New String() {"Código", "", "Nome", "E"}, Friend_Alignment.Cast(Of String)().ToArray())
+    End Sub
+
+    <Fact>
     Public Sub Assemble_Columns_Of_An_Unconfigured_Table_Returns_False()
         Mod_Search_Setting.Init_Search_Setting()
         Dim Friend_Alignment(,) As String = Nothing, Names() As String = Nothing, Filters() As String = Nothing

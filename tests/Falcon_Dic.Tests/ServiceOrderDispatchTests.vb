@@ -206,6 +206,16 @@ Public Class ServiceOrderDispatchTests
     End Sub
 
     <Fact>
+    Public Sub Vehicles_In_Use_Load_With_Only_The_Operation_Criterion_And_Give_Their_Newest_Movement_Type()
+        Db.Exec("INSERT INTO `falcon`.`processo_equipe_vei` (`id_equipe`, `id_veiculo`, `situacao`) VALUES (701, 701, 1)")
+        Dim Em_Uso As New ListView With {.Name = "Lvw_Vw_Veiculo_Operacao_Em_Uso"}
+        Ui.Run_Answering(Sub() Mod_Ordem_Servico.Carrega_Veiculos_Uso(Em_Uso, "", Mod_Ordem_Servico.Get_Criterio_ListView_Existe_Processo_Veiculo()))
+        Assert.Equal(New String() {"701"}, Keys(Em_Uso).ToArray())
+        Db.Exec("INSERT INTO `falcon`.`processo_veiculo_mov` (`id_processo_operacao`, `id_veiculo`, `id_tipo_km_movimento`) VALUES (10, 701, 1), (11, 701, 2)")
+        Assert.Equal(2.0, Mod_Ordem_Servico.Get_Ultimo_Id_Tipo_Km_Movimento(701))
+    End Sub
+
+    <Fact>
     Public Sub Vehicle_Allocation_Without_Mileage_Or_Team_Writes_Nothing()
         Dispatch(ServiceOrderTests.New_Order())
         Dim Grid As DataGridView = Board_Grid("Dgv_Vw_Processo_Operacao_Equipe_Os")

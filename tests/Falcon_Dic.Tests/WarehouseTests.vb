@@ -40,6 +40,8 @@ Public Class WarehouseTests
             Assert.True(Mod_Query.Set_Dmv_Requisicao_Almoxarifado(Frm, 0, 0, 9, 1))
             Assert.Equal("7302|Maria - Saída da OS|04/03/2024|05/03/2024|4242", String.Join("|", Frm.Controls.Cast(Of Control).Skip(6).Select(Function(C) C.Text)))
             Assert.False(Mod_Query.Set_Dmv_Requisicao_Almoxarifado(Frm, 7302, 556, 0, 0, True))
+            Assert.False(Mod_Query.Set_Dmv_Laudo_Almoxarifado(Frm, 7301, 0, True))
+            Assert.False(Mod_Query.Set_Dmv_Requisicao_Almoxarifado(Frm, 7302, 0, 0, 0, True))
         End Using
     End Sub
 
@@ -86,6 +88,9 @@ Public Class WarehouseTests
         Mod_Warehouse_Report.Message_Report = ""
         Mod_Warehouse_Report.Valid_Warehouse_Conductor_Report("segmento_baixa_tensao", 1, 7301, 501, 0, 90)
         Assert.Equal(" - A Quantidade do material informado no laudo para fio fase do segmento de baixa tensão está diferente do comprimento.", Mod_Warehouse_Report.Message_Report)
+        Mod_Warehouse_Report.Message_Report = ""
+        Mod_Warehouse_Report.Valid_Warehouse_Conductor_Report("segmento_baixa_tensao", 1, 7301, 501, 699, 90)
+        Assert.Equal(" - O Código do material para fio neutro do segmento de baixa tensão não existe no laudo.; - A Quantidade do material informado no laudo para fio fase do segmento de baixa tensão está diferente do comprimento.", Mod_Warehouse_Report.Message_Report)
         Assert.True(Mod_Warehouse_Report.IsValid_Disable_Material_Report(7301, 501, 502))
         ' A phase-only conductor (neutral 0) against a grid that keeps its new-entry row.
         Dim Report As DataGridView = New_Grid("id_material_origem", "destino", "almox_destino")
