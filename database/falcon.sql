@@ -3838,7 +3838,7 @@ SELECT * FROM (
 ) AS x
 WHERE NOT EXISTS (SELECT 1 FROM `search_setting` WHERE `schema_name` = 'falcon' AND `table_name` = 'regiao');
 
--- Schemas the registration helpers read (B10 address cascade, B12 patrimony codes).
+-- Schemas the registration helpers read.
 INSERT IGNORE INTO `configuracoes` (`chave`, `valor`) VALUES
   ('integracao.bd.cep_nss', 'falcon_cep');
 
@@ -3875,7 +3875,7 @@ INSERT IGNORE INTO `configuracoes` (`chave`, `valor`) VALUES ('integracao.bd.lin
 
 INSERT IGNORE INTO `tipo_eq_movimento` (`id`, `sigla`, `descricao`) VALUES (1, 'INS', 'Instalado'), (2, 'RET', 'Retirado'), (3, 'DES', 'Desativado'), (4, 'REP', 'Reparado');
 
--- Schemas of the warehouse, commercial and Vida systems, named by these settings (G3, G4, G7).
+-- Schemas of the warehouse, commercial and Vida systems, named by these settings.
 INSERT IGNORE INTO `configuracoes` (`chave`, `valor`) VALUES ('integracao.bd.almox', 'almox'), ('integracao.bd.linkcenter', 'linkcenter'),
   ('integracao.bd.vida', 'vida'), ('tabela.vida.ordem', 'ordem'), ('tabela.vida.campo.id.ordem', '`id_ordem`');
 

@@ -64,7 +64,7 @@ Public Module Program
         Rs.Close()
     End Sub
 
-    ''' <summary>A1 and A2: the integration settings, then the caches the forms read.</summary>
+    ''' <summary>The integration settings, then the caches the forms read.</summary>
     Private Sub Load_Settings_And_Caches()
         Clas_Config.Initialize_Schema_Name_Integration()
         Clas_Config.Initialize_Integration_Tables()

@@ -1,11 +1,10 @@
-''' <summary>Business rules (K1-K5): access profile, asset validations and messages, codes and criteria, current flow, calculations.</summary>
+''' <summary>Business rules: access profile, asset validations and messages, codes and criteria, current flow, calculations.</summary>
 Public Class BusinessRulesTests
 
     Public Sub New()
         Db.Open()
     End Sub
 
-    ' K1
     <Fact>
     Public Sub Access_Profile_Rule_Is_Read_For_The_User_Profile_And_Movements_Follow_Its_Flags()
         Db.Exec("DELETE FROM `falcon`.`cnf_user_access_profile` WHERE `id_user` = 7")
@@ -45,7 +44,6 @@ Public Class BusinessRulesTests
         Db.Exec("INSERT INTO `falcon`.`eq_medidor` (`id`, `id_tipo_fase_conexao`) VALUES (9811, 93), (9812, 91)")
     End Sub
 
-    ' K2
     <Fact>
     Public Sub Structure_Message_Names_The_Structure_The_Point_Lacks()
         Make_Structures()
@@ -60,7 +58,7 @@ Public Class BusinessRulesTests
         Assert.Equal("", Mod_Business_Rules.Get_Msg_Valid_Structure_Notable_Point_Connection(9802, 1))
     End Sub
 
-    ' K2: the meter's phases against the structures at the point
+    ' The meter's phases against the structures at the point
     <Fact>
     Public Sub Meter_Phases_Are_Served_By_Transformer_Segment_Or_Secondary_Connection()
         Make_Structures()
@@ -73,7 +71,6 @@ Public Class BusinessRulesTests
         Assert.True(Mod_Business_Rules.IsValid_Notable_Point_Not_Segment_Low_Voltage(9801, "`qt_fases` >= 4"))
     End Sub
 
-    ' K3
     <Fact>
     Public Sub Codes_And_Criteria_For_Plotting_Movements_Patrimony_And_Orders()
         Assert.Equal("`id_situacao_ponto_notavel` = 5", Mod_Business_Rules.Get_Criterion_Notable_Point_Situation_Dmv(Mod_Business_Rules.Id_Type_Pnt_Moviment_Project))
@@ -92,7 +89,7 @@ Public Class BusinessRulesTests
         Assert.Equal("`zona` = '1' AND `conta` = '7'", Clas_Objetos.CO_Criterion_Clients_Pending_ZLC("1", " ", "7"))
     End Sub
 
-    ' K3: criteria run against the tables they filter
+    ' Criteria run against the tables they filter
     <Fact>
     Public Sub Disconnector_And_Regulator_Unit_Type_Searches_Are_Limited_To_Their_Groups()
         Clas_Objetos.Criterion_Group_Unity.Id_tipo_unidade_grupo_seccionador = 5
@@ -121,7 +118,6 @@ Public Class BusinessRulesTests
         Assert.Equal(2L, Mod_Hand.Count_Registry_Table("tipo_fase_conexao", Not_Neutral & " AND `id` IN (91, 92, 93)", "falcon"))
     End Sub
 
-    ' K4
     <Fact>
     Public Sub Current_Flow_Numbers_The_Units_And_Segments_Of_A_Feeder()
         For Each T As String In {"flx_uns", "flx_uns_det", "flx_uns_all", "flx_smt_det"}
@@ -157,7 +153,7 @@ Public Class BusinessRulesTests
         Assert.Equal(9602L, CLng(Db.Scalar("SELECT GROUP_CONCAT(`pri`.`id`) FROM `falcon`.`un_seccionador` `pri` WHERE " & Fed)))
     End Sub
 
-    ' K4: the trial walk from its fixed entry point
+    ' The trial walk from its fixed entry point
     <Fact>
     Public Sub Arrow_Trial_Numbers_Segments_Outward_From_The_Entry_Point()
         Db.Exec("DELETE FROM `falcon`.`teste_flecha`")
@@ -168,7 +164,6 @@ Public Class BusinessRulesTests
         Assert.Equal("1:1.1,2:1.2,3:2.1,4:-.-", Numbers)
     End Sub
 
-    ' K5
     <Fact>
     Public Sub Small_Calculations_Give_kVA_And_Sum_Invoice_Items()
         Assert.Equal(1.85, Mod_Principal.Calculate_kWh_To_kVA(100))

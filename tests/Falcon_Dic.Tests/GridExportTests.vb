@@ -1,4 +1,4 @@
-''' <summary>D3, D4: grids exported to a spreadsheet and spreadsheets opened back.</summary>
+''' <summary>Grids exported to a spreadsheet and spreadsheets opened back.</summary>
 Public Class GridExportTests
     Implements IDisposable
 

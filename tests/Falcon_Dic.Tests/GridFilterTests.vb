@@ -1,4 +1,4 @@
-''' <summary>D2: quick filters and totals of the sub-table grids.</summary>
+''' <summary>Quick filters and totals of the sub-table grids.</summary>
 Public Class GridFilterTests
 
     Private ReadOnly Grid As New DataGridView With {.Name = "Dwg_Grid_Trecho"}

@@ -1,4 +1,4 @@
-''' <summary>D7, D8: ListView and ImageList from tables, images saved back, and a control resized by dragging its edge.</summary>
+''' <summary>ListView and ImageList from tables, images saved back, and a control resized by dragging its edge.</summary>
 Public Class GridListTests
     Implements IDisposable
 

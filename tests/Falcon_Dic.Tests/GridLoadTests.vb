@@ -62,7 +62,7 @@ Public Class Grid_Form
     End Sub
 End Class
 
-''' <summary>D1: grids loaded from the search settings.</summary>
+''' <summary>Grids loaded from the search settings.</summary>
 Public Class GridLoadTests
 
     Public Sub New()

@@ -1,4 +1,4 @@
-''' <summary>D5, D6: per-user column order of the grids and window size of the forms.</summary>
+''' <summary>Per-user column order of the grids and window size of the forms.</summary>
 Public Class GridUserTests
 
     Public Sub New()

@@ -2,14 +2,13 @@ Imports System.Drawing
 Imports TatukGIS.NDK
 Imports TatukGIS.NDK.WinForms
 
-''' <summary>Map settings (E1-E5): layers and styles, per-user display, conversions, coordinates, symbol files.</summary>
+''' <summary>Map settings: layers and styles, per-user display, conversions, coordinates, symbol files.</summary>
 Public Class MapTests
 
     Public Sub New()
         Db.Open()
     End Sub
 
-    ' E1
     <Fact>
     Public Sub Layer_Configuration_Loads_Once_Per_Call_And_Answers_Style_Queries()
         For Each T As String In {"cnf_layer", "cnf_layer_dsh", "cnf_layer_rules", "cnf_layer_rules_det"}
@@ -56,7 +55,7 @@ Public Class MapTests
         Assert.Equal(If(First = "ativo", 4.0, 3.0), Clas_Layer_Rules_Det.Get_Clas_Layer_Rules_Det_Id_Column_Name(11, 21))
     End Sub
 
-    ' E1: lookups of what is not loaded
+    ' Lookups of what is not loaded
     <Fact>
     Public Sub Layer_Lookups_Of_An_Unknown_Layer_Give_Their_Not_Found_Values()
         Db.Exec("DELETE FROM `falcon`.`cnf_layer`")
@@ -69,7 +68,6 @@ Public Class MapTests
         Assert.False(Clas_Layer_Dsh.Get_Layer_Dsh_Visible(31, 1))
     End Sub
 
-    ' E2
     <Fact>
     Public Sub User_Display_Settings_Are_Saved_Once_And_Put_On_The_Map_Controls()
         Db.Exec("DELETE FROM `falcon`.`cnf_user_dsh` WHERE `id_user` = 7")
@@ -103,7 +101,6 @@ Public Class MapTests
         Assert.Equal(Color.White.ToArgb(), Scale.DividerColor1.ToArgb())
     End Sub
 
-    ' E3
     <Fact>
     Public Sub Colours_And_Styles_Convert_Both_Ways()
         Assert.Equal(Color.Red, Clas_Objetos.Get_DrawingColor("Red"))
@@ -128,7 +125,7 @@ Public Class MapTests
         Assert.Equal(TGIS_LabelAlignment.Single, Clas_Objetos.Get_TgisLabelAlignment("x"))
     End Sub
 
-    ' E3: the combos
+    ' The combos
     <Fact>
     Public Sub Style_Font_And_Field_Combos_Are_Filled()
         Dim Combo As New ComboBox
@@ -150,7 +147,6 @@ Public Class MapTests
         Assert.Equal(New String() {"id", "ordem", "descricao", "table_layer", "geometria"}, Combo.Items.Cast(Of String)().ToArray())
     End Sub
 
-    ' E4
     <Fact>
     Public Sub Coordinates_Are_Read_Named_And_Checked_For_Duplicates()
         Db.Exec("DELETE FROM `falcon`.`un_regulador` WHERE `id` IN (9401, 9402)")
@@ -191,7 +187,6 @@ Public Class MapTests
         Assert.Equal(8, Clas_Objetos.Captura_Camada)
     End Sub
 
-    ' E5
     <Fact>
     Public Sub Symbol_Files_Of_Units_Are_Written_From_Their_Own_Settings()
         Db.Exec("DELETE FROM `falcon`.`cnf_user_obj_ure` WHERE `id_tipo_unidade` = 95")
@@ -223,7 +218,7 @@ Public Class MapTests
         Assert.Equal("Trafo d'Ávila.svg", Db.Scalar("SELECT `arquivo_simbologia` FROM `falcon`.`un_transformador` WHERE `id` = 9501 AND `ctrl_upd` = 0"))
     End Sub
 
-    ' E5: the symbol used when no setting matches
+    ' The symbol used when no setting matches
     <Fact>
     Public Sub Symbol_File_Without_A_Setting_Is_The_Default_Of_Its_Kind()
         Assert.Equal("Chave_Faca_1° Quadrante.svg", Mod_Query.Get_Simbology_File_Disconnector(-95))

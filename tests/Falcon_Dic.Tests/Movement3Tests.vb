@@ -2,7 +2,7 @@ Imports System.Globalization
 Imports System.Threading
 
 ''' <summary>
-''' Asset movements part 3 (F13-F18): consumer units, DMV control rows, inspection reports,
+''' Asset movements part 3: consumer units, DMV control rows, inspection reports,
 ''' network lookups, pending clients of the commercial system and SQL run later by server events.
 ''' </summary>
 Public Class Movement3Tests
@@ -32,10 +32,10 @@ Public Class Movement3Tests
         Db.Exec("REPLACE INTO `falcon`.`tipo_unc_movimento` (`id`, `sigla`, `descricao`) VALUES (4, 'RET', 'Retirada')")
     End Sub
 
-    ' ---- F13 consumer unit ----
+    ' ---- consumer unit ----
 
     <Fact>
-    Public Sub F13_Add_Un_Consumer_Dmv_Install_Writes_History_And_Turns_The_Unit_On()
+    Public Sub Add_Un_Consumer_Dmv_Install_Writes_History_And_Turns_The_Unit_On()
         New_Consumer_Unit(9101, 2)
         Dim P As New Clas_Dmv.Dmv_Parameters With {.Rule_Mov = Clas_Objetos.CO_Rule_Mov_Eq_Install, .Id_Table = 9101, .Ds_Table = "Casa 9101",
             .Dt_Moviment = #2024-03-05 09:30:00#, .Id_Type_Unc_Movement = 4, .Sg_Type_Unc_Movement = "RET", .Ds_Type_Unc_Movement = "Retirada",
@@ -48,7 +48,7 @@ Public Class Movement3Tests
     End Sub
 
     <Fact>
-    Public Sub F13_Removal_Stamps_The_Turn_Off_Date_Whether_Temporary_Or_Deactivated()
+    Public Sub Removal_Stamps_The_Turn_Off_Date_Whether_Temporary_Or_Deactivated()
         New_Consumer_Unit(9102)
         Dim P As New Clas_Dmv.Dmv_Parameters With {.Rule_Mov = Clas_Objetos.CO_Rule_Mov_Eq_Remove, .Id_Table = 9102, .Dt_Moviment = #2024-03-06 08:00:00#}
         Assert.True(Mod_Query.Add_Un_consumer_Dmv(P))
@@ -64,7 +64,7 @@ Public Class Movement3Tests
     End Sub
 
     <Fact>
-    Public Sub F13_Set_Dmv_Un_Consumer_Fills_The_Form_By_Id_And_Criterion()
+    Public Sub Set_Dmv_Un_Consumer_Fills_The_Form_By_Id_And_Criterion()
         New_Consumer_Unit(9104)
         Using Frm As New Form
             For Each Name As String In {"Txt_Id_Un_Consumidor", "Txt_Zona", "Txt_Livro", "Txt_Conta", "Txt_Ds_Un_Consumidor"}
@@ -76,10 +76,10 @@ Public Class Movement3Tests
         End Using
     End Sub
 
-    ' ---- F14 DMV control rows ----
+    ' ---- DMV control rows ----
 
     <Fact>
-    Public Sub F14_Add_Control_Dmv_Keeps_One_Row_Per_Record_And_Upd_Situation_Rewrites_Its_Situation()
+    Public Sub Add_Control_Dmv_Keeps_One_Row_Per_Record_And_Upd_Situation_Rewrites_Its_Situation()
         Db.Exec("DELETE FROM `falcon`.`controle_dmv` WHERE `id_dmv` = 9201")
         Db.Exec("REPLACE INTO `falcon`.`tipo_estorno_dmv` (`id`, `sigla`, `descricao`) VALUES (1, 'ERR', 'Erro de cadastro')")
         Db.Exec("REPLACE INTO `falcon`.`pat` (`id`, `descricao`) VALUES (61, 'PAT 61')")
@@ -97,10 +97,10 @@ Public Class Movement3Tests
         Assert.Contains(Ui.Messages, Function(M) M.Contains("id_tipo_situacao_dmv"))
     End Sub
 
-    ' ---- F15 inspection report of a removal ----
+    ' ---- inspection report of a removal ----
 
     <Fact>
-    Public Sub F15_Add_Laudo_Writes_Report_Lines_And_Links_The_Movement_Row()
+    Public Sub Add_Laudo_Writes_Report_Lines_And_Links_The_Movement_Row()
         Db.Exec("REPLACE INTO `falcon`.`distribuidora` (`id`, `sigla`, `descricao`, `padrao`) VALUES (3, 'CEL', 'Celesta', 1)")
         Db.Exec("REPLACE INTO `falcon`.`colaborador` (`id`, `sigla`, `descricao`, `id_user`, `id_setor`, `sg_setor`, `ds_setor`) VALUES (8, 'TON', 'Tester', 7, 2, 'OPE', 'Operação')")
         Db.Exec("REPLACE INTO `falcon`.`eq_medidor_dmv` (`id`, `id_laudo`) VALUES (9301, NULL)")
@@ -124,10 +124,10 @@ Public Class Movement3Tests
         Assert.Equal("", Mod_Query.Get_Table_Name_Origin_Laudo(-1))
     End Sub
 
-    ' ---- F16 network lookups ----
+    ' ---- network lookups ----
 
     <Fact>
-    Public Sub F16_Positions_Substation_Feeder_And_Units_Are_Found_Through_Segments_Then_Connections_Then_Units()
+    Public Sub Positions_Substation_Feeder_And_Units_Are_Found_Through_Segments_Then_Connections_Then_Units()
         Db.Exec("DELETE FROM `falcon`.`segmento_media_tensao` WHERE `id` IN (9401, 9402)")
         Db.Exec("DELETE FROM `falcon`.`segmento_baixa_tensao` WHERE `id` = 9401")
         Db.Exec("DELETE FROM `falcon`.`ramal_ligacao` WHERE `id` = 9401")
@@ -155,7 +155,7 @@ Public Class Movement3Tests
     End Sub
 
     <Fact>
-    Public Sub F16_Phases_Wires_Conductors_Layers_And_Notable_Points_Come_From_Their_Tables()
+    Public Sub Phases_Wires_Conductors_Layers_And_Notable_Points_Come_From_Their_Tables()
         Db.Exec("REPLACE INTO `falcon`.`tipo_fase_conexao` (`id`, `sigla`, `qt_fases`, `qt_fios`) VALUES (9501, 'ABCN', 3, 4)")
         Dim Box As New TextBox With {.Name = "Txt_Id_Tipo_Fase_Conexao", .Text = "9501"}
         Assert.Equal(3, Mod_Query.Get_Number_Phases(Box))
@@ -186,10 +186,10 @@ Public Class Movement3Tests
         Assert.False(Mod_Principal.Get_Tipo_Ponto_Notavel_Virtual(9502))
     End Sub
 
-    ' ---- F17 pending clients of the commercial system ----
+    ' ---- pending clients of the commercial system ----
 
     <Fact>
-    Public Sub F17_Upd_Clients_Pending_Marks_The_Client_And_The_Commercial_Unit_When_The_Event_Runs()
+    Public Sub Upd_Clients_Pending_Marks_The_Client_And_The_Commercial_Unit_When_The_Event_Runs()
         Db.Exec("REPLACE INTO `falcon`.`clientes_pendentes` (`id`, `descricao`, `verifica`, `id_falcon`) VALUES (9601, 'Cliente', 0, NULL)")
         Db.Exec("REPLACE INTO `linkcenter`.`uc` (`id`, `id_falcon`) VALUES (9601, NULL)")
         Db.Exec("REPLACE INTO `falcon`.`clientes_pendentes_desativacao` (`id`, `id_eq_medidor`, `id_ramal_ligacao`, `dt_movimento`, `verifica`) VALUES (9601, 11, 12, '2024-05-06 07:08:09', 0)")
@@ -214,7 +214,7 @@ Public Class Movement3Tests
     End Sub
 
     <Fact>
-    Public Sub F17_Pending_Meter_Swaps_And_Connections_Are_Found_And_Unchecked_Back()
+    Public Sub Pending_Meter_Swaps_And_Connections_Are_Found_And_Unchecked_Back()
         Dim Culture As CultureInfo = Thread.CurrentThread.CurrentCulture
         Thread.CurrentThread.CurrentCulture = New CultureInfo("pt-BR")
         Try
@@ -238,7 +238,7 @@ Public Class Movement3Tests
     End Sub
 
     <Fact>
-    Public Sub F17_Set_Fields_Controls_Clients_Pending_Fills_A_New_Consumer_Unit_Form_Without_The_Id()
+    Public Sub Set_Fields_Controls_Clients_Pending_Fills_A_New_Consumer_Unit_Form_Without_The_Id()
         Db.Exec("REPLACE INTO `falcon`.`clientes_pendentes` (`id`, `descricao`, `zlc`, `dt_cadastro`) VALUES (9604, 'Maria', '11122333333', '2024-01-02')")
         Mod_Structure_Table.Init_Thread_Table_Structure()
         Using Frm As New Form With {.Text = "Unidade consumidora"}
@@ -253,10 +253,10 @@ Public Class Movement3Tests
         End Using
     End Sub
 
-    ' ---- F18 deferred SQL ----
+    ' ---- deferred SQL ----
 
     <Fact>
-    Public Sub F18_Execute_Job_Runs_The_Statements_When_The_Event_Fires()
+    Public Sub Execute_Job_Runs_The_Statements_When_The_Event_Fires()
         Db.Exec("REPLACE INTO `falcon`.`regiao` (`id`, `sigla`, `descricao`) VALUES (9701, 'J', 'antes')")
         Mod_Query.Execute_Job("UPDATE `falcon`.`regiao` SET `descricao` = 'depois' WHERE `id` = 9701;" & vbCrLf &
                               "UPDATE `falcon`.`regiao` SET `sigla` = 'JJ' WHERE `id` = 9701;", "`Regiao`")

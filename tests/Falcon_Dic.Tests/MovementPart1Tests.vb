@@ -1,4 +1,4 @@
-''' <summary>Asset movements part 1 (F1-F6): notable points, transfers, transformer, disconnector, regulator and compensator equipment.</summary>
+''' <summary>Asset movements part 1: notable points, transfers, transformer, disconnector, regulator and compensator equipment.</summary>
 Public Class MovementPart1Tests
 
     Private Shared ReadOnly Day As New Date(2024, 5, 6)
@@ -21,7 +21,7 @@ Public Class MovementPart1Tests
     End Sub
 
     <Fact>
-    Public Sub F1_Upd_Notable_Point_Situation_Deactivates_A_Point_Without_Characteristic()
+    Public Sub Upd_Notable_Point_Situation_Deactivates_A_Point_Without_Characteristic()
         Dim Ok As Boolean
         Ui.Run_Answering(Sub() Ok = Mod_Query.Upd_Notable_Point_Situation(10001, 3, Day))
         Assert.True(Ok, String.Join(" | ", Ui.Messages))
@@ -32,7 +32,7 @@ Public Class MovementPart1Tests
     End Sub
 
     <Fact>
-    Public Sub F1_Movements_Of_Protections_Structures_And_Shared_Uses_Stamp_Removal_Only_When_Deactivated()
+    Public Sub Movements_Of_Protections_Structures_And_Shared_Uses_Stamp_Removal_Only_When_Deactivated()
         Ui.Run_Answering(Sub()
                              Assert.True(Mod_Query.Upd_Notable_Point_Protected_Movement(10001, 3, Day))
                              Assert.True(Mod_Query.Upd_Notable_Point_Structure_Movement(10001, 3, Day))
@@ -55,7 +55,7 @@ Public Class MovementPart1Tests
         "id_caracteristica", "sg_caracteristica", "ds_caracteristica", "dt_instalacao", "dt_retirado", "desativa", "observacao", "validacao", "quantidade"}
 
     <Fact>
-    Public Sub F1_Add_Notable_Point_Dmv_Replaces_A_Point_And_Its_Job_Moves_The_Links()
+    Public Sub Add_Notable_Point_Dmv_Replaces_A_Point_And_Its_Job_Moves_The_Links()
         Dim Old_Grid = Grid(Point_Columns, "id_ponto_notavel", 10001, "sg_ponto_notavel", "P1", "ds_ponto_notavel", "Poste um", "dt_movimento", Day,
                             "id_tipo_pnt_causas", 7, "sg_tipo_pnt_causas", "AB", "ds_tipo_pnt_causas", "Abalroamento", "id_tipo_pnt_mov_clas", 2,
                             "sg_tipo_pnt_mov_clas", "MC", "ds_tipo_pnt_mov_clas", "Classe", "desativa", 1)
@@ -80,7 +80,7 @@ Public Class MovementPart1Tests
     End Sub
 
     <Fact>
-    Public Sub F1_Set_Dmv_And_FromTo_Fill_The_Form_And_The_Nickname_Job_Runs()
+    Public Sub Set_Dmv_And_FromTo_Fill_The_Form_And_The_Nickname_Job_Runs()
         Dim F = Form_With("Txt_Sg_Ponto_Notavel", "Txt_Ds_Ponto_Notavel", "Txt_Id_Regiao", "Txt_Sg_Regiao", "Txt_Dt_Instalacao",
                           "Txt_Id_Ponto_Notavel_Origem", "Txt_Sg_Ponto_Notavel_Origem", "Txt_Ds_Regiao_Origem")
         Dim Picker As New DateTimePicker With {.Name = "Dtp_Dt_Instalacao_Destino"}
@@ -103,7 +103,7 @@ Public Class MovementPart1Tests
     End Sub
 
     <Fact>
-    Public Sub F2_Transfers_Move_A_Consumer_Unit_And_A_Lighting_Point_To_The_New_Point()
+    Public Sub Transfers_Move_A_Consumer_Unit_And_A_Lighting_Point_To_The_New_Point()
         Db.Exec("INSERT INTO `falcon`.`un_consumidor` (`id`) VALUES (10001)")
         Db.Exec("INSERT INTO `falcon`.`un_consumidor_dlo` (`id`, `id_ponto_notavel`) VALUES (10001, 10001)")
         Db.Exec("INSERT INTO `falcon`.`un_transformador` (`id`, `instalacao`, `descricao`) VALUES (10001, 'T-1', 'Trafo um')")
@@ -122,7 +122,7 @@ Public Class MovementPart1Tests
     End Sub
 
     <Fact>
-    Public Sub F2_A_Consumer_Unit_Moves_To_A_Point_Without_Coordinates()
+    Public Sub A_Consumer_Unit_Moves_To_A_Point_Without_Coordinates()
         Db.Exec("UPDATE `falcon`.`ponto_notavel` SET `r_nox` = NULL, `r_noy` = NULL WHERE `id` = 10002")
         Db.Exec("INSERT INTO `falcon`.`un_consumidor` (`id`) VALUES (10001)")
         Db.Exec("INSERT INTO `falcon`.`un_consumidor_dlo` (`id`, `id_ponto_notavel`) VALUES (10001, 10001)")
@@ -153,7 +153,7 @@ Public Class MovementPart1Tests
     End Sub
 
     <Fact>
-    Public Sub F3_Transformer_Install_Fills_The_Form_And_Its_Job_Locates_It()
+    Public Sub Transformer_Install_Fills_The_Form_And_Its_Job_Locates_It()
         Equipment("transformador", "id_ponto_notavel")
         Db.Exec("UPDATE `falcon`.`un_transformador` SET `x1` = 'h1' WHERE `id` = 10001")
         Dim Ok As Boolean
@@ -174,7 +174,7 @@ Public Class MovementPart1Tests
     End Sub
 
     <Fact>
-    Public Sub F4_Disconnector_Removal_Fills_The_Form_With_The_Fuse_And_Its_Job_Runs()
+    Public Sub Disconnector_Removal_Fills_The_Form_With_The_Fuse_And_Its_Job_Runs()
         Equipment("seccionador", "id_ponto_notavel_1")
         Db.Exec("UPDATE `falcon`.`eq_seccionador` SET `id_un_seccionador` = 10001, `id_tipo_capacidade_elo_fusivel` = 4, `sg_tipo_capacidade_elo_fusivel` = '10K', `ds_tipo_capacidade_elo_fusivel` = 'Elo 10K' WHERE `id` = 10001")
         Dim Ok As Boolean
@@ -205,7 +205,7 @@ Public Class MovementPart1Tests
     End Sub
 
     <Fact>
-    Public Sub F5_Regulator_Replacement_Removes_The_Old_Installs_The_New_And_Its_Job_Runs()
+    Public Sub Regulator_Replacement_Removes_The_Old_Installs_The_New_And_Its_Job_Runs()
         Equipment("regulador", "id_ponto_notavel_1")
         Db.Exec("UPDATE `falcon`.`eq_regulador` SET `id_un_regulador` = 10001, `id_situacao_eq_regulador` = 2 WHERE `id` = 10002")
         Db.Exec("UPDATE `falcon`.`eq_regulador_dlo` SET `dt_instalacao` = '2020-01-01' WHERE `id` = 10002")
@@ -228,7 +228,7 @@ Public Class MovementPart1Tests
     End Sub
 
     <Fact>
-    Public Sub F6_Compensator_Replacement_Removes_The_Old_Installs_The_New_And_Its_Job_Runs()
+    Public Sub Compensator_Replacement_Removes_The_Old_Installs_The_New_And_Its_Job_Runs()
         Equipment("compensador_reativo", "id_ponto_notavel")
         Db.Exec("UPDATE `falcon`.`eq_compensador_reativo` SET `id_un_compensador_reativo` = 10001 WHERE `id` = 10002")
         Db.Exec("UPDATE `falcon`.`eq_compensador_reativo` SET `id_tipo_compensador_reativo` = 7, `sg_tipo_compensador_reativo` = 'BC', `id_tipo_capacidade_elo_fusivel` = 3, `vl_tipo_capacidade_elo_fusivel` = 10 WHERE `id` = 10001")
@@ -247,7 +247,7 @@ Public Class MovementPart1Tests
     End Sub
 
     <Fact>
-    Public Sub F6_Compensator_Removal_Alone_Writes_The_Reason_Labels()
+    Public Sub Compensator_Removal_Alone_Writes_The_Reason_Labels()
         Equipment("compensador_reativo", "id_ponto_notavel")
         Db.Exec("UPDATE `falcon`.`eq_compensador_reativo` SET `id_un_compensador_reativo` = 10001 WHERE `id` = 10002")
         Dim Ok As Boolean

@@ -1,4 +1,4 @@
-''' <summary>Asset movements part 2 (F7-F12): metering sets (the helpers are MovementKit's, in MovementPart1Tests.vb).</summary>
+''' <summary>Asset movements part 2: metering sets (the helpers are MovementKit's, in MovementPart1Tests.vb).</summary>
 Public Class MovementPart2Tests
 
     Private Shared ReadOnly Day As New Date(2024, 5, 6)
@@ -20,7 +20,7 @@ Public Class MovementPart2Tests
     End Sub
 
     <Fact>
-    Public Sub F7_Metering_Set_Install_Stamps_Install_Dates_Fills_The_Form_And_Its_Job_Runs()
+    Public Sub Metering_Set_Install_Stamps_Install_Dates_Fills_The_Form_And_Its_Job_Runs()
         Dim Ok As Boolean
         Ui.Run_Answering(Sub() Ok = Mod_Query.Add_Conjunct_Meterage_Dmv(11001, 0, 11001, Day, Day, Clas_Objetos.CO_Rule_Mov_Eq_Install, 0, 0, False, 0, 0))
         Assert.True(Ok, String.Join(" | ", Ui.Messages))
@@ -37,7 +37,7 @@ Public Class MovementPart2Tests
     End Sub
 
     <Fact>
-    Public Sub F7_Deactivating_A_Metering_Set_Stamps_Removal_Dates_With_Its_Own_Labels()
+    Public Sub Deactivating_A_Metering_Set_Stamps_Removal_Dates_With_Its_Own_Labels()
         Dim Ok As Boolean
         Ui.Run_Answering(Sub() Ok = Mod_Query.Upd_Conjunct_Meterage_Situation(11001, 3, Day))
         Assert.True(Ok, String.Join(" | ", Ui.Messages))

@@ -1,4 +1,4 @@
-''' <summary>Asset movements part 2 (F8-F12): meters, consumer-unit links, medium- and low-voltage segments, service connections (helpers: MovementKit).</summary>
+''' <summary>Asset movements part 2: meters, consumer-unit links, medium- and low-voltage segments, service connections (helpers: MovementKit).</summary>
 Public Class MovementPart2bTests
 
     Private Shared ReadOnly Day As New Date(2024, 5, 6)
@@ -29,7 +29,7 @@ Public Class MovementPart2bTests
         Next
     End Sub
 
-    ' ---- F8 meters ----
+    ' ---- meters ----
 
     Private Shared Sub Meters()
         Asset("eq_medidor", 11101, "`sigla`, `descricao`, `id_situacao_eq_medidor`, `id_tipo_eq_medidor`, `sg_tipo_eq_medidor`, `ds_tipo_eq_medidor`", "'M-1', 'Medidor novo', 1, 4, 'ELE', 'Eletronico'", "_del", "_dlo", "_pat")
@@ -37,7 +37,7 @@ Public Class MovementPart2bTests
     End Sub
 
     <Fact>
-    Public Sub F8_Meter_Replacement_Removes_The_Old_Installs_The_New_Fills_The_Form_And_Its_Job_Runs()
+    Public Sub Meter_Replacement_Removes_The_Old_Installs_The_New_Fills_The_Form_And_Its_Job_Runs()
         Meters()
         Dim Ok As Boolean
         Ui.Run_Answering(Sub() Ok = Mod_Query.Add_Eq_Meterage_Dmv(11101, 11102, 11101, Day, Day, Clas_Objetos.CO_Rule_Mov_Eq_Replace, 2, 3, False, 0, 0))
@@ -58,7 +58,7 @@ Public Class MovementPart2bTests
     End Sub
 
     <Fact>
-    Public Sub F8_Meter_Removal_By_Parameters_Deactivates_And_Writes_A_Missing_Zone_As_Null()
+    Public Sub Meter_Removal_By_Parameters_Deactivates_And_Writes_A_Missing_Zone_As_Null()
         Meters()
         Dim Old As New Clas_Dmv.Dmv_Parameters With {.Id_Table = 11102, .Sg_Table = "M-2", .Id_Unity = 11101, .Dt_Moviment = Day, .Deactivates = True, .Identifier_Book = "02"}
         Dim Ok As Boolean
@@ -71,10 +71,10 @@ Public Class MovementPart2bTests
         Assert.Null(Str("SELECT `conta` FROM `falcon`.`eq_medidor_dmv` WHERE `id_eq_medidor` = 11102"))
     End Sub
 
-    ' ---- F9 links of a consumer unit ----
+    ' ---- links of a consumer unit ----
 
     <Fact>
-    Public Sub F9_A_Consumer_Unit_Is_Linked_To_Its_Metering_Set_Meter_And_Service_Connection_By_Their_Own_Labels()
+    Public Sub A_Consumer_Unit_Is_Linked_To_Its_Metering_Set_Meter_And_Service_Connection_By_Their_Own_Labels()
         Meters()
         Db.Exec("INSERT INTO `falcon`.`conjunto_medicao` (`id`, `sigla`, `descricao`) VALUES (11101, 'CM-9', 'Conjunto nove')")
         Db.Exec("INSERT INTO `falcon`.`posicao_conjunto_medicao` (`id`, `sigla`, `descricao`) VALUES (11101, 'POS', 'Posicao')")
@@ -98,7 +98,7 @@ Public Class MovementPart2bTests
         Assert.Null(Str("SELECT `sg_eq_medidor` FROM `falcon`.`un_consumidor_dlo` WHERE `id` = 11101"))
     End Sub
 
-    ' ---- F10 / F11 segments ----
+    ' ---- segments ----
 
     Private Shared Function Segment_Columns(ByVal Kind As String) As String()
         Return ("id_segmento_X sg_segmento_X ds_segmento_X dt_movimento id_tipo_eq_movimento sg_tipo_eq_movimento ds_tipo_eq_movimento id_tipo_motivo_movimento sg_tipo_motivo_movimento ds_tipo_motivo_movimento " &
@@ -135,7 +135,7 @@ Public Class MovementPart2bTests
     End Function
 
     <Fact>
-    Public Sub F10_Medium_Voltage_Replacement_Writes_The_Movement_With_Its_Cause_And_Its_Job_Installs_And_Retires()
+    Public Sub Medium_Voltage_Replacement_Writes_The_Movement_With_Its_Cause_And_Its_Job_Installs_And_Retires()
         Segments("segmento_media_tensao")
         Replace_Segment("media_tensao", Function(N, O, R, S) Mod_Query.Add_Segment_Medium_Voltage_Dmv(N, O, R, S))
         Dim Parent As String = Str("SELECT `id` FROM `falcon`.`segmento_media_tensao_dmv` WHERE `id_segmento_media_tensao` = 11102")
@@ -150,7 +150,7 @@ Public Class MovementPart2bTests
     End Sub
 
     <Fact>
-    Public Sub F10_Medium_Voltage_Situation_Fills_The_Form_And_Its_Job_Labels_The_Points()
+    Public Sub Medium_Voltage_Situation_Fills_The_Form_And_Its_Job_Labels_The_Points()
         Segments("segmento_media_tensao")
         Ui.Run_Answering(Sub() Assert.True(Mod_Query.Upd_Segment_Medium_Voltage_Situation(11102, 1, Day)))
         Assert.Equal("Instalado", Str("SELECT `ds_situacao_segmento_media_tensao` FROM `falcon`.`segmento_media_tensao` WHERE `id` = 11102"))
@@ -168,7 +168,7 @@ Public Class MovementPart2bTests
     End Sub
 
     <Fact>
-    Public Sub F10_Dividing_And_Joining_Medium_Voltage_Segments_Move_Their_Points_And_Their_Jobs_Run()
+    Public Sub Dividing_And_Joining_Medium_Voltage_Segments_Move_Their_Points_And_Their_Jobs_Run()
         Segments("segmento_media_tensao")
         Mod_Structure_Table.Init_Thread_Table_Structure()
         Dim Ok As Boolean
@@ -191,7 +191,7 @@ Public Class MovementPart2bTests
     End Sub
 
     <Fact>
-    Public Sub F11_Low_Voltage_Replacement_Writes_The_Movement_With_Its_Cause_And_Its_Job_Installs_And_Retires()
+    Public Sub Low_Voltage_Replacement_Writes_The_Movement_With_Its_Cause_And_Its_Job_Installs_And_Retires()
         Segments("segmento_baixa_tensao")
         Replace_Segment("baixa_tensao", Function(N, O, R, S) Mod_Query.Add_Segment_Lower_Voltage_Dmv(N, O, R, S))
         Assert.Equal("Abalroamento", Str("SELECT `ds_tipo_pnt_causas` FROM `falcon`.`segmento_baixa_tensao_dmv` WHERE `id_segmento_baixa_tensao` = 11102"))
@@ -201,7 +201,7 @@ Public Class MovementPart2bTests
     End Sub
 
     <Fact>
-    Public Sub F11_Low_Voltage_Situation_Form_Project_Flag_And_Job()
+    Public Sub Low_Voltage_Situation_Form_Project_Flag_And_Job()
         Segments("segmento_baixa_tensao")
         Db.Exec("DELETE FROM `falcon`.`prj_segmento_baixa_tensao` WHERE `id_segmento_baixa_tensao` = 11102")
         Db.Exec("INSERT INTO `falcon`.`prj_segmento_baixa_tensao` (`id_prj`, `id_segmento_baixa_tensao`, `ativo`) VALUES (5, 11102, 1)")
@@ -223,7 +223,7 @@ Public Class MovementPart2bTests
     End Sub
 
     <Fact>
-    Public Sub F11_Dividing_And_Joining_Low_Voltage_Segments_Write_The_Low_Voltage_Labels_And_Their_Jobs_Run()
+    Public Sub Dividing_And_Joining_Low_Voltage_Segments_Write_The_Low_Voltage_Labels_And_Their_Jobs_Run()
         Segments("segmento_baixa_tensao")
         Db.Exec("UPDATE `falcon`.`situacao_segmento_baixa_tensao` SET `descricao` = 'Desativado BT' WHERE `id` = 3")
         Mod_Structure_Table.Init_Thread_Table_Structure()
@@ -244,7 +244,7 @@ Public Class MovementPart2bTests
         Db.Exec("DELETE FROM `falcon`.`segmento_baixa_tensao` WHERE `id` = " & Part)
     End Sub
 
-    ' ---- F12 service connections ----
+    ' ---- service connections ----
 
     Private Shared Sub Connections()
         Asset("ramal_ligacao", 11101, "`sigla`, `descricao`, `id_situacao_ramal_ligacao`, `id_material_almox_fase`, `ds_material_almox_fase`, `vl_comprimento`", "'RL-1', 'Ramal novo', 2, 15, 'Cabo 10', 30", "_dlo", "_pat")
@@ -253,7 +253,7 @@ Public Class MovementPart2bTests
     End Sub
 
     <Fact>
-    Public Sub F12_Service_Connection_Replacement_Retires_The_Old_Installs_The_New_Fills_The_Form_And_Its_Job_Runs()
+    Public Sub Service_Connection_Replacement_Retires_The_Old_Installs_The_New_Fills_The_Form_And_Its_Job_Runs()
         Connections()
         Dim Ok As Boolean
         Ui.Run_Answering(Sub() Ok = Mod_Query.Add_Call_Extension_Dmv(11101, 11102, 11101, Day, Day, Clas_Objetos.CO_Rule_Mov_Eq_Replace, 2, 3, False, 0, 0, 1))
@@ -275,7 +275,7 @@ Public Class MovementPart2bTests
     End Sub
 
     <Fact>
-    Public Sub F12_Set_Dmv_Call_Extension_Honours_Its_Criterion()
+    Public Sub Set_Dmv_Call_Extension_Honours_Its_Criterion()
         Connections()
         Dim F = Form_With("Txt_Sg_Ramal_Ligacao")
         Dim Found As Boolean
@@ -285,7 +285,7 @@ Public Class MovementPart2bTests
     End Sub
 
     <Fact>
-    Public Sub F12_Removal_By_Parameters_Writes_A_Missing_Account_As_Null_And_An_Inexistent_Connection_Is_Deactivated()
+    Public Sub Removal_By_Parameters_Writes_A_Missing_Account_As_Null_And_An_Inexistent_Connection_Is_Deactivated()
         Connections()
         Db.Exec("UPDATE `falcon`.`un_consumidor_dlo` SET `id_ramal_ligacao` = 11102 WHERE `id` = 11101")
         Dim Old As New Clas_Dmv.Dmv_Parameters With {.Id_Table = 11102, .Id_Unity = 11101, .Dt_Moviment = Day, .Identifier_Zone = "01", .Amount_Unity = 1}
@@ -303,7 +303,7 @@ Public Class MovementPart2bTests
     End Sub
 
     <Fact>
-    Public Sub F12_Load_Call_Extension_Reads_The_Materials_Of_The_View_And_Upd_Changes_The_Loaded_Item()
+    Public Sub Load_Call_Extension_Reads_The_Materials_Of_The_View_And_Upd_Changes_The_Loaded_Item()
         Connections()
         Dim Loaded = Clas_Call_Extension.Load_Call_Extension(11101)
         Assert.NotNull(Loaded)

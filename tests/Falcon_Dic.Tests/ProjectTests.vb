@@ -1,5 +1,5 @@
 ''' <summary>
-''' Projects and patrimony (G1, G2, G5, G6, G7): project situations, copies of assets into project
+''' Projects and patrimony: project situations, copies of assets into project
 ''' tables, patrimony choice, unit headers and commercial service orders shown on a form.
 ''' </summary>
 Public Class ProjectTests
@@ -10,10 +10,10 @@ Public Class ProjectTests
     End Sub
 
     ''' <summary>A form with one TextBox per name; Text of the box by name.</summary>
-    ' ---- G1 project situation history ----
+    ' ---- project situation history ----
 
     <Fact>
-    Public Sub G1_Situation_History_Is_Written_With_Its_Texts_And_Given_Or_Current_Date()
+    Public Sub Situation_History_Is_Written_With_Its_Texts_And_Given_Or_Current_Date()
         Db.Exec("REPLACE INTO `falcon`.`situacao_projeto` (`id`, `sigla`, `descricao`) VALUES (2, 'APR', 'Aprovado')")
         Db.Exec("DELETE FROM `falcon`.`projeto_sit` WHERE `id_projeto` = 8101")
         Db.Exec("DELETE FROM `falcon`.`prj_sit` WHERE `id_prj` = 8101")
@@ -24,7 +24,7 @@ Public Class ProjectTests
         Assert.Equal(1L, CLng(Db.Scalar("SELECT COUNT(*) FROM `falcon`.`prj_sit` WHERE `id_prj` = 8101 AND `sg_situacao_projeto` = 'APR' AND `dt_situacao` > NOW() - INTERVAL 1 MINUTE")))
     End Sub
 
-    ' ---- G2 copy assets into project tables ----
+    ' ---- copy assets into project tables ----
 
     Private Shared Function Forms(ByVal Table_Name As String) As Clas_Forms.Call_Forms
         Return New Clas_Forms.Call_Forms With {.Id_Project = 8201, .Sg_Project = "P1", .Ds_Project = "Projeto 1", .Id_Pat = 3, .Ds_Pat = "X",
@@ -41,7 +41,7 @@ Public Class ProjectTests
     End Sub
 
     <Fact>
-    Public Sub G2_Insert_Prj_Tables_Dmv_Copies_New_And_Old_Records_With_Their_Movement_Types()
+    Public Sub Insert_Prj_Tables_Dmv_Copies_New_And_Old_Records_With_Their_Movement_Types()
         New_Poles()
         Assert.Equal(" ( Projeto ID: 8201 - P1 - Projeto 1 / Patrimônio: 3 - X / Tipo: 1 - INS - Instalar ) ", Clas_Objetos.Get_Title_Project_In_Form(Forms("")))
         Ui.Run_Answering(Sub() Mod_Query.Insert_Prj_Tables_Dmv(New Clas_Dmv.Dmv_Parameters With {.Id_Table = 8201}, New Clas_Dmv.Dmv_Parameters With {.Id_Table = 8202}, Forms("`poste_dmv`")))
@@ -51,7 +51,7 @@ Public Class ProjectTests
     End Sub
 
     <Fact>
-    Public Sub G2_Insert_Prj_Tables_Dwg_Copies_The_Grid_Rows_By_Grid_Name()
+    Public Sub Insert_Prj_Tables_Dwg_Copies_The_Grid_Rows_By_Grid_Name()
         New_Poles()
         Dim Installed As New DataGridView With {.Name = "Dwg_Poste_Instalar"}
         Dim Removed As New DataGridView With {.Name = "Dwg_Poste_Retirar"}
@@ -88,7 +88,7 @@ Public Class ProjectTests
     End Sub
 
     <Fact>
-    Public Sub G2_Insert_Prj_Point_Notable_Copies_The_Landmark_Once_While_Its_Copy_Is_Active()
+    Public Sub Insert_Prj_Point_Notable_Copies_The_Landmark_Once_While_Its_Copy_Is_Active()
         Db.Exec("DELETE FROM `falcon`.`prj_ponto_notavel` WHERE `id_ponto_notavel` IN (8211, 8219)")
         Db.Exec("REPLACE INTO `falcon`.`ponto_notavel` (`id`, `sigla`, `descricao`, `ds_regiao`, `apelido`, `id_usuario`, `ds_usuario`, `dt_cadastro`) VALUES (8211, 'PN-1', 'Ponto 1', 'Norte', 'Esquina', 1, 'Outro', '2020-01-01')")
         Copy_Into_Project(Sub() Mod_Query.Insert_Prj_Point_Notable(8211, 8202, 1, 8211))
@@ -109,7 +109,7 @@ Public Class ProjectTests
     End Sub
 
     <Fact>
-    Public Sub G2_Insert_Prj_Un_Seccionador_Copies_The_Switching_Unit_Once_While_Its_Copy_Is_Active()
+    Public Sub Insert_Prj_Un_Seccionador_Copies_The_Switching_Unit_Once_While_Its_Copy_Is_Active()
         Db.Exec("DELETE FROM `falcon`.`prj_un_seccionador` WHERE `id_un_seccionador` = 8212")
         Db.Exec("REPLACE INTO `falcon`.`un_seccionador` (`id`, `instalacao`, `descricao`, `ds_alimentador`, `id_ponto_notavel_1`, `posicao_2`, `ds_usuario`) VALUES (8212, 'CH-8212', 'Chave', 'AL1', 8211, 2, 'Outro')")
         Copy_Into_Project(Sub() Mod_Query.Insert_Prj_Un_Seccionador(8212, 8202, 1, 8211))
@@ -120,10 +120,10 @@ Public Class ProjectTests
         Assert.Equal(1L, CLng(Db.Scalar("SELECT COUNT(*) FROM `falcon`.`prj_un_seccionador` WHERE `id_un_seccionador` = 8212")))
     End Sub
 
-    ' ---- G5 patrimony choice ----
+    ' ---- patrimony choice ----
 
     <Fact>
-    Public Sub G5_Patrimony_And_Its_Order_Details_Are_Chosen_By_Id_Period_Region_And_Model()
+    Public Sub Patrimony_And_Its_Order_Details_Are_Chosen_By_Id_Period_Region_And_Model()
         Db.Exec("REPLACE INTO `falcon`.`pat` (`id`, `descricao`, `dt_inicio`, `dt_termino`, `ativo`) VALUES (8501, 'PAT março', '2024-03-01 00:00:00', '2024-03-15 23:59:59', 1), (8502, 'PAT inativo', '2024-03-01', '2024-03-15', 0)")
         Db.Exec("DELETE FROM `falcon`.`pat_det` WHERE `id_pat` = 8501")
         Db.Exec("INSERT INTO `falcon`.`pat_det` (`id`, `id_pat`, `id_regiao`, `modelo_ordem_bd_vida`, `cod_ordem_bd_vida`, `sub_ordem_bd_vida`, `descricao_bd_vida`) VALUES (85011, 8501, 31, 'ODD', 'O-1', 'S-1', 'Desativar'), (85012, 8501, 31, 'ODI', 'O-2', 'S-2', 'Investir')")
@@ -145,10 +145,10 @@ Public Class ProjectTests
         End Using
     End Sub
 
-    ' ---- G6 unit headers ----
+    ' ---- unit headers ----
 
     <Fact>
-    Public Sub G6_Unit_Headers_Fill_The_Form_From_The_Unit_Views()
+    Public Sub Unit_Headers_Fill_The_Form_From_The_Unit_Views()
         Db.Exec("DELETE FROM `falcon`.`un_transformador` WHERE `id` = 8601")
         Db.Exec("DELETE FROM `falcon`.`un_seccionador` WHERE `id` = 8601")
         Db.Exec("INSERT INTO `falcon`.`un_transformador` (`id`, `instalacao`, `descricao`, `id_regiao`, `sg_regiao`, `ds_regiao`, `id_subestacao`, `sg_subestacao`, `id_tipo_potencia_aparente`, `vl_tipo_potencia_aparente`, `ds_tipo_potencia_aparente`) VALUES (8601, 'TR-8601', 'Trafo', 31, 'NOR', 'Norte', 5, 'SE5', 4, 75, '75 kVA')")
@@ -163,10 +163,10 @@ Public Class ProjectTests
         End Using
     End Sub
 
-    ' ---- G7 commercial service order ----
+    ' ---- commercial service order ----
 
     <Fact>
-    Public Sub G7_Commercial_Order_Fills_The_Form_And_Gives_Its_Conclusion_Date()
+    Public Sub Commercial_Order_Fills_The_Form_And_Gives_Its_Conclusion_Date()
         Db.Exec("REPLACE INTO `linkcenter`.`os` (`sequencia_os`, `id`, `id_sub`, `id_class_comercial`, `descr_class_comercial`, `data_conclusao`, `status`, `status_sub`) VALUES (8701, 870, 2, 'A1', 'Ligação nova', '2024-07-02 15:00:00', 'Concluída', 'Aprovada')")
         Using Frm As Form = Form_With("Txt_Sequencia_Os", "Txt_Id_Os_Comercial", "Txt_Id_Sub_Os_Comercial", "Txt_Class_Comercial", "Txt_Status_Os_Comercial", "Txt_Status_Sub_Os_Comercial",
                                         "Txt_Sequencia_Sub_Os", "Txt_Class_Comercial_Sub")

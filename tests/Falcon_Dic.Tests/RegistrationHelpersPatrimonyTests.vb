@@ -1,5 +1,5 @@
 ''' <summary>
-''' Patrimony codes of an asset form (B12): the settings of cnf_pat_* lead from the asset's type
+''' Patrimony codes of an asset form: the settings of cnf_pat_* lead from the asset's type
 ''' box to its TUC, UAR, TI, attribute and characteristic codes in the MCPSE schema.
 ''' </summary>
 Public Class RegistrationHelpersPatrimonyTests
@@ -7,7 +7,7 @@ Public Class RegistrationHelpersPatrimonyTests
     Public Sub New()
         Db.Open()
         Clas_Main.Integracao.BD_Mcpse_Nss = "mcpse"
-        Db.Exec("CREATE TABLE IF NOT EXISTS `falcon`.`t_b12_ramal` (`id` INT PRIMARY KEY, `id_tipo_transformador` INT, `tuc_fase` VARCHAR(3), `ds_tuc_fase` VARCHAR(100), `tuc_neutro` VARCHAR(3), `ds_tuc_neutro` VARCHAR(100))")
+        Db.Exec("CREATE TABLE IF NOT EXISTS `falcon`.`t_pat_ramal` (`id` INT PRIMARY KEY, `id_tipo_transformador` INT, `tuc_fase` VARCHAR(3), `ds_tuc_fase` VARCHAR(100), `tuc_neutro` VARCHAR(3), `ds_tuc_neutro` VARCHAR(100))")
         For Each Table As String In {"tuc", "uar", "ti", "atributo"}
             Db.Exec("DELETE FROM `mcpse`.`" & Table & "` WHERE `id` IN (10, 20, 30, 40)")
         Next
@@ -16,10 +16,10 @@ Public Class RegistrationHelpersPatrimonyTests
         Db.Exec("INSERT INTO `mcpse`.`ti` (`id`, `id_aneel`, `descricao`) VALUES (30, '7', 'Aéreo')")
         Db.Exec("INSERT INTO `mcpse`.`atributo` (`id`, `id_aneel`, `descricao`) VALUES (40, '3', '15 kV')")
         For Each Table As String In {"tuc", "tuc_det", "uar", "uar_det", "ti", "atr", "atr_det", "cm"}
-            Db.Exec("DELETE FROM `falcon`.`cnf_pat_" & Table & "` WHERE `table_name` IN ('un_transformador', 'tipo_transformador', 't_b12_ramal')")
+            Db.Exec("DELETE FROM `falcon`.`cnf_pat_" & Table & "` WHERE `table_name` IN ('un_transformador', 'tipo_transformador', 't_pat_ramal')")
         Next
         Db.Exec("INSERT INTO `falcon`.`cnf_pat_tuc` (`table_name`, `table_mcpse`, `column_name`, `id_default`) VALUES " &
-                "('un_transformador', 'tuc', 'id_tipo_transformador', 0), ('t_b12_ramal', 'tuc', 'id_tipo_transformador', 0)")
+                "('un_transformador', 'tuc', 'id_tipo_transformador', 0), ('t_pat_ramal', 'tuc', 'id_tipo_transformador', 0)")
         Db.Exec("INSERT INTO `falcon`.`cnf_pat_tuc_det` (`table_name`, `id_table_name`, `table_mcpse`, `id_tuc`) VALUES ('tipo_transformador', 3, 'tuc', 10)")
         Db.Exec("INSERT INTO `falcon`.`cnf_pat_uar` (`table_name`, `table_mcpse`, `column_name`, `id_default`, `id_tuc`) VALUES ('un_transformador', 'uar', 'id_tipo_transformador', 0, 0)")
         Db.Exec("INSERT INTO `falcon`.`cnf_pat_uar_det` (`table_name`, `id_table_name`, `table_mcpse`, `id_uar`, `id_tuc`) VALUES ('tipo_transformador', 3, 'uar', 20, 10)")
@@ -54,13 +54,13 @@ Public Class RegistrationHelpersPatrimonyTests
                                                                "Txt_Id_Material_Almox_Fase=5")
         Dim Box As Control = Owner.Controls.Find("Txt_Id_Tipo_Transformador", True)(0)
         ' Without a connection type box the materials decide: a phase material, no neutral one.
-        Assert.Equal(10, Clas_Patrimony.Set_Field_Tuc(Owner, Box, "t_b12_ramal"))
+        Assert.Equal(10, Clas_Patrimony.Set_Field_Tuc(Owner, Box, "t_pat_ramal"))
         Assert.Equal("345|111", Texts(Owner, "Txt_Tuc_Fase", "Txt_Tuc_Neutro"))
         Owner.Controls(0).Controls.Add(New TextBox With {.Name = "Txt_Sg_Tipo_Fase_Conexao", .Text = "AB"})
-        Clas_Patrimony.Set_Field_Tuc(Owner, Box, "t_b12_ramal")
+        Clas_Patrimony.Set_Field_Tuc(Owner, Box, "t_pat_ramal")
         Assert.Equal("345|000|", Texts(Owner, "Txt_Tuc_Fase", "Txt_Tuc_Neutro", "Txt_Ds_Tuc_Neutro"))
         ' A box that no setting names is not a TUC field.
-        Assert.Equal(0, Clas_Patrimony.Set_Field_Tuc(Owner, Owner.Controls.Find("Txt_Tuc_Fase", True)(0), "t_b12_ramal"))
+        Assert.Equal(0, Clas_Patrimony.Set_Field_Tuc(Owner, Owner.Controls.Find("Txt_Tuc_Fase", True)(0), "t_pat_ramal"))
     End Sub
 
     <Fact>

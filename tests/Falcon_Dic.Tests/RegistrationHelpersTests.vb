@@ -1,5 +1,5 @@
 ''' <summary>
-''' Registration helpers (B8-B13): copying a lookup row into the tables that reference it,
+''' Registration helpers: copying a lookup row into the tables that reference it,
 ''' toolbar and status bar rules, the address (CEP) cascade, the audit history window, patrimony
 ''' codes and the criterion of a dependent table.
 ''' </summary>
@@ -21,23 +21,23 @@ Public Class RegistrationHelpersTests
         Return Owner
     End Function
 
-#Region "B8 copy a lookup row into the tables that reference it"
+#Region "Copy a lookup row into the tables that reference it"
 
     Private Sub Make_Lookup_Tables()
-        Db.Exec("DROP TABLE IF EXISTS `falcon`.`t_b8_viagem`, `falcon`.`t_b8_item`, `falcon`.`t_b8_a_chave`")
-        Db.Exec("DROP TABLE IF EXISTS `falcon`.`t_b8_cidade`, `falcon`.`t_b8_tipo`")
-        Db.Exec("CREATE TABLE `falcon`.`t_b8_tipo` (`id` INT PRIMARY KEY, `sigla` VARCHAR(10), `descricao` VARCHAR(60), `instalacao` VARCHAR(20), `valor` DOUBLE)")
-        Db.Exec("CREATE TABLE `falcon`.`t_b8_item` (`id` INT PRIMARY KEY, `id_t_b8_tipo` INT NULL, `sg_t_b8_tipo` VARCHAR(10), `ds_t_b8_tipo` VARCHAR(60), " &
-                "`in_t_b8_tipo` VARCHAR(20), `vl_t_b8_tipo` DOUBLE, FOREIGN KEY (`id_t_b8_tipo`) REFERENCES `t_b8_tipo` (`id`))")
-        Db.Exec("CREATE TABLE `falcon`.`t_b8_cidade` (`id` INT PRIMARY KEY, `sigla` VARCHAR(10), `descricao` VARCHAR(60))")
-        Db.Exec("CREATE TABLE `falcon`.`t_b8_viagem` (`id` INT PRIMARY KEY, " &
-                "`id_t_b8_cidade_origem` INT NULL, `sg_t_b8_cidade_origem` VARCHAR(10), `ds_t_b8_cidade_origem` VARCHAR(60), " &
-                "`id_t_b8_cidade_destino` INT NULL, `sg_t_b8_cidade_destino` VARCHAR(10), `ds_t_b8_cidade_destino` VARCHAR(60), `ctrl_upd` TINYINT NOT NULL DEFAULT 0, " &
-                "FOREIGN KEY (`id_t_b8_cidade_origem`) REFERENCES `t_b8_cidade` (`id`), FOREIGN KEY (`id_t_b8_cidade_destino`) REFERENCES `t_b8_cidade` (`id`))")
-        Db.Exec("INSERT INTO `falcon`.`t_b8_tipo` VALUES (1, 'PAS', 'Passeio', 'I-1', 1.5), (2, 'CRG', 'Carga d''água', '', 7.25)")
-        Db.Exec("INSERT INTO `falcon`.`t_b8_item` VALUES (10, 2, 'x', 'velho', 'I-9', 0), (11, 1, 'PAS', 'Passeio', 'I-1', 1.5)")
-        Db.Exec("INSERT INTO `falcon`.`t_b8_cidade` VALUES (1, 'POA', 'Porto Alegre'), (2, 'CXS', 'Caxias do Sul')")
-        Db.Exec("INSERT INTO `falcon`.`t_b8_viagem` VALUES (20, 1, 'POA', 'Porto Alegre', 2, '?', '?', 0)")
+        Db.Exec("DROP TABLE IF EXISTS `falcon`.`t_copy_viagem`, `falcon`.`t_copy_item`, `falcon`.`t_copy_a_chave`")
+        Db.Exec("DROP TABLE IF EXISTS `falcon`.`t_copy_cidade`, `falcon`.`t_copy_tipo`")
+        Db.Exec("CREATE TABLE `falcon`.`t_copy_tipo` (`id` INT PRIMARY KEY, `sigla` VARCHAR(10), `descricao` VARCHAR(60), `instalacao` VARCHAR(20), `valor` DOUBLE)")
+        Db.Exec("CREATE TABLE `falcon`.`t_copy_item` (`id` INT PRIMARY KEY, `id_t_copy_tipo` INT NULL, `sg_t_copy_tipo` VARCHAR(10), `ds_t_copy_tipo` VARCHAR(60), " &
+                "`in_t_copy_tipo` VARCHAR(20), `vl_t_copy_tipo` DOUBLE, FOREIGN KEY (`id_t_copy_tipo`) REFERENCES `t_copy_tipo` (`id`))")
+        Db.Exec("CREATE TABLE `falcon`.`t_copy_cidade` (`id` INT PRIMARY KEY, `sigla` VARCHAR(10), `descricao` VARCHAR(60))")
+        Db.Exec("CREATE TABLE `falcon`.`t_copy_viagem` (`id` INT PRIMARY KEY, " &
+                "`id_t_copy_cidade_origem` INT NULL, `sg_t_copy_cidade_origem` VARCHAR(10), `ds_t_copy_cidade_origem` VARCHAR(60), " &
+                "`id_t_copy_cidade_destino` INT NULL, `sg_t_copy_cidade_destino` VARCHAR(10), `ds_t_copy_cidade_destino` VARCHAR(60), `ctrl_upd` TINYINT NOT NULL DEFAULT 0, " &
+                "FOREIGN KEY (`id_t_copy_cidade_origem`) REFERENCES `t_copy_cidade` (`id`), FOREIGN KEY (`id_t_copy_cidade_destino`) REFERENCES `t_copy_cidade` (`id`))")
+        Db.Exec("INSERT INTO `falcon`.`t_copy_tipo` VALUES (1, 'PAS', 'Passeio', 'I-1', 1.5), (2, 'CRG', 'Carga d''água', '', 7.25)")
+        Db.Exec("INSERT INTO `falcon`.`t_copy_item` VALUES (10, 2, 'x', 'velho', 'I-9', 0), (11, 1, 'PAS', 'Passeio', 'I-1', 1.5)")
+        Db.Exec("INSERT INTO `falcon`.`t_copy_cidade` VALUES (1, 'POA', 'Porto Alegre'), (2, 'CXS', 'Caxias do Sul')")
+        Db.Exec("INSERT INTO `falcon`.`t_copy_viagem` VALUES (20, 1, 'POA', 'Porto Alegre', 2, '?', '?', 0)")
         Mod_Structure_Table.Init_Thread_Table_Structure()
         Mod_Structure_Table.Init_Thread_Table_Referenced()
     End Sub
@@ -46,29 +46,29 @@ Public Class RegistrationHelpersTests
     Public Sub De_Para_Sub_Tabelas_Copies_The_Lookup_Row_Into_Rows_That_Reference_It()
         Make_Lookup_Tables()
         ' A referencing table with no copy columns is skipped, not an error that stops the loop.
-        Db.Exec("CREATE TABLE `falcon`.`t_b8_a_chave` (`id` INT PRIMARY KEY, `id_t_b8_tipo` INT NULL, FOREIGN KEY (`id_t_b8_tipo`) REFERENCES `t_b8_tipo` (`id`))")
-        Mod_Principal.De_Para_Sub_Tabelas("falcon", "falcon", "t_b8_tipo", 2)
-        Dim Row As String = CStr(Db.Scalar("SELECT CONCAT_WS('|', `sg_t_b8_tipo`, `ds_t_b8_tipo`, `in_t_b8_tipo`, `vl_t_b8_tipo`) FROM `falcon`.`t_b8_item` WHERE `id` = 10"))
+        Db.Exec("CREATE TABLE `falcon`.`t_copy_a_chave` (`id` INT PRIMARY KEY, `id_t_copy_tipo` INT NULL, FOREIGN KEY (`id_t_copy_tipo`) REFERENCES `t_copy_tipo` (`id`))")
+        Mod_Principal.De_Para_Sub_Tabelas("falcon", "falcon", "t_copy_tipo", 2)
+        Dim Row As String = CStr(Db.Scalar("SELECT CONCAT_WS('|', `sg_t_copy_tipo`, `ds_t_copy_tipo`, `in_t_copy_tipo`, `vl_t_copy_tipo`) FROM `falcon`.`t_copy_item` WHERE `id` = 10"))
         ' A blank lookup text (instalacao) leaves the copy as it was; valor is always copied.
         Assert.Equal("CRG|Carga d'água|I-9|7.25", Row)
-        Assert.Equal("PAS", CStr(Db.Scalar("SELECT `sg_t_b8_tipo` FROM `falcon`.`t_b8_item` WHERE `id` = 11")))
+        Assert.Equal("PAS", CStr(Db.Scalar("SELECT `sg_t_copy_tipo` FROM `falcon`.`t_copy_item` WHERE `id` = 11")))
     End Sub
 
     <Fact>
     Public Sub Update_Registry_Dependecy_Copies_Each_Reference_From_Its_Own_Row_Through_An_Event()
         Make_Lookup_Tables()
-        Db.Exec("UPDATE `falcon`.`t_b8_cidade` SET `sigla` = 'CXA', `descricao` = 'Caxias' WHERE `id` = 2")
-        Assert.True(Mod_Query.Update_Registry_Dependecy("t_b8_cidade", 2, ""))
+        Db.Exec("UPDATE `falcon`.`t_copy_cidade` SET `sigla` = 'CXA', `descricao` = 'Caxias' WHERE `id` = 2")
+        Assert.True(Mod_Query.Update_Registry_Dependecy("t_copy_cidade", 2, ""))
         ' The copy runs as a one-time event two seconds later.
-        Assert.Equal("CXA|Caxias", Wait_For("SELECT CONCAT_WS('|', `sg_t_b8_cidade_destino`, `ds_t_b8_cidade_destino`) FROM `falcon`.`t_b8_viagem` WHERE `id` = 20", "CXA|Caxias"))
+        Assert.Equal("CXA|Caxias", Wait_For("SELECT CONCAT_WS('|', `sg_t_copy_cidade_destino`, `ds_t_copy_cidade_destino`) FROM `falcon`.`t_copy_viagem` WHERE `id` = 20", "CXA|Caxias"))
         Threading.Thread.Sleep(500)
         ' The origin copies belong to city 1, not to the updated city 2.
-        Assert.Equal("POA|Porto Alegre|0", CStr(Db.Scalar("SELECT CONCAT_WS('|', `sg_t_b8_cidade_origem`, `ds_t_b8_cidade_origem`, `ctrl_upd`) FROM `falcon`.`t_b8_viagem` WHERE `id` = 20")))
+        Assert.Equal("POA|Porto Alegre|0", CStr(Db.Scalar("SELECT CONCAT_WS('|', `sg_t_copy_cidade_origem`, `ds_t_copy_cidade_origem`, `ctrl_upd`) FROM `falcon`.`t_copy_viagem` WHERE `id` = 20")))
     End Sub
 
 #End Region
 
-#Region "B9 toolbar and status bar"
+#Region "Toolbar and status bar"
 
     Private Shared Function Toolbar(ByVal Owner As Form) As ToolStrip
         Dim Bar As New ToolStrip With {.Name = "Ts_Barra"}
@@ -161,16 +161,16 @@ Public Class RegistrationHelpersTests
 
     <Fact>
     Public Sub Set_StatusBars_ToolStripStatusLabel_Writes_Registration_Date_And_Last_User()
-        Db.Exec("CREATE TABLE IF NOT EXISTS `falcon`.`t_b9_status` (`id` INT PRIMARY KEY, `dt_cadastro` DATETIME NULL, `ds_usuario` VARCHAR(60) NULL)")
-        Db.Exec("DELETE FROM `falcon`.`t_b9_status`")
-        Db.Exec("INSERT INTO `falcon`.`t_b9_status` VALUES (1, '2024-03-09 10:20:00', 'Maria'), (2, NULL, NULL)")
+        Db.Exec("CREATE TABLE IF NOT EXISTS `falcon`.`t_status_bar` (`id` INT PRIMARY KEY, `dt_cadastro` DATETIME NULL, `ds_usuario` VARCHAR(60) NULL)")
+        Db.Exec("DELETE FROM `falcon`.`t_status_bar`")
+        Db.Exec("INSERT INTO `falcon`.`t_status_bar` VALUES (1, '2024-03-09 10:20:00', 'Maria'), (2, NULL, NULL)")
         Dim Owner As New Form
         Dim Status As New StatusStrip With {.Name = "Sts_Barra_Situacao"}
         Status.Items.Add(New ToolStripStatusLabel With {.Name = "Tssl_Data_Cadastro"})
         Status.Items.Add(New ToolStripStatusLabel With {.Name = "Tssl_Usuario_Data"})
         Owner.Controls.Add(Status)
         Dim Rs As New ADODB.Recordset
-        Assert.True(Clas_MySQL.Query_Consult("SELECT * FROM `falcon`.`t_b9_status` ORDER BY `id`", Rs))
+        Assert.True(Clas_MySQL.Query_Consult("SELECT * FROM `falcon`.`t_status_bar` ORDER BY `id`", Rs))
         Clas_Objetos.Set_StatusBars_ToolStripStatusLabel(Owner, Rs)
         Assert.Equal("Cadastrado em: 09/03/2024", Status.Items(0).Text)
         Assert.Equal("Último movimento: Maria", Status.Items(1).Text)
@@ -181,7 +181,7 @@ Public Class RegistrationHelpersTests
 
 #End Region
 
-#Region "B10 address cascade"
+#Region "Address cascade"
 
     Private Shared Function Address_Form() As Form
         Dim Owner As Form = Form_With("Frm_Ponto_Notavel",
@@ -267,7 +267,7 @@ Public Class RegistrationHelpersTests
 
 #End Region
 
-#Region "B11 audit history"
+#Region "Audit history"
 
     <Fact>
     Public Sub Visualiza_Situacao_Auditoria_Shows_The_Audit_Rows_Of_The_Record()
@@ -291,25 +291,25 @@ Public Class RegistrationHelpersTests
 
 #End Region
 
-#Region "B13 criterion of a dependent table"
+#Region "Criterion of a dependent table"
 
     <Fact>
     Public Sub Get_Criterion_Sub_Table_Dependecy_Restricts_To_The_Owner_Record()
-        Db.Exec("DELETE FROM `falcon`.`search_setting` WHERE `table_name` LIKE 't_b13_%'")
+        Db.Exec("DELETE FROM `falcon`.`search_setting` WHERE `table_name` LIKE 't_dep_%'")
         Db.Exec("INSERT INTO `falcon`.`search_setting` (`schema_name`, `table_name`, `column_name`, `order`) VALUES " &
-                "('falcon', 't_b13_foto', 'id', 1), ('falcon', 't_b13_foto', 'id_poste', 2), ('falcon', 't_b13_foto', 'ds_poste', 3), " &
-                "('falcon', 't_b13_troca', 'id_poste', 1), ('falcon', 't_b13_troca', 'id_poste_anterior', 2)")
+                "('falcon', 't_dep_foto', 'id', 1), ('falcon', 't_dep_foto', 'id_poste', 2), ('falcon', 't_dep_foto', 'ds_poste', 3), " &
+                "('falcon', 't_dep_troca', 'id_poste', 1), ('falcon', 't_dep_troca', 'id_poste_anterior', 2)")
         Mod_Search_Setting.Init_Search_Setting()
         Dim Owner As Form = Form_With("Frm_Poste", "Txt_Id=42")
         Try
-            Assert.Equal("(`id_poste` = 42 OR `id_poste_anterior` = 42)", Mod_Criterios.Get_Criterion_Sub_Table_Dependecy(Owner, "t_b13_troca"))
-            Assert.Equal("(`id_poste` = 42)", Mod_Criterios.Get_Criterion_Sub_Table_Dependecy(Owner, "t_b13_foto"))
+            Assert.Equal("(`id_poste` = 42 OR `id_poste_anterior` = 42)", Mod_Criterios.Get_Criterion_Sub_Table_Dependecy(Owner, "t_dep_troca"))
+            Assert.Equal("(`id_poste` = 42)", Mod_Criterios.Get_Criterion_Sub_Table_Dependecy(Owner, "t_dep_foto"))
             ' With one column or none the owner's own key column is used.
-            Assert.Equal("`id_poste` = 42", Mod_Criterios.Get_Criterion_Sub_Table_Dependecy(Owner, "t_b13_nada"))
+            Assert.Equal("`id_poste` = 42", Mod_Criterios.Get_Criterion_Sub_Table_Dependecy(Owner, "t_dep_nada"))
             CType(Owner.Controls.Find("Txt_Id", True)(0), TextBox).Text = "novo"
-            Assert.Equal("`id_poste` = 0", Mod_Criterios.Get_Criterion_Sub_Table_Dependecy(Owner, "t_b13_nada"))
+            Assert.Equal("`id_poste` = 0", Mod_Criterios.Get_Criterion_Sub_Table_Dependecy(Owner, "t_dep_nada"))
         Finally
-            Db.Exec("DELETE FROM `falcon`.`search_setting` WHERE `table_name` LIKE 't_b13_%'")
+            Db.Exec("DELETE FROM `falcon`.`search_setting` WHERE `table_name` LIKE 't_dep_%'")
             Mod_Search_Setting.Init_Search_Setting()
         End Try
     End Sub

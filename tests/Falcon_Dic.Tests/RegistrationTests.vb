@@ -1,5 +1,5 @@
 ''' <summary>
-''' B1-B7: the registration forms. A form is built with its controls named as search_setting says
+''' The registration forms. A form is built with its controls named as search_setting says
 ''' (regiao, and t_reg_poste with its _del companion and a regiao lookup group).
 ''' </summary>
 Public Class RegistrationTests
@@ -76,7 +76,7 @@ Public Class RegistrationTests
         Open.Hide()
     End Sub
 
-    ' ---------------- B1 Save ----------------
+    ' ---------------- Save ----------------
 
     <Fact>
     Public Sub Save_Inserts_The_Form_As_A_New_Row_And_Shows_Its_Id()
@@ -197,7 +197,7 @@ Public Class RegistrationTests
         Mod_Search_Setting.Init_Search_Setting()
     End Sub
 
-    ' ---------------- B2 Delete, deactivate, reactivate ----------------
+    ' ---------------- Delete, deactivate, reactivate ----------------
 
     <Fact>
     Public Sub Exclude_Deletes_A_Free_Record_And_Deactivates_A_Referenced_One()
@@ -244,7 +244,7 @@ Public Class RegistrationTests
         Assert.Equal(1L, CLng(Db.Scalar("SELECT COUNT(*) FROM `falcon`.`regiao` WHERE `id` = 901")))
     End Sub
 
-    ' ---------------- B3 Default record ----------------
+    ' ---------------- Default record ----------------
 
     <Fact>
     Public Sub Set_Default_Registry_Moves_The_Default_Flag_And_Needs_The_Right()
@@ -259,7 +259,7 @@ Public Class RegistrationTests
         Assert.Equal("901", CStr(Db.Scalar("SELECT GROUP_CONCAT(`id`) FROM `falcon`.`regiao` WHERE `padrao` = 1")))
     End Sub
 
-    ' ---------------- B4 Load and step ----------------
+    ' ---------------- Load and step ----------------
 
     <Fact>
     Public Sub Search_Loads_A_Record_Steps_To_The_Next_And_Reports_A_Missing_One()
@@ -289,7 +289,7 @@ Public Class RegistrationTests
         Assert.Equal("OES|Oeste", Box(R, "Txt_Sigla").Text & "|" & Box(R, "Txt_Descricao").Text)
     End Sub
 
-    ' ---------------- B5 Lookup groups ----------------
+    ' ---------------- Lookup groups ----------------
 
     <Fact>
     Public Sub Lookup_Group_Fills_By_Id_Default_Navigation_And_Lost_Focus()
@@ -345,7 +345,7 @@ Public Class RegistrationTests
         Db.Exec("DELETE FROM `falcon`.`un_seccionador` WHERE `id` = 904")
     End Sub
 
-    ' ---------------- B6 DDA and MCPSE code tables ----------------
+    ' ---------------- DDA and MCPSE code tables ----------------
 
     <Fact>
     Public Sub Dda_And_Mcpse_Lookups_Fill_Id_Aneel_Code_And_Description()
@@ -386,7 +386,7 @@ Public Class RegistrationTests
         Assert.Equal("0||", Dda(0).Text & "|" & Dda(1).Text & "|" & Dda(2).Text)
     End Sub
 
-    ' ---------------- B7 Required fields and decimal formats ----------------
+    ' ---------------- Required fields and decimal formats ----------------
 
     <Fact>
     Public Sub Fields_Required_Lists_The_Empty_Required_Boxes_And_Accepts_No_Boxes()

@@ -1,4 +1,4 @@
-''' <summary>C4, C5: lookup criteria, filter combos and saved user filters.</summary>
+''' <summary>Lookup criteria, filter combos and saved user filters.</summary>
 Public Class SearchFilterTests
 
     Public Sub New()
@@ -16,7 +16,7 @@ Public Class SearchFilterTests
     End Function
 
     <Fact>
-    Public Sub C4_Lighting_Point_Feeder_Lookup_Lists_Only_Feeders_Of_The_Chosen_Substation()
+    Public Sub Lighting_Point_Feeder_Lookup_Lists_Only_Feeders_Of_The_Chosen_Substation()
         Db.Exec("CREATE TABLE IF NOT EXISTS `falcon`.`srch_alimentador` (`id` INT PRIMARY KEY, `nome` VARCHAR(40) NOT NULL, `id_subestacao` INT NOT NULL, `ativo` TINYINT NOT NULL DEFAULT 1)")
         Db.Exec("DELETE FROM `falcon`.`srch_alimentador`")
         Db.Exec("INSERT INTO `falcon`.`srch_alimentador` VALUES (1, 'AL-01', 5, 1), (2, 'AL-02', 6, 1), (3, 'AL-03', 5, 1)")
@@ -51,7 +51,7 @@ Public Class SearchFilterTests
     End Sub
 
     <Fact>
-    Public Sub C5_Filter_Combo_Lists_Filter_Columns_And_Finds_Them_By_Order()
+    Public Sub Filter_Combo_Lists_Filter_Columns_And_Finds_Them_By_Order()
         SearchTests.Configure("srch_regiao")
         Dim Combo As New ComboBox With {.Name = "Cmb_Srch_Regiao"}
         Mod_Principal.Load_ComboBoxFilter(Combo, "falcon", "falcon", False)
@@ -68,7 +68,7 @@ Public Class SearchFilterTests
     End Sub
 
     <Fact>
-    Public Sub C5_User_Filters_Are_Saved_Listed_Per_User_And_Table_And_Deleted()
+    Public Sub User_Filters_Are_Saved_Listed_Per_User_And_Table_And_Deleted()
         Db.Exec("DELETE FROM `falcon`.`cnf_user_filter` WHERE `table_name` LIKE 'srch\_%'")
         Db.Exec("INSERT INTO `falcon`.`cnf_user_filter` (`id_user`, `key_user`, `table_name`) VALUES (99, 'De outro', 'srch_regiao')")
         Dim Saved As Boolean

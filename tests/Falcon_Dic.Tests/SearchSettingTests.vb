@@ -1,4 +1,4 @@
-''' <summary>C3: search settings and catalogue queries.</summary>
+''' <summary>Search settings and catalogue queries.</summary>
 Public Class SearchSettingTests
 
     Public Sub New()
@@ -8,7 +8,7 @@ Public Class SearchSettingTests
     End Sub
 
     <Fact>
-    Public Sub C3_Assemble_Columns_Gives_Prefixed_Search_Columns_With_Their_Headers_Filters_And_Combos()
+    Public Sub Assemble_Columns_Gives_Prefixed_Search_Columns_With_Their_Headers_Filters_And_Combos()
         SearchTests.Configure("srch_regiao")
         Mod_Structure_Table.Init_Thread_Table_Structure()
         Dim Friend_Alignment(,) As String = Nothing, Names() As String = Nothing, Filters() As String = Nothing, Combos(,) As String = Nothing

@@ -1,4 +1,4 @@
-''' <summary>C1, C2: the search window, its call-back, and configuring a table's search columns.</summary>
+''' <summary>The search window, its call-back, and configuring a table's search columns.</summary>
 Public Class SearchTests
 
     ''' <summary>An owner form with the call-back the lookups name (CO_Method_Search_Default_Sub_Tables).</summary>
@@ -53,7 +53,7 @@ Public Class SearchTests
     End Function
 
     <Fact>
-    Public Sub C1_Search_Sub_Table_Click_Lists_Active_Rows_And_Hands_Chosen_Id_To_Owner()
+    Public Sub Search_Sub_Table_Click_Lists_Active_Rows_And_Hands_Chosen_Id_To_Owner()
         Configure("srch_regiao")
         Mod_Structure_Table.Init_Thread_Table_Comment()
         Dim Owner As Owner_Form = New_Owner("Frm_Cadastro_Srch_Poste")
@@ -77,7 +77,7 @@ Public Class SearchTests
     End Sub
 
     <Fact>
-    Public Sub C1_Dda_Search_Button_Searches_Its_Own_Table_In_The_Dda_Schema()
+    Public Sub Dda_Search_Button_Searches_Its_Own_Table_In_The_Dda_Schema()
         Db.Exec("CREATE DATABASE IF NOT EXISTS `srch_dda`")
         Db.Exec("CREATE TABLE IF NOT EXISTS `srch_dda`.`tuni` (`id` INT PRIMARY KEY, `nome` VARCHAR(40) NOT NULL, `ativo` TINYINT NOT NULL DEFAULT 1)")
         Db.Exec("DELETE FROM `srch_dda`.`tuni`")
@@ -102,7 +102,7 @@ Public Class SearchTests
     End Sub
 
     <Fact>
-    Public Sub C2_Unconfigured_Table_Opens_Setup_Whose_Saved_Rows_Make_The_Search_Work()
+    Public Sub Unconfigured_Table_Opens_Setup_Whose_Saved_Rows_Make_The_Search_Work()
         Mod_Search_Setting.Init_Search_Setting()
         Dim Owner As Owner_Form = New_Owner("Frm_Cadastro_Srch_Poste")
         Dim Search_Regiao As Action = Sub() Clas_Pesquisa.Search_Table_Dinamic(Owner, "Localizar_Sub_Tabelas", "srch_regiao", "`ativo` = 1", "", "srch_regiao", "falcon", 0, False, False)

@@ -1,4 +1,4 @@
-''' <summary>Service orders: board grids, sector/team/collaborator lists, dispatch, vehicles and mileage (jobs H5-H8).</summary>
+''' <summary>Service orders: board grids, sector/team/collaborator lists, dispatch, vehicles and mileage.</summary>
 Public Class ServiceOrderDispatchTests
 
     Public Sub New()

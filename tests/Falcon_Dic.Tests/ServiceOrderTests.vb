@@ -1,4 +1,4 @@
-''' <summary>Service orders: open, load, project stage, release, schedule and cancel (jobs H1-H4).</summary>
+''' <summary>Service orders: open, load, project stage, release, schedule and cancel.</summary>
 Public Class ServiceOrderTests
 
     Public Sub New()

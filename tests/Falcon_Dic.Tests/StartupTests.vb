@@ -1,4 +1,4 @@
-''' <summary>A1 and A2: the start-up settings and the catalogue caches the registration forms read.</summary>
+''' <summary>The start-up settings and the catalogue caches the registration forms read.</summary>
 Public Class StartupTests
 
     Public Sub New()

@@ -1,5 +1,5 @@
 ''' <summary>
-''' Warehouse (G3, G4): reports and requisitions of the warehouse schema shown on a form and in grids,
+''' Warehouse: reports and requisitions of the warehouse schema shown on a form and in grids,
 ''' conductor checks against them, and the text of a conductor's removal.
 ''' </summary>
 Public Class WarehouseTests
@@ -28,10 +28,10 @@ Public Class WarehouseTests
         Return Grid
     End Function
 
-    ' ---- G3 report and requisition into a form and a grid ----
+    ' ---- report and requisition into a form and a grid ----
 
     <Fact>
-    Public Sub G3_Report_And_Requisition_Fill_The_Form_With_Dates_As_Day_Month_Year()
+    Public Sub Report_And_Requisition_Fill_The_Form_With_Dates_As_Day_Month_Year()
         Using Frm As Form = Form_With("Txt_Id_Laudo_Almox", "Txt_Ds_Laudo_Almox", "Txt_Data_Laudo_Almox", "Txt_Data_Apontamento_Laudo_Almox", "Txt_Ordem_Laudo_Almox", "Txt_Id_Ordem_Laudo_Almox",
                                                      "Txt_Id_Saida_Almox", "Txt_Ds_Saida_Almox", "Txt_Data_Requisicao_Almox", "Txt_Data_Saida_Almox", "Txt_Id_Ordem_Saida_Almox")
             Assert.True(Mod_Query.Set_Dmv_Laudo_Almoxarifado(Frm, 0, 555))
@@ -46,7 +46,7 @@ Public Class WarehouseTests
     End Sub
 
     <Fact>
-    Public Sub G3_Report_And_Requisition_Lines_Fill_The_Grids_With_Conductor_Totals()
+    Public Sub Report_And_Requisition_Lines_Fill_The_Grids_With_Conductor_Totals()
         Dim Report As DataGridView = New_Grid("id", "id_parent", "id_prj", "sg_prj", "ds_prj", "id_laudo_almox", "ds_laudo_almox", "id_material_origem", "descr_material_origem", "unidade_origem",
                                               "quantidade_origem", "almox_origem", "destino", "unidade_destino", "quantidade_destino", "almox_destino", "vl_fator_conversao", "vl_total_comprimento", "vl_total_kg")
         Ui.Run_Answering(Sub() Mod_Query.Set_Dmv_Laudo_Det_Almoxarifado_Dwg(Report, 7301, "Laudo", "'501', 502, x", True, 8, "P", "Prj"))
@@ -65,10 +65,10 @@ Public Class WarehouseTests
         Assert.Contains(Ui.Messages, Function(M) M.Contains("Inválido: O laudo não existe"))
     End Sub
 
-    ' ---- G4 conductor checks and the removal text ----
+    ' ---- conductor checks and the removal text ----
 
     <Fact>
-    Public Sub G4_Requisition_Check_Reports_A_Missing_Code_Without_Comparing_Its_Quantity()
+    Public Sub Requisition_Check_Reports_A_Missing_Code_Without_Comparing_Its_Quantity()
         Mod_Structure_Table.Init_Thread_Table_Comment()
         ' The requisition checks write their messages into the shared report message.
         Mod_Warehouse_Report.Message_Report = ""
@@ -99,7 +99,7 @@ Public Class WarehouseTests
     End Sub
 
     <Fact>
-    Public Sub G4_Removal_Text_Tells_The_Conductor_Its_Materials_And_The_Movement()
+    Public Sub Removal_Text_Tells_The_Conductor_Its_Materials_And_The_Movement()
         Mod_Structure_Table.Init_Thread_Table_Comment()
         Mod_Structure_Table.Init_Thread_Table_Structure()
         Db.Exec("REPLACE INTO `falcon`.`segmento_baixa_tensao` (`id`, `sigla`, `descricao`, `dt_instalacao`, `ds_regiao`, `id_material_almox_fase`, `ds_material_almox_fase`, `id_material_almox_neutro`, `ds_material_almox_neutro`) VALUES (7401, 'BT-1', 'Rua A', '2020-01-02', 'Norte', 601, 'Cabo fase', 602, 'Cabo neutro')")
