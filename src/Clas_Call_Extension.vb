@@ -658,7 +658,7 @@ Public Class Clas_Call_Extension
                 With v_rst
                     ' A State of 1 is the ADODB open state. The recordset is closed only inside
                     ' this branch, because a recordset that never opened has nothing to close.
-                    If .State = 1 Then
+                    If .State = ADODB.ObjectStateEnum.adStateOpen Then
                         ' ADODB can report a RecordCount of -1 when the count is unknown. That
                         ' case fails this test and is treated as no row.
                         If .RecordCount > 0 Then

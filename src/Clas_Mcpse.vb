@@ -383,7 +383,7 @@ Public Class Clas_Mcpse
                 With res
                     ' The result is read and closed only when the recordset is open (adStateOpen =
                     ' 1).
-                    If .State = 1 Then
+                    If .State = ADODB.ObjectStateEnum.adStateOpen Then
                         If .RecordCount > 0 Then
 
                             ' pCampos is positional: 0 is the id box, 1 the regulatory code

@@ -315,7 +315,7 @@ Public Class Clas_Patrimony
                 With M_Recordset
                     ' State 1 is adStateOpen. A recordset that is not open is skipped, and the
                     ' empty list is returned.
-                    If .State = 1 Then
+                    If .State = ADODB.ObjectStateEnum.adStateOpen Then
                         ' RecordCount must be a real count. ADO reports -1 when the cursor
                         ' cannot count, and then no row is read.
                         If .RecordCount > 0 Then
@@ -375,7 +375,7 @@ Public Class Clas_Patrimony
         Try
             If Clas_MySQL.Query_Consult(M_SQL, M_Recordset, True, True) = True Then
                 With M_Recordset
-                    If .State = 1 Then
+                    If .State = ADODB.ObjectStateEnum.adStateOpen Then
                         If .RecordCount > 0 Then
                             While .EOF = False
                                 M_Id = IIf(IsDBNull(M_Recordset.Fields("id").Value) = True, 0, M_Recordset.Fields("id").Value)
@@ -428,7 +428,7 @@ Public Class Clas_Patrimony
         Try
             If Clas_MySQL.Query_Consult(M_SQL, M_Recordset, True, True) = True Then
                 With M_Recordset
-                    If .State = 1 Then
+                    If .State = ADODB.ObjectStateEnum.adStateOpen Then
                         If .RecordCount > 0 Then
                             While .EOF = False
                                 M_Id = IIf(IsDBNull(M_Recordset.Fields("id").Value) = True, 0, M_Recordset.Fields("id").Value)
@@ -473,7 +473,7 @@ Public Class Clas_Patrimony
         Try
             If Clas_MySQL.Query_Consult(M_SQL, M_Recordset, True, True) = True Then
                 With M_Recordset
-                    If .State = 1 Then
+                    If .State = ADODB.ObjectStateEnum.adStateOpen Then
                         If .RecordCount > 0 Then
                             While .EOF = False
                                 M_Id = IIf(IsDBNull(M_Recordset.Fields("id").Value) = True, 0, M_Recordset.Fields("id").Value)
@@ -520,7 +520,7 @@ Public Class Clas_Patrimony
         Try
             If Clas_MySQL.Query_Consult(M_SQL, M_Recordset, True, True) = True Then
                 With M_Recordset
-                    If .State = 1 Then
+                    If .State = ADODB.ObjectStateEnum.adStateOpen Then
                         If .RecordCount > 0 Then
                             While .EOF = False
                                 M_Id = IIf(IsDBNull(M_Recordset.Fields("id").Value) = True, 0, M_Recordset.Fields("id").Value)
@@ -568,7 +568,7 @@ Public Class Clas_Patrimony
         Try
             If Clas_MySQL.Query_Consult(M_SQL, M_Recordset, True, True) = True Then
                 With M_Recordset
-                    If .State = 1 Then
+                    If .State = ADODB.ObjectStateEnum.adStateOpen Then
                         If .RecordCount > 0 Then
                             While .EOF = False
                                 M_Id = IIf(IsDBNull(M_Recordset.Fields("id").Value) = True, 0, M_Recordset.Fields("id").Value)
@@ -620,7 +620,7 @@ Public Class Clas_Patrimony
         Try
             If Clas_MySQL.Query_Consult(M_SQL, M_Recordset, True, True) = True Then
                 With M_Recordset
-                    If .State = 1 Then
+                    If .State = ADODB.ObjectStateEnum.adStateOpen Then
                         If .RecordCount > 0 Then
                             While .EOF = False
                                 M_Id = IIf(IsDBNull(M_Recordset.Fields("id").Value) = True, 0, M_Recordset.Fields("id").Value)
@@ -671,7 +671,7 @@ Public Class Clas_Patrimony
         Try
             If Clas_MySQL.Query_Consult(M_SQL, M_Recordset, True, True) = True Then
                 With M_Recordset
-                    If .State = 1 Then
+                    If .State = ADODB.ObjectStateEnum.adStateOpen Then
                         If .RecordCount > 0 Then
                             While .EOF = False
                                 M_Id = IIf(IsDBNull(M_Recordset.Fields("id").Value) = True, 0, M_Recordset.Fields("id").Value)
@@ -732,7 +732,7 @@ Public Class Clas_Patrimony
         Try
             If Clas_MySQL.Query_Consult(M_SQL, M_Recordset, True, True) = True Then
                 With M_Recordset
-                    If .State = 1 Then
+                    If .State = ADODB.ObjectStateEnum.adStateOpen Then
                         If .RecordCount > 0 Then
                             While .EOF = False
                                 M_Id = IIf(IsDBNull(M_Recordset.Fields("id").Value) = True, 0, M_Recordset.Fields("id").Value)

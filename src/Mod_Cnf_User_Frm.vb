@@ -40,7 +40,7 @@ Public Module Mod_Cnf_User_Frm
     Try
       If Query_Consult(SQL, RS, True, True) Then
         With RS
-          If .State = 1 Then
+          If .State = ADODB.ObjectStateEnum.adStateOpen Then
             If .RecordCount > 0 Then
               Do While Not .EOF
                 ' IIf evaluates both branches, so each field is read even when it is null.

@@ -111,7 +111,7 @@ Public Module Mod_Current_Flow
             If Clas_MySQL.Query_Consult(Select_CMD, T_Recordset, True, True) Then
                 With T_Recordset
                     ' 1 is adStateOpen. A recordset that failed to open is skipped without error.
-                    If .State = 1 Then
+                    If .State = ADODB.ObjectStateEnum.adStateOpen Then
                         If .RecordCount > 0 Then
                             While Not .EOF
                                 id_subestacao_r = IIf(IsDBNull(.Fields("id_subestacao").Value), 0, .Fields("id_subestacao").Value)
@@ -127,7 +127,7 @@ Public Module Mod_Current_Flow
 
                                 If Clas_MySQL.Query_Consult(Select_CMD, T_Recordset_Det, True, True) Then
                                     With T_Recordset_Det
-                                        If .State = 1 Then
+                                        If .State = ADODB.ObjectStateEnum.adStateOpen Then
                                             If .RecordCount > 0 Then
                                                 While Not .EOF
                                                     id_segmento_media_tensao_r = IIf(IsDBNull(.Fields("id_segmento_media_tensao").Value), 0, .Fields("id_segmento_media_tensao").Value)
@@ -176,7 +176,7 @@ Public Module Mod_Current_Flow
 
             If Clas_MySQL.Query_Consult(Select_CMD, T_Recordset, True, True) Then
                 With T_Recordset
-                    If .State = 1 Then
+                    If .State = ADODB.ObjectStateEnum.adStateOpen Then
                         If .RecordCount > 0 Then
                             While Not .EOF
                                 id_segmento_media_tensao_r = IIf(IsDBNull(.Fields("id_segmento_media_tensao").Value), 0, .Fields("id_segmento_media_tensao").Value)
@@ -209,7 +209,7 @@ Public Module Mod_Current_Flow
 
             If Clas_MySQL.Query_Consult(Select_CMD, T_Recordset, True, True) Then
                 With T_Recordset
-                    If .State = 1 Then
+                    If .State = ADODB.ObjectStateEnum.adStateOpen Then
                         If .RecordCount > 0 Then
                             While Not .EOF
                                 id_alimentador_r = IIf(IsDBNull(.Fields("id").Value), 0, .Fields("id").Value)
@@ -259,7 +259,7 @@ Public Module Mod_Current_Flow
 
             If Clas_MySQL.Query_Consult(Select_CMD, T_Recordset, True, True) Then
                 With T_Recordset
-                    If .State = 1 Then
+                    If .State = ADODB.ObjectStateEnum.adStateOpen Then
                         If .RecordCount > 0 Then
                             While Not .EOF
                                 id_subestacao_r = IIf(IsDBNull(.Fields("id_subestacao").Value), 0, .Fields("id_subestacao").Value)
@@ -309,7 +309,7 @@ Public Module Mod_Current_Flow
 
             If Clas_MySQL.Query_Consult(Select_CMD, T_Recordset, True, True) Then
                 With T_Recordset
-                    If .State = 1 Then
+                    If .State = ADODB.ObjectStateEnum.adStateOpen Then
                         If .RecordCount > 0 Then
                             While Not .EOF
                                 id_segmento_media_tensao_r = IIf(IsDBNull(.Fields("id").Value), 0, .Fields("id").Value)
@@ -361,7 +361,7 @@ Public Module Mod_Current_Flow
 
             If Clas_MySQL.Query_Consult(Select_CMD, T_Recordset, True, True) Then
                 With T_Recordset
-                    If .State = 1 Then
+                    If .State = ADODB.ObjectStateEnum.adStateOpen Then
                         If .RecordCount > 0 Then
                             While Not .EOF
                                 id_segmento_media_tensao_r = IIf(IsDBNull(.Fields("id").Value), 0, .Fields("id").Value)
@@ -418,7 +418,7 @@ Public Module Mod_Current_Flow
 
             If Clas_MySQL.Query_Consult(Select_CMD, T_Recordset, True, True) Then
                 With T_Recordset
-                    If .State = 1 Then
+                    If .State = ADODB.ObjectStateEnum.adStateOpen Then
                         If .RecordCount > 0 Then
                             While Not .EOF
                                 id_segmento_media_tensao_r = IIf(IsDBNull(.Fields("id_segmento_media_tensao").Value), 0, .Fields("id_segmento_media_tensao").Value)
@@ -493,7 +493,7 @@ Public Module Mod_Current_Flow
 
             If Clas_MySQL.Query_Consult(Select_CMD, T_Recordset, True, True) Then
                 With T_Recordset
-                    If .State = 1 Then
+                    If .State = ADODB.ObjectStateEnum.adStateOpen Then
                         If .RecordCount > 0 Then
                             While Not .EOF
                                 id_segmento_media_tensao_r = IIf(IsDBNull(.Fields("id_segmento_media_tensao").Value), 0, .Fields("id_segmento_media_tensao").Value)

@@ -38,7 +38,7 @@ Public Module Mod_Equipe_Colaborador
 
                 With RecordSet
 
-                    If .State = 1 Then '// adStateOpen
+                    If .State = ADODB.ObjectStateEnum.adStateOpen Then
 
                         If .RecordCount > 0 Then
 

@@ -19,7 +19,7 @@ Partial Public Module Mod_Ordem_Servico
 
 			If Query_Consult(istrSQL, irecRecord, True, True) Then
 				With irecRecord
-					If .State = 1 Then
+					If .State = ADODB.ObjectStateEnum.adStateOpen Then
 						' If no row matches pId and pId_Sub, the controls keep their current
 						' values.
 						If .RecordCount > 0 Then
@@ -217,7 +217,7 @@ Partial Public Module Mod_Ordem_Servico
 
 			If Query_Consult(istrSQL, irecRecord, True, True) Then
 				With irecRecord
-					If .State = 1 Then
+					If .State = ADODB.ObjectStateEnum.adStateOpen Then
 						' If the temporary list is empty, nothing is written and no transaction is
 						' opened.
 						If .RecordCount > 0 Then

@@ -171,7 +171,7 @@ Partial Module Mod_Ordem_Servico
                 With rs
                     ' State 1 is adStateOpen, so fields are read only when the query actually
                     ' opened a recordset.
-                    If .State = 1 Then
+                    If .State = ADODB.ObjectStateEnum.adStateOpen Then
                         If .RecordCount > 0 Then
 
                             For Each _Campo In pCampos

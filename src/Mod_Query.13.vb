@@ -23,7 +23,7 @@ Partial Public Module Mod_Query
           "WHERE `id` = " & Id
         If Clas_MySQL.Query_Consult(Sql, Resultado_Sql, True, True) Then
           With Resultado_Sql
-            If .State = 1 Then
+            If .State = ADODB.ObjectStateEnum.adStateOpen Then
               If .RecordCount > 0 Then
                 ' A non-blank Alias_Value is added to each control name after an underscore. For
                 ' example, "Origem" targets Txt_Id_Ponto_Notavel_Origem; a blank alias targets the

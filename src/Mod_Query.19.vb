@@ -50,7 +50,7 @@ Partial Public Module Mod_Query
                 With Rst_Aux
                     ' State 1 is adStateOpen. The recordset is read and closed only when it is
                     ' open, and an empty result leaves every value at its default of "" or 0.
-                    If .State = 1 Then
+                    If .State = ADODB.ObjectStateEnum.adStateOpen Then
                         If .RecordCount > 0 Then
 
                             Serie_Value = IIf(IsDBNull(.Fields("nr_serie").Value), "", .Fields("nr_serie").Value)

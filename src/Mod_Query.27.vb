@@ -107,7 +107,7 @@ Partial Public Module Mod_Query
 
                     With RS_Data
 
-                        If .State = 1 Then '0=Closed, 1=Open
+                        If .State = ADODB.ObjectStateEnum.adStateOpen Then
 
                             If .RecordCount > 0 Then
 

@@ -69,7 +69,7 @@ Partial Public Module Mod_Query
 
                         ' A State of 1 is adStateOpen. The recordset is closed only when it was
                         ' opened.
-                        If .State = 1 Then
+                        If .State = ADODB.ObjectStateEnum.adStateOpen Then
                             ' Only the current, first row is read, and any further rows are
                             ' ignored.
                             If .RecordCount > 0 Then

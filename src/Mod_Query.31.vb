@@ -102,7 +102,7 @@ Partial Public Module Mod_Query
 
             If Clas_MySQL.Query_Consult(Sql, Rst, True, True) Then
                 With Rst
-                    If .State = 1 Then
+                    If .State = ADODB.ObjectStateEnum.adStateOpen Then
                         ' When the segment is not found or the query fails, nothing is written and
                         ' the function returns False.
                         If .RecordCount > 0 Then
@@ -343,7 +343,7 @@ Partial Public Module Mod_Query
             If In_Transaction Then Clas_MySQL.Adodb_Connection.Execute("ROLLBACK")
             Return False
         Finally
-            If Rst.State = 1 Then Rst.Close()
+            If Rst.State = ADODB.ObjectStateEnum.adStateOpen Then Rst.Close()
         End Try
 
     End Function

@@ -65,7 +65,7 @@ Partial Public Module Mod_Query
                     With Rs
                         ' 1 is the ADODB open state. The recordset is closed only when it was
                         ' opened.
-                        If .State = 1 Then
+                        If .State = ADODB.ObjectStateEnum.adStateOpen Then
                             ' Only the current row is read. With the filter on id this is the
                             ' single matching segment.
                             If .RecordCount > 0 Then
@@ -174,7 +174,7 @@ Partial Public Module Mod_Query
         Finally
             ' Runs on every path. A recordset still open is closed here, then the reference is
             ' dropped.
-            If Rs IsNot Nothing AndAlso Rs.State = 1 Then Rs.Close()
+            If Rs IsNot Nothing AndAlso Rs.State = ADODB.ObjectStateEnum.adStateOpen Then Rs.Close()
             Rs = Nothing
         End Try
     End Function

@@ -97,7 +97,7 @@ Partial Public Module Mod_Query
             ' nothing is written and the function returns False.
             If Clas_MySQL.Query_Consult(Query, Resultado, True, True) Then
                 With Resultado
-                    If .State = 1 Then
+                    If .State = ADODB.ObjectStateEnum.adStateOpen Then
                         If .RecordCount > 0 Then
 
                             Bu_id_ponto_notavel_1 = IIf(IsDBNull(.Fields("x1").Value), _
@@ -390,7 +390,7 @@ Partial Public Module Mod_Query
             End If
             Return False
         Finally
-            If Resultado.State = 1 Then Resultado.Close()
+            If Resultado.State = ADODB.ObjectStateEnum.adStateOpen Then Resultado.Close()
         End Try
 
     End Function

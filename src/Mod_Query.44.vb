@@ -125,7 +125,7 @@ Partial Public Module Mod_Query
                     With Rst
                         ' A State of 1 is adStateOpen. Only the first matching row is read, even
                         ' if Criterion matches several.
-                        If .State = 1 Then
+                        If .State = ADODB.ObjectStateEnum.adStateOpen Then
                             If .RecordCount > 0 Then
                                 ' NULL columns are read as 0 for the id and as an empty string for
                                 ' the text fields.

@@ -120,7 +120,7 @@ Partial Public Module Mod_Query
                 With Rst_Temp
                     ' State 1 is the ADO open state. Close is only called on a recordset that
                     ' actually opened.
-                    If .State = 1 Then
+                    If .State = ADODB.ObjectStateEnum.adStateOpen Then
                         If .RecordCount > 0 Then
                             R_Value(0) = IIf(IsDBNull(.Fields("f_nox").Value), 0, .Fields("f_nox").Value)
                             R_Value(1) = IIf(IsDBNull(.Fields("f_noy").Value), 0, .Fields("f_noy").Value)
@@ -152,7 +152,7 @@ Partial Public Module Mod_Query
         Try
             If Query_Consult(Sql, Rst_Temp, Ent_Main) Then
                 With Rst_Temp
-                    If .State = 1 Then
+                    If .State = ADODB.ObjectStateEnum.adStateOpen Then
                         If .RecordCount > 0 Then
                             R_Value(0) = IIf(IsDBNull(.Fields("r_nox").Value), 0, .Fields("r_nox").Value)
                             R_Value(1) = IIf(IsDBNull(.Fields("r_noy").Value), 0, .Fields("r_noy").Value)
@@ -224,7 +224,7 @@ Partial Public Module Mod_Query
             Sql = "SELECT * FROM `" & Clas_Main.Integracao.BD_Falcon.Replace("`", "") & "`.`" & CO_Table_Ponto_Notavel.Replace("`", "") & "` WHERE `r_nox` = " & Clas_Main.Set_Double_MySql(R_NoX) & "   AND `r_noy` = " & Clas_Main.Set_Double_MySql(R_NoY) & IIf(Id > 0, "   AND `id` <> " & Id, "")
             If Query_Consult(Sql, Rst_Temp, Ent_Main) Then
                 With Rst_Temp
-                    If .State = 1 Then
+                    If .State = ADODB.ObjectStateEnum.adStateOpen Then
                         ' A failed query or an unopened recordset leaves the result False, which
                         ' reads as "not used".
                         R_Value = .RecordCount > 0
@@ -249,7 +249,7 @@ Partial Public Module Mod_Query
             Sql = "SELECT * FROM `" & Clas_Main.Integracao.BD_Falcon.Replace("`", "") & "`.`" & CO_Table_Ponto_Notavel_Protecoes.Replace("`", "") & "` WHERE `r_nox` = " & Clas_Main.Set_Double_MySql(R_NoX) & "   AND `r_noy` = " & Clas_Main.Set_Double_MySql(R_NoY) & IIf(Id > 0, "   AND `id` <> " & Id, "")
             If Query_Consult(Sql, Rst_Temp, Ent_Main) Then
                 With Rst_Temp
-                    If .State = 1 Then
+                    If .State = ADODB.ObjectStateEnum.adStateOpen Then
                         R_Value = .RecordCount > 0
                         .Close()
                     End If
@@ -272,7 +272,7 @@ Partial Public Module Mod_Query
             Sql = "SELECT * FROM `" & Clas_Main.Integracao.BD_Falcon.Replace("`", "") & "`.`" & CO_Table_Ponto_Iluminacao.Replace("`", "") & "` WHERE `f_nox` = " & Clas_Main.Set_Double_MySql(F_NoX) & "   AND `f_noy` = " & Clas_Main.Set_Double_MySql(F_NoY) & IIf(Id > 0, "   AND `id` <> " & Id, "")
             If Query_Consult(Sql, Rst_Temp, Ent_Main) Then
                 With Rst_Temp
-                    If .State = 1 Then
+                    If .State = ADODB.ObjectStateEnum.adStateOpen Then
                         R_Value = .RecordCount > 0
                         .Close()
                     End If
@@ -294,7 +294,7 @@ Partial Public Module Mod_Query
             Sql = "SELECT * FROM `" & Clas_Main.Integracao.BD_Falcon.Replace("`", "") & "`.`" & CO_Table_Un_Transformador.Replace("`", "") & "` WHERE `f_nox` = " & Clas_Main.Set_Double_MySql(F_NoX) & "   AND `f_noy` = " & Clas_Main.Set_Double_MySql(F_NoY) & IIf(Id > 0, "   AND `id` <> " & Id, "")
             If Query_Consult(Sql, Rst_Temp, Ent_Main) Then
                 With Rst_Temp
-                    If .State = 1 Then
+                    If .State = ADODB.ObjectStateEnum.adStateOpen Then
                         R_Value = .RecordCount > 0
                         .Close()
                     End If
@@ -316,7 +316,7 @@ Partial Public Module Mod_Query
             Sql = "SELECT * FROM `" & Clas_Main.Integracao.BD_Falcon.Replace("`", "") & "`.`" & CO_Table_Un_Compensador_Reativo.Replace("`", "") & "` WHERE `f_nox` = " & Clas_Main.Set_Double_MySql(F_NoX) & "   AND `f_noy` = " & Clas_Main.Set_Double_MySql(F_NoY) & IIf(Id > 0, "   AND `id` <> " & Id, "")
             If Query_Consult(Sql, Rst_Temp, Ent_Main) Then
                 With Rst_Temp
-                    If .State = 1 Then
+                    If .State = ADODB.ObjectStateEnum.adStateOpen Then
                         R_Value = .RecordCount > 0
                         .Close()
                     End If
@@ -338,7 +338,7 @@ Partial Public Module Mod_Query
             Sql = "SELECT * FROM `" & Clas_Main.Integracao.BD_Falcon.Replace("`", "") & "`.`" & CO_Table_Un_Consumidor.Replace("`", "") & "` WHERE `f_nox` = " & Clas_Main.Set_Double_MySql(F_NoX) & "   AND `f_noy` = " & Clas_Main.Set_Double_MySql(F_NoY) & IIf(Id > 0, "   AND `id` <> " & Id, "")
             If Query_Consult(Sql, Rst_Temp, Ent_Main) Then
                 With Rst_Temp
-                    If .State = 1 Then
+                    If .State = ADODB.ObjectStateEnum.adStateOpen Then
                         R_Value = .RecordCount > 0
                         .Close()
                     End If

@@ -28,7 +28,7 @@ Partial Public Module Mod_Query
                 With _Rst
                     ' State 1 is the ADODB open state. A closed recordset leaves the result False
                     ' and is not closed again.
-                    If .State = 1 Then
+                    If .State = ADODB.ObjectStateEnum.adStateOpen Then
                         Valid_NoX_NoY_Exists_Unit_Regulator = .RecordCount > 0
                         .Close()
                     End If
@@ -56,7 +56,7 @@ Partial Public Module Mod_Query
 
             If Clas_MySQL.Query_Consult(_Sql, _Rst, True, True) Then
                 With _Rst
-                    If .State = 1 Then
+                    If .State = ADODB.ObjectStateEnum.adStateOpen Then
                         Valid_NoX_NoY_Exists_Unit_Disconnector = .RecordCount > 0
                         .Close()
                     End If
@@ -86,7 +86,7 @@ Partial Public Module Mod_Query
 
             If Clas_MySQL.Query_Consult(_Sql, _Rst, True, True) Then
                 With _Rst
-                    If .State = 1 Then
+                    If .State = ADODB.ObjectStateEnum.adStateOpen Then
                         Valid_NoX_NoY_Exists_Call_Extension = .RecordCount > 0
                         .Close()
                     End If
@@ -115,7 +115,7 @@ Partial Public Module Mod_Query
 
             If Clas_MySQL.Query_Consult(_Sql, _Rst, True, True) Then
                 With _Rst
-                    If .State = 1 Then
+                    If .State = ADODB.ObjectStateEnum.adStateOpen Then
                         Valid_NoX_NoY_Exists_Segment_Low_Voltage = .RecordCount > 0
                         .Close()
                     End If
@@ -143,7 +143,7 @@ Partial Public Module Mod_Query
 
             If Clas_MySQL.Query_Consult(_Sql, _Rst, True, True) Then
                 With _Rst
-                    If .State = 1 Then
+                    If .State = ADODB.ObjectStateEnum.adStateOpen Then
                         Valid_NoX_NoY_Exists_Segment_Medium_Voltage = .RecordCount > 0
                         .Close()
                     End If
@@ -207,7 +207,7 @@ Partial Public Module Mod_Query
 
             If Clas_MySQL.Query_Consult(_Sql, _Rst, True, True) Then
                 With _Rst
-                    If .State = 1 Then
+                    If .State = ADODB.ObjectStateEnum.adStateOpen Then
                         'Verifica se a consulta retornou algum registro
                         If .RecordCount > 0 Then
                             Do While Not _Rst.EOF
@@ -272,7 +272,7 @@ Partial Public Module Mod_Query
             ' from an empty table.
             MessageBox.Show("Erro: " & ex.Message, Clas_Main.Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
-            If _Rst IsNot Nothing AndAlso _Rst.State = 1 Then _Rst.Close()
+            If _Rst IsNot Nothing AndAlso _Rst.State = ADODB.ObjectStateEnum.adStateOpen Then _Rst.Close()
             _Rst = Nothing
         End Try
     End Sub
@@ -307,7 +307,7 @@ Partial Public Module Mod_Query
                        " WHERE `ativo` = 1 " & Criterion_Owner
                 If Clas_MySQL.Query_Consult(_Sql, _Rst, True, True) Then
                     With _Rst
-                        If .State = 1 Then
+                        If .State = ADODB.ObjectStateEnum.adStateOpen Then
                             'Verifica se a consulta retornou algum registro
                             If .RecordCount > 0 Then
                                 Do While Not _Rst.EOF
@@ -330,7 +330,7 @@ Partial Public Module Mod_Query
             ' Errors are shown in a message box and swallowed, like in Load_ListView_Single.
             MessageBox.Show("Erro: " & ex.Message, Clas_Main.Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
-            If _Rst IsNot Nothing AndAlso _Rst.State = 1 Then _Rst.Close()
+            If _Rst IsNot Nothing AndAlso _Rst.State = ADODB.ObjectStateEnum.adStateOpen Then _Rst.Close()
             _Rst = Nothing
         End Try
     End Sub

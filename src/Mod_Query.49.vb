@@ -159,7 +159,7 @@ Partial Public Module Mod_Query
                 With _Recordset
                     ' A State of 1 is the ADODB open state. The recordset is closed only when it
                     ' was opened.
-                    If .State = 1 Then
+                    If .State = ADODB.ObjectStateEnum.adStateOpen Then
                         If .RecordCount > 0 Then
                             While Not .EOF
                                 ' NULL columns become 0 or an empty string, so every row still

@@ -116,7 +116,7 @@ Partial Public Module Mod_Query
 
             If Clas_MySQL.Query_Consult(Query, rs, True, True) Then
                 With rs
-                    If .State = 1 Then
+                    If .State = ADODB.ObjectStateEnum.adStateOpen Then
                         If .RecordCount > 0 Then
                             For I As Integer = Fields.GetLowerBound(0) To Fields.GetUpperBound(0)
                                 Select Case Get_Type(Get_Data_Type(Table_Name_Default, Fields_Name(I), Schema_Name))
@@ -149,7 +149,7 @@ Partial Public Module Mod_Query
         Catch ex As Exception
             MessageBox.Show("Erro: " & ex.Message, Clas_Main.Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
-            If rs IsNot Nothing AndAlso rs.State = 1 Then rs.Close()
+            If rs IsNot Nothing AndAlso rs.State = ADODB.ObjectStateEnum.adStateOpen Then rs.Close()
             rs = Nothing
         End Try
 
@@ -179,7 +179,7 @@ Partial Public Module Mod_Query
 
             If Clas_MySQL.Query_Consult(Sql, rs, True, True) Then
                 With rs
-                    If .State = 1 Then
+                    If .State = ADODB.ObjectStateEnum.adStateOpen Then
                         If .RecordCount > 0 Then
                             If Ctrl_Fields IsNot Nothing Then
 
@@ -250,7 +250,7 @@ Partial Public Module Mod_Query
         Catch ex As Exception
             MessageBox.Show("Erro: " & ex.Message, Clas_Main.Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
-            If rs IsNot Nothing AndAlso rs.State = 1 Then rs.Close()
+            If rs IsNot Nothing AndAlso rs.State = ADODB.ObjectStateEnum.adStateOpen Then rs.Close()
             rs = Nothing
         End Try
 
@@ -299,7 +299,7 @@ Partial Public Module Mod_Query
 
             If Clas_MySQL.Query_Consult(Query, rs, True, True) Then
                 With rs
-                    If .State = 1 Then
+                    If .State = ADODB.ObjectStateEnum.adStateOpen Then
                         If .RecordCount > 0 Then
                             Factor_Phase = IIf(IsDBNull(.Fields("vl_fator_conversao_fase").Value), 0, .Fields("vl_fator_conversao_fase").Value)
                             Factor_Neutral = IIf(IsDBNull(.Fields("vl_fator_conversao_neutro").Value), 0, .Fields("vl_fator_conversao_neutro").Value)

@@ -57,7 +57,7 @@ Partial Public Module Mod_Query
                 With _MRec
                     ' A state of 1 is the ADO open state; if the recordset is not open, the list
                     ' is left unchanged.
-                    If .State = 1 Then
+                    If .State = ADODB.ObjectStateEnum.adStateOpen Then
                         If .RecordCount > 0 Then
                             Do Until .EOF
                                 ' A null field becomes 0 or an empty string, and the value is then
@@ -87,7 +87,7 @@ Partial Public Module Mod_Query
             _MQry = "SELECT `t1`.* FROM `" & Falcon_Sup.Clas_Main.Integracao.BD_Falcon.Replace("`", "") & "`.`" & CO_Table_Cnf_Layer_Dsh.Replace("`", "") & "` `t1`, `" & Falcon_Sup.Clas_Main.Integracao.BD_Falcon.Replace("`", "") & "`.`" & CO_Table_Cnf_Layer.Replace("`", "") & "` `t2` WHERE `t1`.`id_cnf_layer` = `t2`.`id` ORDER BY `t2`.`ordem` ASC"
             If Falcon_Sup.Clas_MySQL.Query_Consult(_MQry, _MRec, True, True) Then
                 With _MRec
-                    If .State = 1 Then
+                    If .State = ADODB.ObjectStateEnum.adStateOpen Then
                         If .RecordCount > 0 Then
                             Do Until .EOF
                                 _VId_Lay = IIf(IsDBNull(.Fields("id").Value), 0, .Fields("id").Value)
@@ -181,7 +181,7 @@ Partial Public Module Mod_Query
         Finally
             ' A recordset left open by an exception is closed here, and then the reference is
             ' dropped.
-            If _MRec IsNot Nothing AndAlso _MRec.State = 1 Then _MRec.Close()
+            If _MRec IsNot Nothing AndAlso _MRec.State = ADODB.ObjectStateEnum.adStateOpen Then _MRec.Close()
             _MRec = Nothing
         End Try
     End Sub
@@ -213,7 +213,7 @@ Partial Public Module Mod_Query
 
                     If Falcon_Sup.Clas_MySQL.Query_Consult(_MQry, _MRec, True, True) Then
                         With _MRec
-                            If .State = 1 Then
+                            If .State = ADODB.ObjectStateEnum.adStateOpen Then
                                 ' Values come from the current row only; if several rows share the
                                 ' id, only the first is used.
                                 If .RecordCount > 0 Then

@@ -55,7 +55,7 @@ Partial Public Module Mod_Query
                 End If
                 If Clas_MySQL.Query_Consult(Sql, Rst, True, True) Then
                     With Rst
-                        If .State = 1 Then 'Se estiver aberto
+                        If .State = ADODB.ObjectStateEnum.adStateOpen Then 'Se estiver aberto
                             ' If several rows match, only the first row's values are used.
                             If .RecordCount > 0 Then
                                 Id_Out_Almox = IIf(IsDBNull(.Fields("id").Value), 0, .Fields("id").Value)
@@ -157,7 +157,7 @@ Partial Public Module Mod_Query
                       "WHERE `id` = " & Id_Report & " AND `id_material_origem` IN(" & Format_Numeric_In_List(Criterion) & ") ORDER BY `id_material_origem` ASC "
                 If Clas_MySQL.Query_Consult(Sql, Rst, True, True) Then
                     With Rst
-                        If .State = 1 Then 'Se estiver aberto
+                        If .State = ADODB.ObjectStateEnum.adStateOpen Then 'Se estiver aberto
                             If .RecordCount > 0 Then
                                 Do While .EOF = False
                                     ' The factor is looked up only when the material changes,

@@ -48,7 +48,7 @@ Partial Public Module Mod_Query
                 If Clas_MySQL.Query_Consult(Sql_os, rst, True, True) Then
                     With rst
                         ' 1 is ADODB's open state; only an open recordset is read and closed.
-                        If .State = 1 Then
+                        If .State = ADODB.ObjectStateEnum.adStateOpen Then
                             If .RecordCount > 0 Then
 
                                 ' Only the first matching row is read.

@@ -75,7 +75,7 @@ Partial Public Module Mod_Query
                 With RecordSet
                     ' A State of 1 is adStateOpen. The recordset is read and closed only when the
                     ' query left it open.
-                    If .State = 1 Then
+                    If .State = ADODB.ObjectStateEnum.adStateOpen Then
                         ' Only the current row is read. If there are no rows, every id stays 0 and
                         ' the form is not changed.
                         If .RecordCount > 0 Then

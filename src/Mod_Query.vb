@@ -101,7 +101,7 @@ Partial Public Module Mod_Query
                     With Rst
                         ' State 1 is adStateOpen. Any returned row means the id is still
                         ' referenced.
-                        If .State = 1 Then
+                        If .State = ADODB.ObjectStateEnum.adStateOpen Then
                             If .RecordCount > 0 Then _
                                 Valid_Registry_In_Use = True
                             .Close()

@@ -163,7 +163,7 @@ Public Module Mod_Structure_Table
                 ' State 1 is adStateOpen. Close is called only on an open recordset.
                 With Rst_Schema
                     'Verificar Statos
-                    If .State = 1 Then
+                    If .State = ADODB.ObjectStateEnum.adStateOpen Then
                         'Verificar se retornou linhas
                         If .RecordCount > 0 Then
                             'Percorer todos os registro
@@ -239,7 +239,7 @@ Public Module Mod_Structure_Table
 
                 With Rst_Schema
                     'Verificar Statos
-                    If .State = 1 Then
+                    If .State = ADODB.ObjectStateEnum.adStateOpen Then
                         'Verificar se retornou linhas
                         If .RecordCount > 0 Then
                             'Percorer todos os registro
@@ -339,7 +339,7 @@ Public Module Mod_Structure_Table
                 'Percorrer o Resultado
                 With Rst_Schema
                     'Verificar Statos
-                    If .State = 1 Then
+                    If .State = ADODB.ObjectStateEnum.adStateOpen Then
                         'Verificar se retornou linhas
                         If .RecordCount > 0 Then
                             'Percorer todos os registro

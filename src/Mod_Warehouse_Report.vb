@@ -384,7 +384,7 @@ Public Module Mod_Warehouse_Report
                         ' State 1 is an open recordset. The fields are read only if at least one
                         ' row came back; otherwise the defaults stay (empty text, 0 ids, Nothing
                         ' date).
-                        If .State = 1 Then
+                        If .State = ADODB.ObjectStateEnum.adStateOpen Then
                             If .RecordCount > 0 Then
                                 dt_Instalation = IIf(IsDBNull(.Fields("dt_instalacao").Value), Nothing, .Fields("dt_instalacao").Value)
                                 str_Sigla = IIf(IsDBNull(.Fields("sigla").Value), "", .Fields("sigla").Value)
@@ -417,7 +417,7 @@ Public Module Mod_Warehouse_Report
 
                     If Clas_MySQL.Query_Consult(str_Cmd_Sql, rst_Recordset, True, True) Then
                         With rst_Recordset
-                            If .State = 1 AndAlso Not .EOF Then
+                            If .State = ADODB.ObjectStateEnum.adStateOpen AndAlso Not .EOF Then
                                 Dt_Retired = IIf(IsDBNull(.Fields("dt_movimento").Value), Nothing, .Fields("dt_movimento").Value)
                                 Sequence_Os = IIf(IsDBNull(.Fields("id_seq_fatd").Value), 0, .Fields("id_seq_fatd").Value)
                                 Protocol = IIf(IsDBNull(.Fields("id_os_fatd").Value), 0, .Fields("id_os_fatd").Value)
@@ -450,7 +450,7 @@ Public Module Mod_Warehouse_Report
         Catch ex As Exception
             ' Any failure also returns an empty string, so callers cannot tell an error apart from
             ' a missing motive.
-            If rst_Recordset IsNot Nothing AndAlso rst_Recordset.State = 1 Then rst_Recordset.Close()
+            If rst_Recordset IsNot Nothing AndAlso rst_Recordset.State = ADODB.ObjectStateEnum.adStateOpen Then rst_Recordset.Close()
             Get_Text_Conductor_Technical_Report = String.Empty
         End Try
 
