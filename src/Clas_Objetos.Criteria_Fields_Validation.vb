@@ -250,9 +250,9 @@ Partial Public Class Clas_Objetos
     ''' Usar Carctere: " * " para os erros de validação
     ''' </remarks>
     Public Shared Function Fields_Required(ByRef Ctrl_Fields_Control_Required As Control(), Table_Name As String, Optional Schema_Name As String = "", Optional Regex As Boolean = True) As String
-        Dim Col_Fields_Requerid As String = String.Empty
-        Dim N_Fields_Requerid As Integer = 0
-        Dim Valid_Is_Requerid As Boolean = False
+        Dim Col_Fields_Required As String = String.Empty
+        Dim N_Fields_Required As Integer = 0
+        Dim Valid_Is_Required As Boolean = False
         Dim Column_Name As String = String.Empty
         Dim Col_Comment_Column As String = String.Empty
         'Caso o schema não tenha sido informado pegar o identificado como padrão pelo sistema.
@@ -260,16 +260,16 @@ Partial Public Class Clas_Objetos
         ' Controls are reported in the order they are passed. Each control name is normalized to a
         ' column name and checked against the schema. A txt_id holding "0" is excluded so a new
         ' record's id is never reported as missing.
-        If Ctrl_Fields_Control_Required Is Nothing Then Return Col_Fields_Requerid
+        If Ctrl_Fields_Control_Required Is Nothing Then Return Col_Fields_Required
         For Each control As Control In Ctrl_Fields_Control_Required
             'Padronizando a string do controle
             Column_Name = Normalize_Column_Name(control.Name.ToString)
             'Validando os controles no Schema defino como adrão no MySQL
-            Valid_Is_Requerid = Mod_Search_Setting.Valid_Column_Required(Table_Name, Column_Name, Schema_Name)
+            Valid_Is_Required = Mod_Search_Setting.Valid_Column_Required(Table_Name, Column_Name, Schema_Name)
             'Caso Sejá o ID o mesmo não pode ser oigatório
-            If control.Name.ToString.ToLower = "txt_id" And control.Text = "0" Then Valid_Is_Requerid = False
+            If control.Name.ToString.ToLower = "txt_id" And control.Text = "0" Then Valid_Is_Required = False
             'Validadno se é obrigatório
-            If Valid_Is_Requerid = True Then
+            If Valid_Is_Required = True Then
                 'Verificando qual tipo de controle esta sendo tratado
                 'Validando a qual tipo de controle
                 If TypeOf (control) Is TextBox Then
@@ -283,8 +283,8 @@ Partial Public Class Clas_Objetos
                         If Col_Comment_Column.Trim().Length = 0 Then Col_Comment_Column = Mod_Search_Setting.Get_Column_Friend(Table_Name, Column_Name, Schema_Name)
                         If Col_Comment_Column.Trim().Length = 0 Then Col_Comment_Column = Mod_Head.Normalize_Table_Name(Column_Name).Replace("_", " ")
                         ' Names are joined with line breaks, and the first one has none in front.
-                        Col_Fields_Requerid &= IIf(Col_Fields_Requerid.Trim.Length > 0, vbNewLine, "") & Col_Comment_Column
-                        N_Fields_Requerid += 1
+                        Col_Fields_Required &= IIf(Col_Fields_Required.Trim.Length > 0, vbNewLine, "") & Col_Comment_Column
+                        N_Fields_Required += 1
                     End If
                 ElseIf TypeOf (control) Is ComboBox Then
                     'Validando se existe algum item selecionado na lista
@@ -295,8 +295,8 @@ Partial Public Class Clas_Objetos
                             Col_Comment_Column = Mod_Structure_Table.Get_Column_Comment(Table_Name, Column_Name, Schema_Name)
                             If Col_Comment_Column.Trim().Length = 0 Then Col_Comment_Column = Mod_Search_Setting.Get_Column_Friend(Table_Name, Column_Name, Schema_Name)
                             If Col_Comment_Column.Trim().Length = 0 Then Col_Comment_Column = Mod_Head.Normalize_Table_Name(Column_Name).Replace("_", " ")
-                            Col_Fields_Requerid &= IIf(Col_Fields_Requerid.Trim.Length > 0, vbNewLine, "") & Col_Comment_Column
-                            N_Fields_Requerid += 1
+                            Col_Fields_Required &= IIf(Col_Fields_Required.Trim.Length > 0, vbNewLine, "") & Col_Comment_Column
+                            N_Fields_Required += 1
                         End If
                     End If
                 ElseIf TypeOf (control) Is MaskedTextBox Then
@@ -308,23 +308,23 @@ Partial Public Class Clas_Objetos
                         Col_Comment_Column = Mod_Structure_Table.Get_Column_Comment(Table_Name, Column_Name, Schema_Name)
                         If Col_Comment_Column.Trim().Length = 0 Then Col_Comment_Column = Mod_Search_Setting.Get_Column_Friend(Table_Name, Column_Name, Schema_Name)
                         If Col_Comment_Column.Trim().Length = 0 Then Col_Comment_Column = Mod_Head.Normalize_Table_Name(Column_Name).Replace("_", " ")
-                        Col_Fields_Requerid &= IIf(Col_Fields_Requerid.Trim.Length > 0, vbNewLine, "") & Col_Comment_Column
-                        N_Fields_Requerid += 1
+                        Col_Fields_Required &= IIf(Col_Fields_Required.Trim.Length > 0, vbNewLine, "") & Col_Comment_Column
+                        N_Fields_Required += 1
                     End If
                 End If
             End If
         Next
 
         'Retornando os erros 
-        If N_Fields_Requerid = 1 Then
+        If N_Fields_Required = 1 Then
             ' The heading is singular for one field and plural for more, and only the singular
             ' form gets a trailing space.
-            Col_Fields_Requerid = " * O campo abaixo é obrigatório: " & vbNewLine & vbNewLine & Col_Fields_Requerid & " "
-        ElseIf N_Fields_Requerid > 1 Then
-            Col_Fields_Requerid = " * Os campos abaixo são obrigatórios: " & vbNewLine & vbNewLine & Col_Fields_Requerid
+            Col_Fields_Required = " * O campo abaixo é obrigatório: " & vbNewLine & vbNewLine & Col_Fields_Required & " "
+        ElseIf N_Fields_Required > 1 Then
+            Col_Fields_Required = " * Os campos abaixo são obrigatórios: " & vbNewLine & vbNewLine & Col_Fields_Required
         End If
         ' An empty string means no required field is missing, so callers can test its length.
-        Return Col_Fields_Requerid
+        Return Col_Fields_Required
     End Function
 
     ''' <summary>

@@ -431,14 +431,14 @@ Partial Public Class Clas_Objetos
             ' kept value is escaped and quoted. Entries are trimmed only for the blank test, so
             ' the quoted text keeps its spaces. Example: "A1" CRLF "B2,,C3" gives `pri`.`zlc`
             ' IN('A1','B2','C3').
-            Dim Mtx_Ctx() As String = Strings.Split(Value_Text.Replace(vbNewLine, ","), ",")
-            Dim Ctx_Final As String = String.Empty
+            Dim Mtx_Zlc() As String = Strings.Split(Value_Text.Replace(vbNewLine, ","), ",")
+            Dim Zlc_List As String = String.Empty
 
-            For Ind = Mtx_Ctx.GetLowerBound(0) To Mtx_Ctx.GetUpperBound(0)
-                If Mtx_Ctx(Ind).Trim.Length > 0 Then Ctx_Final &= IIf(Ctx_Final.Trim.Length > 0, ",", "") & "'" & Set_Escape_MySql_Text(Mtx_Ctx(Ind)) & "'"
+            For Ind = Mtx_Zlc.GetLowerBound(0) To Mtx_Zlc.GetUpperBound(0)
+                If Mtx_Zlc(Ind).Trim.Length > 0 Then Zlc_List &= IIf(Zlc_List.Trim.Length > 0, ",", "") & "'" & Set_Escape_MySql_Text(Mtx_Zlc(Ind)) & "'"
             Next
 
-            Return "`pri`.`zlc` IN(" & Ctx_Final & ")"
+            Return "`pri`.`zlc` IN(" & Zlc_List & ")"
         End Get
     End Property
     Public Shared ReadOnly Property CO_Criterion_Clients_Pending_Situation_Un_Consumidor(ByVal Id_Situation As Long)

@@ -531,7 +531,7 @@ Public Module Mod_DataGrid
         Dim Ilng_Km_Total_Rural As Double = 0
         Dim Ilng_Km_Total_Proprietary_Distributer As Double = 0
         Dim Ilng_Km_Total_Proprietary_Others As Double = 0
-        Dim Ilng_Km_Total_Medium_Tenasao_Group As Double = 0
+        Dim Ilng_Km_Total_Medium_Tensao_Group As Double = 0
         Dim Ilng_Km_Total_Lower_Tensao_Group As Double = 0
         Dim Value_Km As Double = 0
         Dim Istr_Type_Classe As String = "#0"
@@ -668,7 +668,7 @@ Public Module Mod_DataGrid
 
                             If Int_Index_ToolStripTextBox_Medium_Tensao_Group >= 0 Then
 
-                                Ilng_Km_Total_Medium_Tenasao_Group = Ilng_Km_Total_Medium_Tenasao_Group + Value_Km
+                                Ilng_Km_Total_Medium_Tensao_Group = Ilng_Km_Total_Medium_Tensao_Group + Value_Km
 
                             End If
 
@@ -722,7 +722,7 @@ Public Module Mod_DataGrid
 
         If Int_Index_ToolStripTextBox_Medium_Tensao_Group >= 0 Then
 
-            DirectCast(ToolStrip_Filters(Int_Index_ToolStrip_Filters).Items(Int_Index_ToolStripTextBox_Medium_Tensao_Group), System.Windows.Forms.ToolStripTextBox).Text = Format$(Ilng_Km_Total_Medium_Tenasao_Group / Int_Factor_Divide, Istr_Type_Classe)
+            DirectCast(ToolStrip_Filters(Int_Index_ToolStrip_Filters).Items(Int_Index_ToolStripTextBox_Medium_Tensao_Group), System.Windows.Forms.ToolStripTextBox).Text = Format$(Ilng_Km_Total_Medium_Tensao_Group / Int_Factor_Divide, Istr_Type_Classe)
 
         End If
 
@@ -1382,7 +1382,7 @@ Public Module Mod_DataGrid
         '*F System | String
 
         '*v Local
-        Dim Int_Campos_Coluna_DavisplayIndex(,) As Int32 = Nothing
+        Dim Int_Campos_Coluna_DisplayIndex(,) As Int32 = Nothing
         Dim Istr_Form_Name As String = String.Empty
         Dim int_Column_Index As Int32
         Dim DataGridViewOwner As System.Windows.Forms.DataGridView = DataGridView_Owner
@@ -1410,21 +1410,21 @@ Public Module Mod_DataGrid
 
             If Istr_Form_Name.Trim.Length > 0 Then
 
-                Int_Campos_Coluna_DavisplayIndex = Mod_Cnf_User_Display_Index.Get_Cnf_User_Display_Index_CI_DI(Istr_Form_Name, .Name)
+                Int_Campos_Coluna_DisplayIndex = Mod_Cnf_User_Display_Index.Get_Cnf_User_Display_Index_CI_DI(Istr_Form_Name, .Name)
 
             End If
 
         End With
 
         '*p Caso exista configuração de coluna, coloca o parâmetro no datagrid
-        If Not Int_Campos_Coluna_DavisplayIndex Is Nothing Then
+        If Not Int_Campos_Coluna_DisplayIndex Is Nothing Then
 
             '(i, 0) = column_index da tabela ou datagrid
             '(i, 1) = display_index da tabela ou datagrid
 
-            For Each int_Column_Index In Enumerable.Range(0, Int_Campos_Coluna_DavisplayIndex.GetLength(0)).OrderBy(Function(i) Int_Campos_Coluna_DavisplayIndex(i, 1))
+            For Each int_Column_Index In Enumerable.Range(0, Int_Campos_Coluna_DisplayIndex.GetLength(0)).OrderBy(Function(i) Int_Campos_Coluna_DisplayIndex(i, 1))
 
-                DataGridView_Owner.Columns(Int_Campos_Coluna_DavisplayIndex(int_Column_Index, 0)).DisplayIndex = Int_Campos_Coluna_DavisplayIndex(int_Column_Index, 1)
+                DataGridView_Owner.Columns(Int_Campos_Coluna_DisplayIndex(int_Column_Index, 0)).DisplayIndex = Int_Campos_Coluna_DisplayIndex(int_Column_Index, 1)
 
             Next
 

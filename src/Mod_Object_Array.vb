@@ -21,13 +21,13 @@ Module Mod_Object_Array
 
                         If Column.Name = Column_Name Then
 
-                            For Each RowsajSerPercorrido As DataGridViewRow In .SelectedRows
+                            For Each Row As DataGridViewRow In .SelectedRows
 
-                                Get_Rows(Emp_Count) = RowsajSerPercorrido.Cells(Column.Index).Value
+                                Get_Rows(Emp_Count) = Row.Cells(Column.Index).Value
 
                                 Emp_Count += 1
 
-                            Next 'RowsajSerPercorrido
+                            Next 'Row
                             Exit For
 
                         End If
@@ -47,11 +47,11 @@ Module Mod_Object_Array
 
                         If Column.Name = Column_Name Then
 
-                            For Each RowsajSerPercorrido As DataGridViewRow In .Rows
+                            For Each Row As DataGridViewRow In .Rows
 
-                                Get_Rows(RowsajSerPercorrido.Index) = RowsajSerPercorrido.Cells(Column.Index).Value
+                                Get_Rows(Row.Index) = Row.Cells(Column.Index).Value
 
-                            Next 'RowsajSerPercorrido
+                            Next 'Row
                             Exit For
 
                         End If

@@ -23,12 +23,12 @@ Partial Module Mod_Ordem_Servico
 
         'Validar Campos
         Dim istrCampos_Load() As Control = {pCampos(c0id), pCampos(c1id_os), pCampos(c2id_os_sub)}
-        Dim istrTeste As String = TestarCampos(istrCampos_Load)
+        Dim strMsg As String = TestarCampos(istrCampos_Load)
         Dim pstrComando As String = ""
         ' A non-empty result means validation failed, so the method returns before any transaction
         ' starts.
-        If istrTeste.Length > 0 Then
-            MessageBox.Show(istrTeste, "Atenção", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+        If strMsg.Length > 0 Then
+            MessageBox.Show(strMsg, "Atenção", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Return False
         End If
 

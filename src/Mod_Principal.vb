@@ -621,7 +621,7 @@ Public Module Mod_Principal
 
                                     ' The kilometre count is shown with thousands grouped by the
                                     ' current culture's separator.
-                                    Label_Loop.Text = Format(CInt(intKm_Atual), "#,0.")
+                                    Label_Loop.Text = Format(intKm_Atual, "#,0.")
 
                                 Case Is = "munck"
 

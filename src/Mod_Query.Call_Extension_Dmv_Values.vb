@@ -110,7 +110,7 @@ Partial Public Module Mod_Query
         Dim Vl_total_comprimento_Pat As Double = 0
         Dim Vl_comprimento_extra As Double = 0
         Dim Vl_Material_Almox_Kg_Fase As Double = 0
-        Dim Vl_Material_Almox_Kg_Net As Double = 0
+        Dim Vl_Material_Almox_Kg_Neutro As Double = 0
 
         Dim Un_Consumidor As String = String.Empty
         Dim zlc As String = String.Empty
@@ -320,7 +320,7 @@ Partial Public Module Mod_Query
                                                                 Clas_Objetos.CO_View_Ramal_Ligacao,
                                                              "`id` = " & Id_Call_Extension_Old, 0, Clas_Main.Integracao.BD_Falcon, False, False)
 
-                Vl_Material_Almox_Kg_Net = Mod_Hand.Get_Value_Field_Table("`vl_total_kg_neutro`",
+                Vl_Material_Almox_Kg_Neutro = Mod_Hand.Get_Value_Field_Table("`vl_total_kg_neutro`",
                                                                 Clas_Objetos.CO_View_Ramal_Ligacao,
                                                              "`id` = " & Id_Call_Extension_Old, 0, Clas_Main.Integracao.BD_Falcon, False, False)
 
@@ -560,7 +560,7 @@ Partial Public Module Mod_Query
                                New String() {Sg_Material_Fase_Old, IIf(Id_Material_Fase_Old <> Id_Material_Neutro_Old, Sg_Material_Neutro_Old, "")},
                                  IIf(Id_Tipo_Eq_Movimento_Old = 3, 2, 1),
                                 Qtd_Fios_Pat, Vl_comprimento_Pat, Vl_total_comprimento_Pat, Vl_comprimento_extra,
-                                Vl_Material_Almox_Kg_Fase, Vl_Material_Almox_Kg_Net, "", Validacao.Trim.Length > 0)
+                                Vl_Material_Almox_Kg_Fase, Vl_Material_Almox_Kg_Neutro, "", Validacao.Trim.Length > 0)
 
                 ' A replace runs the removal steps for the old connection first (history row,
                 ' possible retire and report) and then inserts and installs the new connection.
@@ -679,7 +679,7 @@ Partial Public Module Mod_Query
                                New String() {Sg_Material_Fase_Old, IIf(Id_Material_Fase_Old <> Id_Material_Neutro_Old, Sg_Material_Neutro_Old, "")},
                                  IIf(Id_Tipo_Eq_Movimento_Old = 3, 2, 1),
                                 Qtd_Fios_Pat, Vl_comprimento_Pat, Vl_total_comprimento_Pat, Vl_comprimento_extra,
-                               Vl_Material_Almox_Kg_Fase, Vl_Material_Almox_Kg_Net, "", Validacao.Trim.Length > 0)
+                               Vl_Material_Almox_Kg_Fase, Vl_Material_Almox_Kg_Neutro, "", Validacao.Trim.Length > 0)
 
                     'Inserindo dados de movimento do ramal de ligaçáo
                     Str_Query =

@@ -200,7 +200,7 @@ Partial Public Module Mod_Query
         Dim Cont_Form As Control.ControlCollection = Control_Owner.Controls
         Dim Cont_text() As Control = Nothing
         Dim _VLista_Textbox As String = ""
-        Dim _VTrat() As String = Nothing
+        Dim _VTextBox_Names() As String = Nothing
 
         Try
             ' Anything other than a TextBox is ignored and nothing on the form changes.
@@ -228,19 +228,19 @@ Partial Public Module Mod_Query
                                     ' The names stay in SELECT order, so name number i is later
                                     ' paired with field number i; reordering the column list
                                     ' changes which box gets which value.
-                                    _VTrat = Split(_VLista_Textbox, ",")
+                                    _VTextBox_Names = Split(_VLista_Textbox, ",")
 
-                                    For _VIt As Integer = _VTrat.GetLowerBound(0) To _VTrat.GetUpperBound(0)
+                                    For _VIt As Integer = _VTextBox_Names.GetLowerBound(0) To _VTextBox_Names.GetUpperBound(0)
                                         ' The search goes through nested containers too, so boxes
                                         ' inside panels or group boxes are found.
-                                        Cont_text = Cont_Form.Find(_VTrat(_VIt).ToString, True)
+                                        Cont_text = Cont_Form.Find(_VTextBox_Names(_VIt).ToString, True)
 
                                         For Each itCont As Control In Cont_text
                                             If TypeOf (itCont) Is TextBox Then
                                                 ' Only a text box whose name is exactly the
                                                 ' generated name is filled, even if the search
                                                 ' returns other controls.
-                                                If CType(itCont, TextBox).Name.ToString = _VTrat(_VIt) Then
+                                                If CType(itCont, TextBox).Name.ToString = _VTextBox_Names(_VIt) Then
                                                     ' A null column leaves the box as it was instead of
                                                     ' clearing it.
                                                     If Not IsDBNull(.Fields(_VIt).Value) Then

@@ -8,13 +8,13 @@ Partial Public Module Mod_Query
     ''' With no Id, both procedures are called with 0.
     ''' </summary>
     Public Sub Create_Job_Upd_Eq_Compensator_Reactive(Optional ByVal Id_Eq_Compensator_Reactive As Double = 0)
-        Dim Cmd_Nam As String = String.Empty
+        Dim Sql As String = String.Empty
 
         Try
 
             ' The event name is unique per user, second and equipment. A failure is shown in a
             ' message.
-            Cmd_Nam = "CREATE DEFINER=`" & Clas_MySQL.MySql_User_Name.Replace("`", "") & "`@`%` " & _
+            Sql = "CREATE DEFINER=`" & Clas_MySQL.MySql_User_Name.Replace("`", "") & "`@`%` " & _
                "EVENT `job_tup_" & Clas_Objetos.CO_Table_Eq_Compensador_Reativo.ToLower.Replace("`", "") & "_" & Format(Now(), "yyyyMMddHHmmss") & "_" & Clas_Main.Usuario.Id & "_" & CLng(Id_Eq_Compensator_Reactive) & "` " & _
               "ON SCHEDULE AT CURRENT_TIMESTAMP + INTERVAL 2 SECOND " & vbNewLine & _
               "DO BEGIN " & vbNewLine & _
@@ -23,7 +23,7 @@ Partial Public Module Mod_Query
               "END;"
 
 
-            Clas_MySQL.Adodb_Connection.Execute(Cmd_Nam)
+            Clas_MySQL.Adodb_Connection.Execute(Sql)
 
 
         Catch EX As Exception

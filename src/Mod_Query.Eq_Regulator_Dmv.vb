@@ -23,11 +23,11 @@ Partial Public Module Mod_Query
                                          Optional Id_Saida_Almox As Double = 0, Optional Ds_Saida_Almox As String = "",
                                          Optional Validacao As String = "", Optional Parecer As String = "") As Boolean
 
-        ' ctrl starts True, so an Id_Situation matching none of the cases returns True without
+        ' Res starts True, so an Id_Situation matching none of the cases returns True without
         ' writing anything.
-        Dim Id As Double = 0, ctrl As Boolean = True, Qr As String = String.Empty
+        Dim Id As Double = 0, Res As Boolean = True, Qr As String = String.Empty
         'variaveis eqr
-        Dim Ctrl_Eq As Long = 0, Number_Eq As String = String.Empty, Desc_Eq As String = String.Empty
+        Dim Number_Eq As String = String.Empty, Desc_Eq As String = String.Empty
         'variavies regiao
         Dim Sigla_Region As String = String.Empty, Desc_Region As String = String.Empty
         'variaveis situacao eq reg
@@ -225,7 +225,7 @@ Partial Public Module Mod_Query
                     ' Runs after the insert, so the row keeps the status from before the
                     ' installation. The new equipment is attached to Id_Un_Regulator, and its
                     ' position follows the owner value read above.
-                    ctrl = Upd_Eq_Regulator_Situation(Id_Eq_Regulator, Id_Un_Regulator, Id_Situation, Id_Eq_Regulator_Situation_In_Network, IIf(Id_Proprietario = 1, Id_Eq_Regulator_Position_Network_Company, Id_Eq_Regulator_Position_Network_Private), Date_Value_Install)
+                    Res = Upd_Eq_Regulator_Situation(Id_Eq_Regulator, Id_Un_Regulator, Id_Situation, Id_Eq_Regulator_Situation_In_Network, IIf(Id_Proprietario = 1, Id_Eq_Regulator_Position_Network_Company, Id_Eq_Regulator_Position_Network_Private), Date_Value_Install)
 
                 ' The removal row describes the old equipment with the old region, old PAT detail
                 ' and old status. The movement date is Date_value_Remove.
@@ -307,7 +307,7 @@ Partial Public Module Mod_Query
                     ' liquidated, and to the theft position for reason 6 or the scrap position
                     ' otherwise. Without Deactive it goes to reserve in the warehouse, even for
                     ' reason 6.
-                    ctrl = Upd_Eq_Regulator_Situation(Id_Eq_Regulator_Old,
+                    Res = Upd_Eq_Regulator_Situation(Id_Eq_Regulator_Old,
                                                       0,
                                                       Id_Situation,
                                                       IIf(Deactive = True, Id_Eq_Regulator_Situation_In_Liquidated, Id_Eq_Regulator_Situation_In_Reserve),
@@ -455,7 +455,7 @@ Partial Public Module Mod_Query
 
                     ' The old equipment's status changes only after both history rows are written,
                     ' so both rows keep the status and position read before the movement.
-                    ctrl = Upd_Eq_Regulator_Situation(Id_Eq_Regulator_Old,
+                    Res = Upd_Eq_Regulator_Situation(Id_Eq_Regulator_Old,
                                                       0,
                                                       CO_Rule_Mov_Eq_Remove,
                                                       IIf(Deactive = True, Id_Eq_Regulator_Situation_In_Liquidated, Id_Eq_Regulator_Situation_In_Reserve),
@@ -469,13 +469,13 @@ Partial Public Module Mod_Query
 
                     ' Runs after the old equipment's update, so a replacement returns True only
                     ' when both updates succeed.
-                    ctrl = Upd_Eq_Regulator_Situation(Id_Eq_Regulator, Id_Un_Regulator, CO_Rule_Mov_Eq_Install, Id_Eq_Regulator_Situation_In_Network, IIf(Id_Proprietario = 1, Id_Eq_Regulator_Position_Network_Company, Id_Eq_Regulator_Position_Network_Private), Date_Value_Install) AndAlso ctrl
+                    Res = Upd_Eq_Regulator_Situation(Id_Eq_Regulator, Id_Un_Regulator, CO_Rule_Mov_Eq_Install, Id_Eq_Regulator_Situation_In_Network, IIf(Id_Proprietario = 1, Id_Eq_Regulator_Position_Network_Company, Id_Eq_Regulator_Position_Network_Private), Date_Value_Install) AndAlso Res
 
             End Select
 
-            ' In a removal ctrl is the old equipment's update result, and in an installation it is
+            ' In a removal Res is the old equipment's update result, and in an installation it is
             ' the new equipment's.
-            Return ctrl
+            Return Res
         Catch ex As Exception
             '/TRATAMENTOS DE ERROS
             If Clas_MySQL.Adodb_Connection.Errors.Count > 0 Then

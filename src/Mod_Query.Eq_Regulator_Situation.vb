@@ -12,16 +12,16 @@ Partial Public Module Mod_Query
   Public Function Upd_Eq_Regulator_Situation(Id_Eq_Regulator As Double, Id_Un_Regulator As Double, Type_Mov_Eq As String _
                                               , Id_Situation_Eq_Regulator As Long, Id_Position_Eq_Regulator As Long _
                                               , Optional [Date_Value] As Date = #12:00:00 AM#) As Boolean
-    Dim sql As String = String.Empty, U As Boolean = True
-    Dim File_Regulator As String = String.Empty, File_Num_Regulator As String = String.Empty
+    Dim sql As String = String.Empty, Res As Boolean = True
+    Dim Ds_Un_Regulador As String = String.Empty, In_Un_Regulador As String = String.Empty
     Dim Sg_Situacao As String = String.Empty, Ds_SituAcao As String = String.Empty
     Dim Sg_Posicao As String = String.Empty, Ds_Posicao As String = String.Empty
     Try
       ' The unit fields are looked up only for a positive unit id. Otherwise they stay empty.
       If Id_Un_Regulator > 0 Then
-        File_Num_Regulator = Get_Value_Field_Table("`instalacao`", CO_Table_Un_Regulador,
+        In_Un_Regulador = Get_Value_Field_Table("`instalacao`", CO_Table_Un_Regulador,
                                   "`id` = " & Id_Un_Regulator, "", Integracao.BD_Falcon, False, False)
-        File_Regulator = Get_Value_Field_Table("`descricao`", CO_Table_Un_Regulador,
+        Ds_Un_Regulador = Get_Value_Field_Table("`descricao`", CO_Table_Un_Regulador,
                                   "`id` =" & Id_Un_Regulator, "", Integracao.BD_Falcon, False, False)
       End If
       Sg_Situacao = Get_Value_Field_Table("`sigla`", CO_Table_Situacao_Eq_Regulador,
@@ -53,8 +53,8 @@ Partial Public Module Mod_Query
       ' movement types change only situation and position.
       If Type_Mov_Eq = CO_Rule_Mov_Eq_Install Then
         sql &= ", `t1`.`id_un_regulador` = " & IIf(Id_Un_Regulator > 0, Id_Un_Regulator, "NULL") & "
-, `t1`.`in_un_regulador` = " & Set_String_MySql_Id(Id_Un_Regulator, File_Num_Regulator, True) & "
-, `t1`.`ds_un_regulador` = " & Set_String_MySql_Id(Id_Un_Regulator, File_Regulator, True) & "
+, `t1`.`in_un_regulador` = " & Set_String_MySql_Id(Id_Un_Regulator, In_Un_Regulador, True) & "
+, `t1`.`ds_un_regulador` = " & Set_String_MySql_Id(Id_Un_Regulator, Ds_Un_Regulador, True) & "
 , `t3`.`dt_instalacao` = '" & Set_Date_MySql([Date_Value], True) & "'
 , `t4`.`dt_imobilizacao` = '" & Set_Date_MySql([Date_Value], True) & "'
 "
@@ -85,9 +85,9 @@ Partial Public Module Mod_Query
       ' This runs after COMMIT, so a failure here leaves the update in place. Its result becomes
       ' the return value.
       If Id_Un_Regulator > 0 Then
-        U = Upd_Simbology_File_Regulator(CLng(Id_Un_Regulator))
+        Res = Upd_Simbology_File_Regulator(CLng(Id_Un_Regulator))
       End If
-      Return U
+      Return Res
     Catch ex As Exception
       ' ROLLBACK is issued whether or not the connection reports an error.
       If Adodb_Connection.Errors.Count > 0 Then

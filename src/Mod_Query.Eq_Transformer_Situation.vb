@@ -65,32 +65,32 @@ Partial Public Module Mod_Query
                                         ByVal Id_Position_Eq_Transformer As Long,
                                         Optional ByVal Date_Value As Date = Nothing) As Boolean
     Dim Sql As String = String.Empty
-    Dim VCB_Aux1 As String = String.Empty
-    Dim VCB_Aux3 As String = String.Empty
-    Dim VCB_Aux4 As String = String.Empty
-    Dim VCB_Aux5 As String = String.Empty
+    Dim In_Un_Transformador As String = String.Empty
+    Dim Ds_Un_Transformador As String = String.Empty
+    Dim Sg_Situacao_Eq_Transformador As String = String.Empty
+    Dim Ds_Situacao_Eq_Transformador As String = String.Empty
     Dim X1 As String = String.Empty
     Dim X2 As String = String.Empty
     Dim X3 As String = String.Empty
-    Dim SG_Chave_Seq As String = String.Empty
-    Dim DS_Chave_Seq As String = String.Empty
+    Dim Sg_Posicao_Eq_Transformador As String = String.Empty
+    Dim Ds_Posicao_Eq_Transformador As String = String.Empty
     Dim Res As Boolean = True
 
     Try
 
       If Id_Un_Transformer > 0 Then
         ' The unit lookups run only for a positive unit id. Otherwise these values stay empty.
-        VCB_Aux1 = Get_Value_Field_Table("`instalacao`", CO_Table_Un_Transformador, "`id` = " & Id_Un_Transformer, "", Clas_Main.Integracao.BD_Falcon, False, False)
-        VCB_Aux3 = Get_Value_Field_Table("`descricao`", CO_Table_Un_Transformador, "`id` =" & Id_Un_Transformer, "", Clas_Main.Integracao.BD_Falcon, False, False)
+        In_Un_Transformador = Get_Value_Field_Table("`instalacao`", CO_Table_Un_Transformador, "`id` = " & Id_Un_Transformer, "", Clas_Main.Integracao.BD_Falcon, False, False)
+        Ds_Un_Transformador = Get_Value_Field_Table("`descricao`", CO_Table_Un_Transformador, "`id` =" & Id_Un_Transformer, "", Clas_Main.Integracao.BD_Falcon, False, False)
         X1 = Get_Value_Field_Table("`x1`", CO_View_Un_Transformador, "`id` = " & Id_Un_Transformer, "", Clas_Main.Integracao.BD_Falcon, False, False)
         X2 = Get_Value_Field_Table("`x2`", CO_View_Un_Transformador, "`id` = " & Id_Un_Transformer, "", Clas_Main.Integracao.BD_Falcon, False, False)
         X3 = Get_Value_Field_Table("`x3`", CO_View_Un_Transformador, "`id` = " & Id_Un_Transformer, "", Clas_Main.Integracao.BD_Falcon, False, False)
       End If
       ' All lookups run before START TRANSACTION, so they read outside the transaction.
-      VCB_Aux4 = Get_Value_Field_Table("`sigla`", CO_Table_Situacao_Eq_Transformador, "`id` = " & Id_Situation_Eq_Transformer, "", Clas_Main.Integracao.BD_Falcon, False, False)
-      VCB_Aux5 = Get_Value_Field_Table("`descricao`", CO_Table_Situacao_Eq_Transformador, "`id` = " & Id_Situation_Eq_Transformer, "", Clas_Main.Integracao.BD_Falcon, False, False)
-      SG_Chave_Seq = Get_Value_Field_Table("`sigla`", CO_Table_Posicao_Eq_Transformador, "`id` = " & Id_Position_Eq_Transformer, "", Clas_Main.Integracao.BD_Falcon, False, False)
-      DS_Chave_Seq = Get_Value_Field_Table("`descricao`", CO_Table_Posicao_Eq_Transformador, "`id` = " & Id_Position_Eq_Transformer, "", Clas_Main.Integracao.BD_Falcon, False, False)
+      Sg_Situacao_Eq_Transformador = Get_Value_Field_Table("`sigla`", CO_Table_Situacao_Eq_Transformador, "`id` = " & Id_Situation_Eq_Transformer, "", Clas_Main.Integracao.BD_Falcon, False, False)
+      Ds_Situacao_Eq_Transformador = Get_Value_Field_Table("`descricao`", CO_Table_Situacao_Eq_Transformador, "`id` = " & Id_Situation_Eq_Transformer, "", Clas_Main.Integracao.BD_Falcon, False, False)
+      Sg_Posicao_Eq_Transformador = Get_Value_Field_Table("`sigla`", CO_Table_Posicao_Eq_Transformador, "`id` = " & Id_Position_Eq_Transformer, "", Clas_Main.Integracao.BD_Falcon, False, False)
+      Ds_Posicao_Eq_Transformador = Get_Value_Field_Table("`descricao`", CO_Table_Posicao_Eq_Transformador, "`id` = " & Id_Position_Eq_Transformer, "", Clas_Main.Integracao.BD_Falcon, False, False)
 
       With Clas_MySQL.Adodb_Connection
         .Execute("START TRANSACTION")
@@ -102,16 +102,16 @@ Partial Public Module Mod_Query
           "`" & Clas_Main.Integracao.BD_Falcon.Replace("`", "") & "`.`" & CO_Table_Eq_Transformador.Replace("`", "") & "_dlo` `t3`, " & vbNewLine &
           "`" & Clas_Main.Integracao.BD_Falcon.Replace("`", "") & "`.`" & CO_Table_Eq_Transformador.Replace("`", "") & "_pat` `t4` SET " & vbNewLine &
           "  `t1`.`id_situacao_eq_transformador` = " & IIf(Id_Situation_Eq_Transformer > 0, Id_Situation_Eq_Transformer, "NULL") & vbNewLine &
-          ", `t1`.`sg_situacao_eq_transformador` = " & Clas_Main.Set_String_MySql_Id(Id_Situation_Eq_Transformer, VCB_Aux4, True) & vbNewLine &
-          ", `t1`.`ds_situacao_eq_transformador` = " & Clas_Main.Set_String_MySql_Id(Id_Situation_Eq_Transformer, VCB_Aux5, True) & vbNewLine &
+          ", `t1`.`sg_situacao_eq_transformador` = " & Clas_Main.Set_String_MySql_Id(Id_Situation_Eq_Transformer, Sg_Situacao_Eq_Transformador, True) & vbNewLine &
+          ", `t1`.`ds_situacao_eq_transformador` = " & Clas_Main.Set_String_MySql_Id(Id_Situation_Eq_Transformer, Ds_Situacao_Eq_Transformador, True) & vbNewLine &
           ", `t1`.`id_posicao_eq_transformador` = " & IIf(Id_Position_Eq_Transformer > 0, Id_Position_Eq_Transformer, "NULL") & vbNewLine &
-          ", `t1`.`sg_posicao_eq_transformador` = " & Clas_Main.Set_String_MySql_Id(Id_Position_Eq_Transformer, SG_Chave_Seq, True) & vbNewLine &
-          ", `t1`.`ds_posicao_eq_transformador` = " & Clas_Main.Set_String_MySql_Id(Id_Position_Eq_Transformer, DS_Chave_Seq, True) & vbNewLine
+          ", `t1`.`sg_posicao_eq_transformador` = " & Clas_Main.Set_String_MySql_Id(Id_Position_Eq_Transformer, Sg_Posicao_Eq_Transformador, True) & vbNewLine &
+          ", `t1`.`ds_posicao_eq_transformador` = " & Clas_Main.Set_String_MySql_Id(Id_Position_Eq_Transformer, Ds_Posicao_Eq_Transformador, True) & vbNewLine
         ' Any other movement type updates only the situation, the position and the user columns.
         If Type_Mov_Eq = CO_Rule_Mov_Eq_Install Then
           Sql = Sql & ", `t1`.`id_un_transformador` = " & IIf(Id_Un_Transformer > 0, Id_Un_Transformer, "NULL") & vbNewLine &
-              ", `t1`.`in_un_transformador` = " & Clas_Main.Set_String_MySql_Id(Id_Un_Transformer, VCB_Aux1, True) & vbNewLine &
-              ", `t1`.`ds_un_transformador` = " & Clas_Main.Set_String_MySql_Id(Id_Un_Transformer, VCB_Aux3, True) & vbNewLine &
+              ", `t1`.`in_un_transformador` = " & Clas_Main.Set_String_MySql_Id(Id_Un_Transformer, In_Un_Transformador, True) & vbNewLine &
+              ", `t1`.`ds_un_transformador` = " & Clas_Main.Set_String_MySql_Id(Id_Un_Transformer, Ds_Un_Transformador, True) & vbNewLine &
               ", `t3`.`dt_instalacao` = '" & Clas_Main.Set_Date_MySql(Date_Value, True) & "'" & vbNewLine &
               ", `t4`.`dt_imobilizacao` = '" & Clas_Main.Set_Date_MySql(Date_Value, True) & "'" & vbNewLine &
               ", `t2`.`x1` = '" & X1.ToUpper.Replace("\", "\\").Replace("'", "''") & "'" & vbNewLine &

@@ -32,7 +32,7 @@ Partial Public Module Mod_Query
         Dim ds_ponto_notavel As String = String.Empty
         Dim Id_Ponto_Notavel_Origem As Double = 0
         Dim Id_Ponto_Notavel_Destino As Double = 0
-        Dim DeltaX1 As Integer = 0
+        Dim Way As Integer = 0
         Dim Colunas As String = String.Empty
         Dim Colunas_dlo As String = String.Empty
         Dim Colunas_pat As String = String.Empty
@@ -41,15 +41,15 @@ Partial Public Module Mod_Query
         Dim Comprimento_Total2 As Double = 0
         Dim Comprimento_Total_Trecho_Opcao1 As Double = 0
         Dim Comprimento_Total_Trecho_Opcao2 As Double = 0
-        Dim Quilometro_Total_Condutor_Fase As Double = 0
-        Dim Quilometro_Total_Condutor_Fase2 As Double = 0
-        Dim Quilometro_Total_Condutor_Neutro As Double = 0
-        Dim Quilometro_Total_Condutor_Neutro2 As Double = 0
+        Dim Kg_Total_Condutor_Fase As Double = 0
+        Dim Kg_Total_Condutor_Fase2 As Double = 0
+        Dim Kg_Total_Condutor_Neutro As Double = 0
+        Dim Kg_Total_Condutor_Neutro2 As Double = 0
         Dim u_lado1 As Double = 0
         Dim u_lado2 As Double = 0
         Dim v_raio As Double = 0
-        Dim w_raio As Double = 0
-        Dim bu_angulo_cos As Double = 0
+        Dim Fator_Comprimento_1 As Double = 0
+        Dim Fator_Comprimento_2 As Double = 0
         Dim Id_segmento_condutor As Long = 0
         Dim Qt_Fase As Integer = 0
         Dim Qt_Fio As Integer = 0
@@ -179,15 +179,15 @@ Partial Public Module Mod_Query
                             ' same sum, u_lado1 is 0 and the function returns False before anything
                             ' is written.
                             If u_lado1 = 0 Then Return False
-                            w_raio = u_lado2 / u_lado1
-                            bu_angulo_cos = v_raio / u_lado1
+                            Fator_Comprimento_1 = u_lado2 / u_lado1
+                            Fator_Comprimento_2 = v_raio / u_lado1
 
                             ' With a 125 m segment and the ratios above, the parts are 50 m and 75
                             ' m. They are rounded to 2 decimals before the totals and weights are
                             ' derived from them.
-                            Comprimento_Total = Comprimento_Total_Trecho * w_raio
+                            Comprimento_Total = Comprimento_Total_Trecho * Fator_Comprimento_1
                             Comprimento_Total = System.Math.Round(Comprimento_Total, 2)
-                            Comprimento_Total2 = Comprimento_Total_Trecho * bu_angulo_cos
+                            Comprimento_Total2 = Comprimento_Total_Trecho * Fator_Comprimento_2
                             Comprimento_Total2 = System.Math.Round(Comprimento_Total2, 2)
 
                             Comprimento_Total_Trecho_Opcao1 = _
@@ -195,37 +195,37 @@ Partial Public Module Mod_Query
                             Comprimento_Total_Trecho_Opcao2 = _
                                 Clas_Objetos.Get_Total_Length(Id_segmento_condutor, Qt_Fio, Qt_Fase, Comprimento_Total2)
 
-                            Quilometro_Total_Condutor_Fase = _
+                            Kg_Total_Condutor_Fase = _
                                 Clas_Objetos.Get_Kilo_Conductor_Phase(Id_segmento_condutor, Qt_Fase _
                                                                       , Fator_condutor, Comprimento_Total)
-                            Quilometro_Total_Condutor_Fase2 = _
+                            Kg_Total_Condutor_Fase2 = _
                                 Clas_Objetos.Get_Kilo_Conductor_Phase(Id_segmento_condutor, Qt_Fase _
                                                                       , Fator_condutor, Comprimento_Total2)
 
-                            Quilometro_Total_Condutor_Neutro = _
+                            Kg_Total_Condutor_Neutro = _
                                 Clas_Objetos.Get_Kilo_Conductor_Neutral(Id_segmento_condutor, Fator_neutro _
                                                                         , Comprimento_Total)
-                            Quilometro_Total_Condutor_Neutro2 = _
+                            Kg_Total_Condutor_Neutro2 = _
                                  Clas_Objetos.Get_Kilo_Conductor_Neutral(Id_segmento_condutor, Fator_neutro _
                                                                          , Comprimento_Total2)
 
 
                             ' Finds which stored point sits at the segment's f end by exact
                             ' coordinate match. This decides which point column each part replaces
-                            ' with the new point. If neither point matches, DeltaX1 stays 0 and
+                            ' with the new point. If neither point matches, Way stays 0 and
                             ' the Else branches below act as for 2.
                             If f_nox = r_nox_1 _
                             AndAlso f_noy = r_noy_1 Then
 
                                 Id_Ponto_Notavel_Origem = id_ponto_notavel_1
                                 Id_Ponto_Notavel_Destino = id_ponto_notavel_2
-                                DeltaX1 = 1
+                                Way = 1
                             ElseIf f_nox = r_nox_2 _
                             AndAlso f_noy = r_noy_2 Then
 
                                 Id_Ponto_Notavel_Origem = id_ponto_notavel_2
                                 Id_Ponto_Notavel_Destino = id_ponto_notavel_1
-                                DeltaX1 = 2
+                                Way = 2
                             End If
 
                             ' The copy is taken before the original row is updated, so it starts
@@ -279,7 +279,7 @@ Partial Public Module Mod_Query
                             Query = "UPDATE `" & Clas_Main.Integracao.BD_Falcon.Replace("`", "") _
                                   & "`.`" & Clas_Objetos.CO_Table_Segmento_Baixa_Tensao.Replace("`", "") _
                                   & "_dlo` SET "
-                            If DeltaX1 = 1 Then
+                            If Way = 1 Then
                                 Query = Query _
                                    & "  `id_ponto_notavel_2` = " & New_Id_Ponto_Notavel _
                                    & ", `sg_ponto_notavel_2` = " _
@@ -311,10 +311,10 @@ Partial Public Module Mod_Query
                                     & "` SET " _
                                     & "  `s_nox` = " & Clas_Main.Set_Double_MySql(r_nox_n) _
                                     & ", `s_noy` = " & Clas_Main.Set_Double_MySql(r_noy_n) _
-                                    & ", `vl_comprimento` = " & Clas_Main.Set_Double_MySql(IIf(DeltaX1 = 1, Comprimento_Total, Comprimento_Total2)) _
-                                    & ", `vl_total_comprimento` = " & Clas_Main.Set_Double_MySql(IIf(DeltaX1 = 1, Comprimento_Total_Trecho_Opcao1, Comprimento_Total_Trecho_Opcao2)) _
-                                    & ", `vl_total_kg_fase` = " & Clas_Main.Set_Double_MySql(IIf(DeltaX1 = 1, Quilometro_Total_Condutor_Fase, Quilometro_Total_Condutor_Fase2)) _
-                                    & ", `vl_total_kg_neutro` = " & Clas_Main.Set_Double_MySql(IIf(DeltaX1 = 1, Quilometro_Total_Condutor_Neutro, Quilometro_Total_Condutor_Neutro2)) _
+                                    & ", `vl_comprimento` = " & Clas_Main.Set_Double_MySql(IIf(Way = 1, Comprimento_Total, Comprimento_Total2)) _
+                                    & ", `vl_total_comprimento` = " & Clas_Main.Set_Double_MySql(IIf(Way = 1, Comprimento_Total_Trecho_Opcao1, Comprimento_Total_Trecho_Opcao2)) _
+                                    & ", `vl_total_kg_fase` = " & Clas_Main.Set_Double_MySql(IIf(Way = 1, Kg_Total_Condutor_Fase, Kg_Total_Condutor_Fase2)) _
+                                    & ", `vl_total_kg_neutro` = " & Clas_Main.Set_Double_MySql(IIf(Way = 1, Kg_Total_Condutor_Neutro, Kg_Total_Condutor_Neutro2)) _
                                     & " WHERE `id` = " & Id
                             Clas_MySQL.Adodb_Connection.Execute(Query)
 
@@ -323,7 +323,7 @@ Partial Public Module Mod_Query
                             Query = "UPDATE `" & Clas_Main.Integracao.BD_Falcon.Replace("`", "") _
                                   & "`.`" & Clas_Objetos.CO_Table_Segmento_Baixa_Tensao.Replace("`", "") _
                                   & "_dlo` SET "
-                            If DeltaX1 = 1 Then
+                            If Way = 1 Then
                                 Query = Query _
                                    & "  `id_ponto_notavel_1` = " & New_Id_Ponto_Notavel _
                                    & ", `sg_ponto_notavel_1` = " _
@@ -355,10 +355,10 @@ Partial Public Module Mod_Query
                                     & "` SET " _
                                     & "  `f_nox` = " & Clas_Main.Set_Double_MySql(r_nox_n) _
                                     & ", `f_noy` = " & Clas_Main.Set_Double_MySql(r_noy_n) _
-                                    & ", `vl_comprimento` = " & Clas_Main.Set_Double_MySql(IIf(DeltaX1 = 1, Comprimento_Total2, Comprimento_Total)) _
-                                    & ", `vl_total_comprimento` = " & Clas_Main.Set_Double_MySql(IIf(DeltaX1 = 1, Comprimento_Total_Trecho_Opcao2, Comprimento_Total_Trecho_Opcao1)) _
-                                    & ", `vl_total_kg_fase` = " & Clas_Main.Set_Double_MySql(IIf(DeltaX1 = 1, Quilometro_Total_Condutor_Fase2, Quilometro_Total_Condutor_Fase)) _
-                                    & ", `vl_total_kg_neutro` = " & Clas_Main.Set_Double_MySql(IIf(DeltaX1 = 1, Quilometro_Total_Condutor_Neutro2, Quilometro_Total_Condutor_Neutro)) _
+                                    & ", `vl_comprimento` = " & Clas_Main.Set_Double_MySql(IIf(Way = 1, Comprimento_Total2, Comprimento_Total)) _
+                                    & ", `vl_total_comprimento` = " & Clas_Main.Set_Double_MySql(IIf(Way = 1, Comprimento_Total_Trecho_Opcao2, Comprimento_Total_Trecho_Opcao1)) _
+                                    & ", `vl_total_kg_fase` = " & Clas_Main.Set_Double_MySql(IIf(Way = 1, Kg_Total_Condutor_Fase2, Kg_Total_Condutor_Fase)) _
+                                    & ", `vl_total_kg_neutro` = " & Clas_Main.Set_Double_MySql(IIf(Way = 1, Kg_Total_Condutor_Neutro2, Kg_Total_Condutor_Neutro)) _
                                     & " WHERE `id` = " & Id_Segmento_Baixa_Tensao
                             Clas_MySQL.Adodb_Connection.Execute(Query)
                             Clas_MySQL.Adodb_Connection.Execute("COMMIT")

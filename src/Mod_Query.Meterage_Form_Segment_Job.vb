@@ -17,17 +17,17 @@ Partial Public Module Mod_Query
     ''' </summary>
     Public Function Upd_Un_Consumer_Eq_Meterage(ByVal Id_Meterage As Double, ByVal Id_Un_Consumer As Double) As Boolean
 
-        Dim CO_Sigla_Eq_Medidor As String = String.Empty
-        Dim CO_Descricao_Eq_Medidor As String = String.Empty
+        Dim Sg_Eq_Medidor As String = String.Empty
+        Dim Ds_Eq_Medidor As String = String.Empty
         Dim SQLD As String = String.Empty
 
         Try
 
             ' Code and description are read before the update so they are stored next to the meter
             ' id. Each is a separate lookup on the meter table.
-            CO_Sigla_Eq_Medidor = Get_Value_Field_Table("`sigla`", CO_Table_Eq_Medidor, "`id` = " & CStr(Id_Meterage), "", Integracao.BD_Falcon, False, False)
+            Sg_Eq_Medidor = Get_Value_Field_Table("`sigla`", CO_Table_Eq_Medidor, "`id` = " & CStr(Id_Meterage), "", Integracao.BD_Falcon, False, False)
 
-            CO_Descricao_Eq_Medidor = Get_Value_Field_Table("`descricao`", CO_Table_Eq_Medidor, "`id` = " & CStr(Id_Meterage), "", Integracao.BD_Falcon, False, False)
+            Ds_Eq_Medidor = Get_Value_Field_Table("`descricao`", CO_Table_Eq_Medidor, "`id` = " & CStr(Id_Meterage), "", Integracao.BD_Falcon, False, False)
 
             ' Backticks are stripped before the names are quoted, so names that already carry
             ' backticks are not double-quoted: "`db`" becomes `db`. Only `t2` columns are set;
@@ -35,8 +35,8 @@ Partial Public Module Mod_Query
             SQLD = "UPDATE `" & Integracao.BD_Falcon.Replace("`", "") & "`.`" & CO_Table_Un_Consumidor.Replace("`", "") & "` `t1`, " & vbNewLine &
             "`" & Integracao.BD_Falcon.Replace("`", "") & "`.`" & CO_Table_Un_Consumidor.Replace("`", "") & "_dlo` `t2` SET" & vbNewLine &
             "  `t2`.`id_eq_medidor` = " & IIf(Id_Meterage > 0, Id_Meterage, "NULL") & vbNewLine &
-            ", `t2`.`sg_eq_medidor` = " & Set_String_MySql_Id(Id_Meterage, CO_Sigla_Eq_Medidor, True) & vbNewLine &
-            ", `t2`.`ds_eq_medidor` = " & Set_String_MySql_Id(Id_Meterage, CO_Descricao_Eq_Medidor, True) & vbNewLine &
+            ", `t2`.`sg_eq_medidor` = " & Set_String_MySql_Id(Id_Meterage, Sg_Eq_Medidor, True) & vbNewLine &
+            ", `t2`.`ds_eq_medidor` = " & Set_String_MySql_Id(Id_Meterage, Ds_Eq_Medidor, True) & vbNewLine &
             Set_User_Table_Name("", "`t1`") & vbNewLine &
             Set_User_Table_Name("", "`t2`") & vbNewLine &
             " WHERE `t2`.`id` = `t1`.`id`" & vbNewLine &
@@ -202,21 +202,21 @@ Partial Public Module Mod_Query
     Private Function Get_Query_Job_Upd_Segment_Medium_Voltage(ByVal Id_Segment_Medium_Voltage As Double, ByVal Id_Situation As Long, Optional ByVal Date_Value As Date = Nothing)
 
         Dim SQLI As String = String.Empty
-        Dim CO_Sigla_SS_PP As String = String.Empty
-        Dim CO_Descricao_SS_PP As String = String.Empty
+        Dim Sg_Situacao As String = String.Empty
+        Dim Ds_Situacao As String = String.Empty
 
         Try
 
-            CO_Sigla_SS_PP = Get_Value_Field_Table("`sigla`", CO_Table_Situacao_Segmento_Media_Tensao, "`id` = " & CStr(Id_Situation), "", Integracao.BD_Falcon, False, False)
+            Sg_Situacao = Get_Value_Field_Table("`sigla`", CO_Table_Situacao_Segmento_Media_Tensao, "`id` = " & CStr(Id_Situation), "", Integracao.BD_Falcon, False, False)
 
-            CO_Descricao_SS_PP = Get_Value_Field_Table("`descricao`", CO_Table_Situacao_Segmento_Media_Tensao, "`id` = " & CStr(Id_Situation), "", Integracao.BD_Falcon, False, False)
+            Ds_Situacao = Get_Value_Field_Table("`descricao`", CO_Table_Situacao_Segmento_Media_Tensao, "`id` = " & CStr(Id_Situation), "", Integracao.BD_Falcon, False, False)
 
             SQLI = "UPDATE `" & Integracao.BD_Falcon.Replace("`", "") & "`.`" & CO_Table_Segmento_Media_Tensao.Replace("`", "") & "` `t1`, " & vbNewLine &
                                                                     Space(7) & "`" & Integracao.BD_Falcon.Replace("`", "") & "`.`" & CO_Table_Segmento_Media_Tensao.Replace("`", "") & "_dlo` `t2`, " & vbNewLine &
                                                                     Space(7) & "`" & Integracao.BD_Falcon.Replace("`", "") & "`.`" & CO_Table_Segmento_Media_Tensao.Replace("`", "") & "_pat` `t3` SET " & vbNewLine &
                                                                     "  `t1`.`id_situacao_segmento_media_tensao` = " & IIf(Id_Situation > 0, Id_Situation, "NULL") & vbNewLine &
-                                                                    ", `t1`.`sg_situacao_segmento_media_tensao` = " & Set_String_MySql_Id(Id_Situation, CO_Sigla_SS_PP, True) & vbNewLine &
-                                                                    ", `t1`.`ds_situacao_segmento_media_tensao` = " & Set_String_MySql_Id(Id_Situation, CO_Descricao_SS_PP, True) & vbNewLine
+                                                                    ", `t1`.`sg_situacao_segmento_media_tensao` = " & Set_String_MySql_Id(Id_Situation, Sg_Situacao, True) & vbNewLine &
+                                                                    ", `t1`.`ds_situacao_segmento_media_tensao` = " & Set_String_MySql_Id(Id_Situation, Ds_Situacao, True) & vbNewLine
 
             ' Dates are written only for the installed and retired situations. Any other situation
             ' changes only the situation columns.

@@ -17,7 +17,6 @@ Partial Public Module Mod_Query
     ''' </summary>
     Public Function Add_Notable_Point_Dmv(ByRef DataGridView_Owner_New As DataGridView, ByRef DataGridView_Owner_Old As DataGridView, ByRef DataGridView_Owner_Report As DataGridView, ByRef DataGridView_Owner_Out As DataGridView, Parameters_Forms As Clas_Forms.Call_Forms) As Boolean
 
-        Dim res As Boolean = False
         Dim sql As String = String.Empty
         Dim sql_pos_job As String = String.Empty
         Dim sql_pre_job As String = String.Empty

@@ -99,7 +99,6 @@ Partial Public Module Mod_Query
             End If
 
         Catch ex As Exception
-            Dim err As Exception = ex
         End Try
 
     End Sub

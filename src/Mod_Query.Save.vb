@@ -41,7 +41,7 @@ Partial Public Module Mod_Query
         Dim Mount_sqlMinor As String = String.Empty
         Dim Save_Complement As String = String.Empty
 
-        Dim Lock_Regitry As Boolean = False
+        Dim Valid_Registry As Boolean = False
         Dim Valid_Saved As Boolean = False
 
         Dim Valid_Set_Date_MySql As Boolean = True
@@ -97,9 +97,9 @@ Partial Public Module Mod_Query
             'Compoe um sql para validar se o registro já foi alterado por outro usuário
             ''Valida ID
             If Microsoft.VisualBasic.Left(Criterion_Save.Trim, 5) = "WHERE" Then Criterion_Save = Criterion_Save.Replace("WHERE", "AND")
-            Lock_Regitry = Falcon_Sup.Mod_Hand.Valid_Registry_Table("`id`", Table_Name, "`id` = " & Id & " " & Criterion_Save & " AND `ativo` = 1", Schema_Name) Or Id = 0
+            Valid_Registry = Falcon_Sup.Mod_Hand.Valid_Registry_Table("`id`", Table_Name, "`id` = " & Id & " " & Criterion_Save & " AND `ativo` = 1", Schema_Name) Or Id = 0
 
-            If Lock_Regitry Then
+            If Valid_Registry Then
 
                 ''Verifica se o registro esta em uso
                 If Lock_Registry_In_Use Then

@@ -18,7 +18,7 @@ Partial Public Module Mod_Query
         Dim Int_id_fk As Double = 0
         Dim Str_Fk_sigla As String = String.Empty
         Dim Str_Fk_valor As String = String.Empty
-        Dim Str_Fk_descircao As String = String.Empty
+        Dim Str_Fk_descricao As String = String.Empty
         Dim Str_Fk_in_name As String = String.Empty
         Dim Bool_Column_id As Boolean = False
         Dim Bool_Column_sigla As Boolean = False
@@ -74,7 +74,7 @@ Partial Public Module Mod_Query
                                                                                               Schema_Fk, _
                                                                                               False, _
                                                                                               False)
-                        If Bool_Column_descricao = True Then Str_Fk_descircao = Get_Value_Field_Table("`descricao`", _
+                        If Bool_Column_descricao = True Then Str_Fk_descricao = Get_Value_Field_Table("`descricao`", _
                                                                                               Table_Fk, _
                                                                                               "`id`= " & Int_id_fk, _
                                                                                               "", _
@@ -106,7 +106,7 @@ Partial Public Module Mod_Query
                         If Bool_Column_descricao = True Then Sql_Parameter &= IIf(Sql_Parameter.Trim <> "", ", ", "") & _
                           "`ds_" & Campo.ToLower.Replace("id_", "") & "` = " & _
                           Set_String_MySql_Id(Int_id_fk,
-                                              Str_Fk_descircao,
+                                              Str_Fk_descricao,
                                               False)
 
 

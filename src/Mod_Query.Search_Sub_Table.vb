@@ -24,7 +24,7 @@ Partial Public Module Mod_Query
         Dim Order_Field_Name As String = "`id`"
         Dim Fields_Name() As String = Nothing
         Dim Fields_List As String = String.Empty
-        Dim Fiedl_Sigla As String = String.Empty
+        Dim Field_Sigla As String = String.Empty
 
         Try
             If Not IsNothing(Form_Owner) Then Form_Owner_Name = Normalize_Table_Name(Form_Owner.Name)
@@ -37,16 +37,16 @@ Partial Public Module Mod_Query
 
             For Each ctrl As Control In Fields
                 If ctrl.Name.ToLower.Contains("_" + Clas_Objetos.CO_Schema_Meterage) Then
-                    Fiedl_Sigla = Normalize_Column_Name(Normalize_Column_Name_Special(ctrl.Name.ToLower.Replace(Table_Name_Default.Replace("`", ""), "")))
+                    Field_Sigla = Normalize_Column_Name(Normalize_Column_Name_Special(ctrl.Name.ToLower.Replace(Table_Name_Default.Replace("`", ""), "")))
                 ElseIf ctrl.Name.ToLower.Contains("_" + Clas_Objetos.CO_Schema_Life) Then
-                    Fiedl_Sigla = Normalize_Column_Name(Normalize_Column_Name_Special(ctrl.Name.ToLower.Replace(Table_Name_Default.Replace("`", ""), ""))).Replace("_" + Clas_Objetos.CO_Schema_Life.Replace("`", ""), "")
+                    Field_Sigla = Normalize_Column_Name(Normalize_Column_Name_Special(ctrl.Name.ToLower.Replace(Table_Name_Default.Replace("`", ""), ""))).Replace("_" + Clas_Objetos.CO_Schema_Life.Replace("`", ""), "")
                 ElseIf ctrl.Name.ToLower.Contains("_" + Clas_Objetos.CO_Schema_Warehouse) Then
-                    Fiedl_Sigla = Normalize_Column_Name(Normalize_Column_Name_Special(ctrl.Name.ToLower.Replace(Table_Name_Default.Replace("`", ""), ""))).Replace("_" + Clas_Objetos.CO_Schema_Warehouse.Replace("`", ""), "")
+                    Field_Sigla = Normalize_Column_Name(Normalize_Column_Name_Special(ctrl.Name.ToLower.Replace(Table_Name_Default.Replace("`", ""), ""))).Replace("_" + Clas_Objetos.CO_Schema_Warehouse.Replace("`", ""), "")
                 Else
-                    Fiedl_Sigla = Normalize_Column_Name(Normalize_Column_Name_Special(ctrl.Name).Replace(Table_Name_Default.Replace("`", ""), ""))
+                    Field_Sigla = Normalize_Column_Name(Normalize_Column_Name_Special(ctrl.Name).Replace(Table_Name_Default.Replace("`", ""), ""))
                 End If
 
-                Select Case Fiedl_Sigla
+                Select Case Field_Sigla
                     Case "id_"
                         Fields_List &= IIf(Fields_List.Trim.Length > 0, ",", "") & IIf(Schema_Name.ToLower.Contains("patrimonio"), Clas_Main.Integracao.TB_Imob_Col_Id, "id")
 
@@ -63,8 +63,8 @@ Partial Public Module Mod_Query
                         Fields_List &= IIf(Fields_List.Trim.Length > 0, ",", "") & IIf(Schema_Name.ToLower.Contains("patrimonio"), Clas_Main.Integracao.TB_Imob_Col_Descricao, "descricao")
 
                     Case Else
-                        If Valid_Column_Exists(IIf(Sub_View_Name.Trim.Length = 0, Table_Name_Default, Sub_View_Name), Fiedl_Sigla, Schema_Name) Then
-                            Fields_List &= IIf(Fields_List.Trim.Length > 0, ",", "") & Fiedl_Sigla
+                        If Valid_Column_Exists(IIf(Sub_View_Name.Trim.Length = 0, Table_Name_Default, Sub_View_Name), Field_Sigla, Schema_Name) Then
+                            Fields_List &= IIf(Fields_List.Trim.Length > 0, ",", "") & Field_Sigla
                         Else
                             Fields_List &= IIf(Fields_List.Trim.Length > 0, ",", "") & "NULL"
                         End If

@@ -73,7 +73,7 @@ Partial Public Module Mod_Query
             ' The direct version in Upd_Segment_Lower_Voltage_Situation omits it.
             Get_Query_Job_Upd_Segment_Lower_Voltage = _Sql
 
-        Catch __Erro As Exception
+        Catch ex As Exception
 
             ' An empty string means the query could not be built. Callers must check for it before
             ' use.
@@ -102,9 +102,9 @@ Partial Public Module Mod_Query
             ' Any failure, including a name clash, is shown to the user.
             Falcon_Sup.Clas_MySQL.Adodb_Connection.Execute(Sql)
 
-        Catch __Erro As Exception
+        Catch ex As Exception
 
-            MessageBox.Show("Erro: " & __Erro.Message, Falcon_Sup.Clas_Main.Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show("Erro: " & ex.Message, Falcon_Sup.Clas_Main.Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
         End Try
 
@@ -187,7 +187,7 @@ Partial Public Module Mod_Query
 
             Upd_Segment_Lower_Voltage_Situation = True
 
-        Catch __Erro As Exception
+        Catch ex As Exception
 
             Upd_Segment_Lower_Voltage_Situation = False
 
@@ -216,7 +216,7 @@ Partial Public Module Mod_Query
 
             Upd_Prj_Segment_Lower_Voltage_Active = True
 
-        Catch __Erro As Exception
+        Catch ex As Exception
 
             Upd_Prj_Segment_Lower_Voltage_Active = False
 
@@ -238,9 +238,9 @@ Partial Public Module Mod_Query
 
             Falcon_Sup.Clas_MySQL.Adodb_Connection.Execute(Sql)
 
-        Catch __Erro As Exception
+        Catch ex As Exception
 
-            MessageBox.Show("Erro: " & __Erro.Message, Falcon_Sup.Clas_Main.Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show("Erro: " & ex.Message, Falcon_Sup.Clas_Main.Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
         End Try
 

@@ -22,8 +22,7 @@ Partial Public Module Mod_Query
         ' message and returns False.
         Try
 
-            Dim Db_Return As Boolean = False
-            Dim qc As String = String.Empty
+            Dim Sql As String = String.Empty
             ' Stays 0 until the first segment row has been inserted.
             Dim Id_Dmv As Double = 0.0
             Dim Id_Tipo_Ponto_Movimento As Long = 0
@@ -114,127 +113,127 @@ Partial Public Module Mod_Query
                                 ' rows, all report rows, all new rows and all issue rows are saved
                                 ' with id_parent = 500. Backticks are stripped from the schema and
                                 ' table names so neither can close the quoted identifier.
-                                qc = "INSERT INTO `" & Integracao.BD_Falcon.Replace("`", "") & "`.`" & CO_Table_Segmento_Media_Tensao_Dmv.Replace("`", "") & "` SET " & vbCrLf
-                                qc &= "  `dt_cadastro` = CURRENT_TIMESTAMP()" & vbCrLf
+                                Sql = "INSERT INTO `" & Integracao.BD_Falcon.Replace("`", "") & "`.`" & CO_Table_Segmento_Media_Tensao_Dmv.Replace("`", "") & "` SET " & vbCrLf
+                                Sql &= "  `dt_cadastro` = CURRENT_TIMESTAMP()" & vbCrLf
 
                                 '
                                 ' Campo Código PAI.
                                 '
-                                qc &= ", `id_parent` = " & Id_Dmv & vbCrLf
+                                Sql &= ", `id_parent` = " & Id_Dmv & vbCrLf
 
                                 ' An id of 0 or less is written as SQL NULL rather than 0, so the
                                 ' column never references id 0. Every id_ column in all four grids
                                 ' follows this rule.
-                                qc &= ", `id_segmento_media_tensao` = " & IIf(Id_Segmento_Media_Tensao > 0, Id_Segmento_Media_Tensao, "NULL") & vbCrLf
-                                qc &= ", `sg_segmento_media_tensao` = " & Set_String_MySql_Id(Id_Segmento_Media_Tensao, .Cells("sg_segmento_media_tensao").Value, True) & vbCrLf
-                                qc &= ", `ds_segmento_media_tensao` = " & Set_String_MySql_Id(Id_Segmento_Media_Tensao, .Cells("ds_segmento_media_tensao").Value, True) & vbCrLf
+                                Sql &= ", `id_segmento_media_tensao` = " & IIf(Id_Segmento_Media_Tensao > 0, Id_Segmento_Media_Tensao, "NULL") & vbCrLf
+                                Sql &= ", `sg_segmento_media_tensao` = " & Set_String_MySql_Id(Id_Segmento_Media_Tensao, .Cells("sg_segmento_media_tensao").Value, True) & vbCrLf
+                                Sql &= ", `ds_segmento_media_tensao` = " & Set_String_MySql_Id(Id_Segmento_Media_Tensao, .Cells("ds_segmento_media_tensao").Value, True) & vbCrLf
 
                                 ' dt_movimento has no fallback. An empty or non-date cell raises
                                 ' here, and the whole save goes to the Catch. The same cell
                                 ' supplies the date for this segment's job.
-                                qc &= ", `dt_movimento` = '" & Set_Date_MySql(CDate(.Cells("dt_movimento").Value), True) & "'" & vbCrLf
+                                Sql &= ", `dt_movimento` = '" & Set_Date_MySql(CDate(.Cells("dt_movimento").Value), True) & "'" & vbCrLf
 
-                                qc &= ", `id_tipo_eq_movimento` = " & IIf(Id_Tipo_Equipamento_Movimento > 0, Id_Tipo_Equipamento_Movimento, "NULL") & vbCrLf
-                                qc &= ", `sg_tipo_eq_movimento` = " & Set_String_MySql_Id(Id_Tipo_Equipamento_Movimento, .Cells("sg_tipo_eq_movimento").Value, True) & vbCrLf
-                                qc &= ", `ds_tipo_eq_movimento` = " & Set_String_MySql_Id(Id_Tipo_Equipamento_Movimento, .Cells("ds_tipo_eq_movimento").Value, True) & vbCrLf
+                                Sql &= ", `id_tipo_eq_movimento` = " & IIf(Id_Tipo_Equipamento_Movimento > 0, Id_Tipo_Equipamento_Movimento, "NULL") & vbCrLf
+                                Sql &= ", `sg_tipo_eq_movimento` = " & Set_String_MySql_Id(Id_Tipo_Equipamento_Movimento, .Cells("sg_tipo_eq_movimento").Value, True) & vbCrLf
+                                Sql &= ", `ds_tipo_eq_movimento` = " & Set_String_MySql_Id(Id_Tipo_Equipamento_Movimento, .Cells("ds_tipo_eq_movimento").Value, True) & vbCrLf
 
-                                qc &= ", `id_tipo_motivo_movimento` = " & IIf(Id_Tipo_Motivo_Movimento > 0, Id_Tipo_Motivo_Movimento, "NULL") & vbCrLf
-                                qc &= ", `sg_tipo_motivo_movimento` = " & Set_String_MySql_Id(Id_Tipo_Motivo_Movimento, .Cells("sg_tipo_motivo_movimento").Value, True) & vbCrLf
-                                qc &= ", `ds_tipo_motivo_movimento` = " & Set_String_MySql_Id(Id_Tipo_Motivo_Movimento, .Cells("ds_tipo_motivo_movimento").Value, True) & vbCrLf
+                                Sql &= ", `id_tipo_motivo_movimento` = " & IIf(Id_Tipo_Motivo_Movimento > 0, Id_Tipo_Motivo_Movimento, "NULL") & vbCrLf
+                                Sql &= ", `sg_tipo_motivo_movimento` = " & Set_String_MySql_Id(Id_Tipo_Motivo_Movimento, .Cells("sg_tipo_motivo_movimento").Value, True) & vbCrLf
+                                Sql &= ", `ds_tipo_motivo_movimento` = " & Set_String_MySql_Id(Id_Tipo_Motivo_Movimento, .Cells("ds_tipo_motivo_movimento").Value, True) & vbCrLf
 
-                                qc &= ", `id_tipo_pnt_movimento` = " & IIf(Id_Tipo_Ponto_Movimento > 0, Id_Tipo_Ponto_Movimento, "NULL") & vbCrLf
-                                qc &= ", `sg_tipo_pnt_movimento` = " & Set_String_MySql_Id(Id_Tipo_Ponto_Movimento, .Cells("sg_tipo_pnt_movimento").Value, True) & vbCrLf
-                                qc &= ", `ds_tipo_pnt_movimento` = " & Set_String_MySql_Id(Id_Tipo_Ponto_Movimento, .Cells("ds_tipo_pnt_movimento").Value, True) & vbCrLf
+                                Sql &= ", `id_tipo_pnt_movimento` = " & IIf(Id_Tipo_Ponto_Movimento > 0, Id_Tipo_Ponto_Movimento, "NULL") & vbCrLf
+                                Sql &= ", `sg_tipo_pnt_movimento` = " & Set_String_MySql_Id(Id_Tipo_Ponto_Movimento, .Cells("sg_tipo_pnt_movimento").Value, True) & vbCrLf
+                                Sql &= ", `ds_tipo_pnt_movimento` = " & Set_String_MySql_Id(Id_Tipo_Ponto_Movimento, .Cells("ds_tipo_pnt_movimento").Value, True) & vbCrLf
 
-                                qc &= ", `id_tipo_pnt_mov_clas` = " & IIf(Id_Tipo_Ponto_Movimento_Classe > 0, Id_Tipo_Ponto_Movimento_Classe, "NULL") & vbCrLf
-                                qc &= ", `sg_tipo_pnt_mov_clas` = " & Set_String_MySql_Id(Id_Tipo_Ponto_Movimento_Classe, .Cells("sg_tipo_pnt_mov_clas").Value, True) & vbCrLf
-                                qc &= ", `ds_tipo_pnt_mov_clas` = " & Set_String_MySql_Id(Id_Tipo_Ponto_Movimento_Classe, .Cells("ds_tipo_pnt_mov_clas").Value, True) & vbCrLf
+                                Sql &= ", `id_tipo_pnt_mov_clas` = " & IIf(Id_Tipo_Ponto_Movimento_Classe > 0, Id_Tipo_Ponto_Movimento_Classe, "NULL") & vbCrLf
+                                Sql &= ", `sg_tipo_pnt_mov_clas` = " & Set_String_MySql_Id(Id_Tipo_Ponto_Movimento_Classe, .Cells("sg_tipo_pnt_mov_clas").Value, True) & vbCrLf
+                                Sql &= ", `ds_tipo_pnt_mov_clas` = " & Set_String_MySql_Id(Id_Tipo_Ponto_Movimento_Classe, .Cells("ds_tipo_pnt_mov_clas").Value, True) & vbCrLf
 
-                                qc &= ", `id_tipo_pnt_causas` = " & IIf(Id_Tipo_Ponto_Causas > 0, Id_Tipo_Ponto_Causas, "NULL") & vbCrLf
-                                qc &= ", `sg_tipo_pnt_causas` = " & Set_String_MySql_Id(Id_Tipo_Ponto_Causas, .Cells("sg_tipo_pnt_causas").Value, True) & vbCrLf
-                                qc &= ", `ds_tipo_pnt_causas` = " & Set_String_MySql_Id(Id_Tipo_Ponto_Causas, .Cells("ds_tipo_pnt_causas").Value, True) & vbCrLf
+                                Sql &= ", `id_tipo_pnt_causas` = " & IIf(Id_Tipo_Ponto_Causas > 0, Id_Tipo_Ponto_Causas, "NULL") & vbCrLf
+                                Sql &= ", `sg_tipo_pnt_causas` = " & Set_String_MySql_Id(Id_Tipo_Ponto_Causas, .Cells("sg_tipo_pnt_causas").Value, True) & vbCrLf
+                                Sql &= ", `ds_tipo_pnt_causas` = " & Set_String_MySql_Id(Id_Tipo_Ponto_Causas, .Cells("ds_tipo_pnt_causas").Value, True) & vbCrLf
 
-                                qc &= ", `id_prj` = " & IIf(Id_Projeto > 0, Id_Projeto, "NULL") & vbCrLf
-                                qc &= ", `sg_prj` = " & Set_String_MySql_Id(Id_Projeto, .Cells("sg_prj").Value, True) & vbCrLf
-                                qc &= ", `ds_prj` = " & Set_String_MySql_Id(Id_Projeto, .Cells("ds_prj").Value, True) & vbCrLf
+                                Sql &= ", `id_prj` = " & IIf(Id_Projeto > 0, Id_Projeto, "NULL") & vbCrLf
+                                Sql &= ", `sg_prj` = " & Set_String_MySql_Id(Id_Projeto, .Cells("sg_prj").Value, True) & vbCrLf
+                                Sql &= ", `ds_prj` = " & Set_String_MySql_Id(Id_Projeto, .Cells("ds_prj").Value, True) & vbCrLf
 
-                                qc &= ", `observacao` = '" & Set_String_MySql(.Cells("observacao").Value, True) & "'" & vbCrLf
-                                qc &= ", `validacao` = '" & Set_String_MySql(.Cells("validacao").Value, True) & "'" & vbCrLf
+                                Sql &= ", `observacao` = '" & Set_String_MySql(.Cells("observacao").Value, True) & "'" & vbCrLf
+                                Sql &= ", `validacao` = '" & Set_String_MySql(.Cells("validacao").Value, True) & "'" & vbCrLf
 
-                                qc &= ", `id_pat` = " & IIf(Id_Pat > 0, Id_Pat, "NULL") & vbCrLf
-                                qc &= ", `ds_pat` = " & Set_String_MySql_Id(Id_Pat, .Cells("ds_pat").Value, False) & vbCrLf
+                                Sql &= ", `id_pat` = " & IIf(Id_Pat > 0, Id_Pat, "NULL") & vbCrLf
+                                Sql &= ", `ds_pat` = " & Set_String_MySql_Id(Id_Pat, .Cells("ds_pat").Value, False) & vbCrLf
 
-                                qc &= ", `id_pat_det` = " & IIf(Id_Pat_Det > 0, Id_Pat_Det, "NULL") & vbCrLf
-                                qc &= ", `modelo` = " & Set_String_MySql_Id(Id_Pat_Det, .Cells("modelo").Value, False) & vbCrLf
-                                qc &= ", `ordem` = " & Set_String_MySql_Id(Id_Pat_Det, .Cells("ordem").Value, False) & vbCrLf
-                                qc &= ", `sub_ordem` = " & Set_String_MySql_Id(Id_Pat_Det, .Cells("sub_ordem").Value, False) & vbCrLf
+                                Sql &= ", `id_pat_det` = " & IIf(Id_Pat_Det > 0, Id_Pat_Det, "NULL") & vbCrLf
+                                Sql &= ", `modelo` = " & Set_String_MySql_Id(Id_Pat_Det, .Cells("modelo").Value, False) & vbCrLf
+                                Sql &= ", `ordem` = " & Set_String_MySql_Id(Id_Pat_Det, .Cells("ordem").Value, False) & vbCrLf
+                                Sql &= ", `sub_ordem` = " & Set_String_MySql_Id(Id_Pat_Det, .Cells("sub_ordem").Value, False) & vbCrLf
 
-                                qc &= ", `id_seq_fatd` = " & IIf(Id_Seq_Fatd > 0, Id_Seq_Fatd, "NULL") & vbCrLf
-                                qc &= ", `id_os_fatd` = " & IIf(Id_Os_Fatd > 0, Id_Os_Fatd, "NULL") & vbCrLf
-                                qc &= ", `id_sub_os_fatd` = " & IIf(Id_Sub_Os_Fatd > 0, Id_Sub_Os_Fatd, "NULL") & vbCrLf
+                                Sql &= ", `id_seq_fatd` = " & IIf(Id_Seq_Fatd > 0, Id_Seq_Fatd, "NULL") & vbCrLf
+                                Sql &= ", `id_os_fatd` = " & IIf(Id_Os_Fatd > 0, Id_Os_Fatd, "NULL") & vbCrLf
+                                Sql &= ", `id_sub_os_fatd` = " & IIf(Id_Sub_Os_Fatd > 0, Id_Sub_Os_Fatd, "NULL") & vbCrLf
 
-                                qc &= ", `id_regiao` = " & IIf(Id_Regiao > 0, Id_Regiao, "NULL") & vbCrLf
-                                qc &= ", `sg_regiao` = " & Set_String_MySql_Id(Id_Regiao, .Cells("sg_regiao").Value, True) & vbCrLf
-                                qc &= ", `ds_regiao` = " & Set_String_MySql_Id(Id_Regiao, .Cells("ds_regiao").Value, True) & vbCrLf
+                                Sql &= ", `id_regiao` = " & IIf(Id_Regiao > 0, Id_Regiao, "NULL") & vbCrLf
+                                Sql &= ", `sg_regiao` = " & Set_String_MySql_Id(Id_Regiao, .Cells("sg_regiao").Value, True) & vbCrLf
+                                Sql &= ", `ds_regiao` = " & Set_String_MySql_Id(Id_Regiao, .Cells("ds_regiao").Value, True) & vbCrLf
 
-                                qc &= ", `id_tipo_situacao_dmv` = " & IIf(Id_Tipo_Situacao_Dmv > 0, Id_Tipo_Situacao_Dmv, "NULL") & vbCrLf
-                                qc &= ", `sg_tipo_situacao_dmv` = " & Set_String_MySql_Id(Id_Tipo_Situacao_Dmv, .Cells("sg_tipo_situacao_dmv").Value, True) & vbCrLf
-                                qc &= ", `ds_tipo_situacao_dmv` = " & Set_String_MySql_Id(Id_Tipo_Situacao_Dmv, .Cells("ds_tipo_situacao_dmv").Value, True) & vbCrLf
+                                Sql &= ", `id_tipo_situacao_dmv` = " & IIf(Id_Tipo_Situacao_Dmv > 0, Id_Tipo_Situacao_Dmv, "NULL") & vbCrLf
+                                Sql &= ", `sg_tipo_situacao_dmv` = " & Set_String_MySql_Id(Id_Tipo_Situacao_Dmv, .Cells("sg_tipo_situacao_dmv").Value, True) & vbCrLf
+                                Sql &= ", `ds_tipo_situacao_dmv` = " & Set_String_MySql_Id(Id_Tipo_Situacao_Dmv, .Cells("ds_tipo_situacao_dmv").Value, True) & vbCrLf
 
                                 ' Segment rows never carry a report or a material issue. Those are
                                 ' saved as separate rows in the report and issue tables under the
                                 ' same parent.
-                                qc &= ", `id_laudo_almox` = NULL" & vbCrLf
-                                qc &= ", `ds_laudo_almox` = ''" & vbCrLf
-                                qc &= ", `id_saida_almox` = NULL" & vbCrLf
-                                qc &= ", `ds_saida_almox` = ''" & vbCrLf
+                                Sql &= ", `id_laudo_almox` = NULL" & vbCrLf
+                                Sql &= ", `ds_laudo_almox` = ''" & vbCrLf
+                                Sql &= ", `id_saida_almox` = NULL" & vbCrLf
+                                Sql &= ", `ds_saida_almox` = ''" & vbCrLf
 
-                                qc &= ", `id_situacao_segmento_media_tensao` = " & IIf(Id_Situacao_Segmento_Media_Tensao > 0, Id_Situacao_Segmento_Media_Tensao, "NULL") & vbCrLf
-                                qc &= ", `sg_situacao_segmento_media_tensao` = " & Set_String_MySql_Id(Id_Situacao_Segmento_Media_Tensao, .Cells("sg_situacao_segmento_media_tensao").Value, True) & vbCrLf
-                                qc &= ", `ds_situacao_segmento_media_tensao` = " & Set_String_MySql_Id(Id_Situacao_Segmento_Media_Tensao, .Cells("ds_situacao_segmento_media_tensao").Value, True) & vbCrLf
+                                Sql &= ", `id_situacao_segmento_media_tensao` = " & IIf(Id_Situacao_Segmento_Media_Tensao > 0, Id_Situacao_Segmento_Media_Tensao, "NULL") & vbCrLf
+                                Sql &= ", `sg_situacao_segmento_media_tensao` = " & Set_String_MySql_Id(Id_Situacao_Segmento_Media_Tensao, .Cells("sg_situacao_segmento_media_tensao").Value, True) & vbCrLf
+                                Sql &= ", `ds_situacao_segmento_media_tensao` = " & Set_String_MySql_Id(Id_Situacao_Segmento_Media_Tensao, .Cells("ds_situacao_segmento_media_tensao").Value, True) & vbCrLf
 
-                                qc &= ", `id_segmento_condutor` = " & IIf(Id_Segmento_Condutor > 0, Id_Segmento_Condutor, "NULL") & vbCrLf
-                                qc &= ", `sg_segmento_condutor` = " & Set_String_MySql_Id(Id_Segmento_Condutor, .Cells("sg_segmento_condutor").Value, True) & vbCrLf
-                                qc &= ", `ds_segmento_condutor` = " & Set_String_MySql_Id(Id_Segmento_Condutor, .Cells("ds_segmento_condutor").Value, True) & vbCrLf
+                                Sql &= ", `id_segmento_condutor` = " & IIf(Id_Segmento_Condutor > 0, Id_Segmento_Condutor, "NULL") & vbCrLf
+                                Sql &= ", `sg_segmento_condutor` = " & Set_String_MySql_Id(Id_Segmento_Condutor, .Cells("sg_segmento_condutor").Value, True) & vbCrLf
+                                Sql &= ", `ds_segmento_condutor` = " & Set_String_MySql_Id(Id_Segmento_Condutor, .Cells("ds_segmento_condutor").Value, True) & vbCrLf
 
-                                qc &= ", `id_material_almox_fase` = " & IIf(Id_Material_Almox_Fase > 0, Id_Material_Almox_Fase, "NULL") & vbCrLf
-                                qc &= ", `ds_material_almox_fase` = " & Set_String_MySql_Id(Id_Material_Almox_Fase, .Cells("ds_material_almox_fase").Value, False) & vbCrLf
+                                Sql &= ", `id_material_almox_fase` = " & IIf(Id_Material_Almox_Fase > 0, Id_Material_Almox_Fase, "NULL") & vbCrLf
+                                Sql &= ", `ds_material_almox_fase` = " & Set_String_MySql_Id(Id_Material_Almox_Fase, .Cells("ds_material_almox_fase").Value, False) & vbCrLf
 
-                                qc &= ", `id_material_almox_neutro` = " & IIf(Id_Material_Almox_Neutro > 0, Id_Material_Almox_Neutro, "NULL") & vbCrLf
-                                qc &= ", `ds_material_almox_neutro` = " & Set_String_MySql_Id(Id_Material_Almox_Neutro, .Cells("ds_material_almox_neutro").Value, False) & vbCrLf
+                                Sql &= ", `id_material_almox_neutro` = " & IIf(Id_Material_Almox_Neutro > 0, Id_Material_Almox_Neutro, "NULL") & vbCrLf
+                                Sql &= ", `ds_material_almox_neutro` = " & Set_String_MySql_Id(Id_Material_Almox_Neutro, .Cells("ds_material_almox_neutro").Value, False) & vbCrLf
 
                                 ' Non-numeric length and weight cells are written as 0, not NULL.
-                                qc &= ", `vl_comprimento` = " & Set_Double_MySql(IIf(IsNumeric(.Cells("vl_comprimento").Value), .Cells("vl_comprimento").Value, 0)) & vbCrLf
-                                qc &= ", `vl_comprimento_extra` = " & Set_Double_MySql(IIf(IsNumeric(.Cells("vl_comprimento_extra").Value), .Cells("vl_comprimento_extra").Value, 0)) & vbCrLf
-                                qc &= ", `vl_total_comprimento` = " & Set_Double_MySql(IIf(IsNumeric(.Cells("vl_total_comprimento").Value), .Cells("vl_total_comprimento").Value, 0)) & vbCrLf
+                                Sql &= ", `vl_comprimento` = " & Set_Double_MySql(IIf(IsNumeric(.Cells("vl_comprimento").Value), .Cells("vl_comprimento").Value, 0)) & vbCrLf
+                                Sql &= ", `vl_comprimento_extra` = " & Set_Double_MySql(IIf(IsNumeric(.Cells("vl_comprimento_extra").Value), .Cells("vl_comprimento_extra").Value, 0)) & vbCrLf
+                                Sql &= ", `vl_total_comprimento` = " & Set_Double_MySql(IIf(IsNumeric(.Cells("vl_total_comprimento").Value), .Cells("vl_total_comprimento").Value, 0)) & vbCrLf
 
-                                qc &= ", `vl_total_kg_fase` = " & Set_Double_MySql(IIf(IsNumeric(.Cells("vl_total_kg_fase").Value), .Cells("vl_total_kg_fase").Value, 0)) & vbCrLf
-                                qc &= ", `vl_total_kg_neutro` = " & Set_Double_MySql(IIf(IsNumeric(.Cells("vl_total_kg_neutro").Value), .Cells("vl_total_kg_neutro").Value, 0)) & vbCrLf
+                                Sql &= ", `vl_total_kg_fase` = " & Set_Double_MySql(IIf(IsNumeric(.Cells("vl_total_kg_fase").Value), .Cells("vl_total_kg_fase").Value, 0)) & vbCrLf
+                                Sql &= ", `vl_total_kg_neutro` = " & Set_Double_MySql(IIf(IsNumeric(.Cells("vl_total_kg_neutro").Value), .Cells("vl_total_kg_neutro").Value, 0)) & vbCrLf
 
                                 ' A date not after 01/01/1900 leaves the column out of the
                                 ' statement entirely, so the table's default applies instead of a
                                 ' 1900 date.
-                                qc &= IIf(Dt_Instalado.Date > "01/01/1900", ", `dt_instalacao` = '" & Set_Date_MySql(Dt_Instalado, True) & "'" & vbCrLf, "")
-                                qc &= IIf(Dt_Retirado.Date > "01/01/1900", ", `dt_retirado` = '" & Set_Date_MySql(Dt_Retirado, True) & "'" & vbCrLf, "")
-                                qc &= ", `desativa` = " & IIf(CBool(.Cells("desativa").Value), 1, 0) & vbCrLf
+                                Sql &= IIf(Dt_Instalado.Date > "01/01/1900", ", `dt_instalacao` = '" & Set_Date_MySql(Dt_Instalado, True) & "'" & vbCrLf, "")
+                                Sql &= IIf(Dt_Retirado.Date > "01/01/1900", ", `dt_retirado` = '" & Set_Date_MySql(Dt_Retirado, True) & "'" & vbCrLf, "")
+                                Sql &= ", `desativa` = " & IIf(CBool(.Cells("desativa").Value), 1, 0) & vbCrLf
 
                                 ' ctrl_par is 1 when validacao holds any non-blank text, otherwise
                                 ' 0. The cell must not be null, because Trim is called on its
                                 ' value directly.
-                                qc &= ", `ctrl_par` = " & IIf(.Cells("validacao").Value.Trim.Length > 0, 1, 0) & vbCrLf
+                                Sql &= ", `ctrl_par` = " & IIf(.Cells("validacao").Value.Trim.Length > 0, 1, 0) & vbCrLf
                                 ' Every row is saved with padrao = 0 and ativo = 1.
-                                qc &= ", `padrao` = 0" & vbCrLf
-                                qc &= ", `ativo` = 1" & vbCrLf
+                                Sql &= ", `padrao` = 0" & vbCrLf
+                                Sql &= ", `ativo` = 1" & vbCrLf
 
                                 '
                                 ' Usuários
                                 '
-                                qc &= Set_User_Table_Name("", "")
+                                Sql &= Set_User_Table_Name("", "")
 
                                 '
                                 ' Inserindo os dados no BD.
                                 ' 
-                                Adodb_Connection.Execute(qc)
+                                Adodb_Connection.Execute(Sql)
 
                                 '
                                 ' Preenchendo o CODIGO PAI.
@@ -287,52 +286,52 @@ Partial Public Module Mod_Query
 
                             If Id_Laudo_Almox > 0 AndAlso Id_Material_Origem > 0 Then
 
-                                qc = "INSERT INTO `" & Integracao.BD_Falcon.Replace("`", "") & "`.`" & CO_Table_Segmento_Media_Tensao_Laudo_Dmv.Replace("`", "") & "` SET " & vbCrLf
-                                qc &= "  `dt_cadastro` = CURRENT_TIMESTAMP()" & vbCrLf
+                                Sql = "INSERT INTO `" & Integracao.BD_Falcon.Replace("`", "") & "`.`" & CO_Table_Segmento_Media_Tensao_Laudo_Dmv.Replace("`", "") & "` SET " & vbCrLf
+                                Sql &= "  `dt_cadastro` = CURRENT_TIMESTAMP()" & vbCrLf
 
                                 '
                                 ' Campo Código PAI.
                                 '
-                                qc &= ", `id_parent` = " & Id_Dmv & vbCrLf
+                                Sql &= ", `id_parent` = " & Id_Dmv & vbCrLf
 
-                                qc &= ", `id_prj` = " & IIf(Id_Projeto > 0, Id_Projeto, "NULL") & vbCrLf
-                                qc &= ", `sg_prj` = " & Set_String_MySql_Id(Id_Projeto, .Cells("sg_prj").Value, True) & vbCrLf
-                                qc &= ", `ds_prj` = " & Set_String_MySql_Id(Id_Projeto, .Cells("ds_prj").Value, True) & vbCrLf
+                                Sql &= ", `id_prj` = " & IIf(Id_Projeto > 0, Id_Projeto, "NULL") & vbCrLf
+                                Sql &= ", `sg_prj` = " & Set_String_MySql_Id(Id_Projeto, .Cells("sg_prj").Value, True) & vbCrLf
+                                Sql &= ", `ds_prj` = " & Set_String_MySql_Id(Id_Projeto, .Cells("ds_prj").Value, True) & vbCrLf
 
-                                qc &= ", `id_laudo_almox` = " & IIf(Id_Laudo_Almox > 0, Id_Laudo_Almox, "NULL") & vbCrLf
-                                qc &= ", `ds_laudo_almox` = " & Set_String_MySql_Id(Id_Laudo_Almox, .Cells("ds_laudo_almox").Value, True) & vbCrLf
+                                Sql &= ", `id_laudo_almox` = " & IIf(Id_Laudo_Almox > 0, Id_Laudo_Almox, "NULL") & vbCrLf
+                                Sql &= ", `ds_laudo_almox` = " & Set_String_MySql_Id(Id_Laudo_Almox, .Cells("ds_laudo_almox").Value, True) & vbCrLf
 
-                                qc &= ", `id_material_origem` = " & IIf(Id_Material_Origem > 0, Id_Material_Origem, "NULL") & vbCrLf
-                                qc &= ", `descr_material_origem` = " & Set_String_MySql_Id(Id_Material_Origem, .Cells("descr_material_origem").Value, True) & vbCrLf
-                                qc &= ", `unidade_origem` = " & Set_String_MySql_Id(Id_Material_Origem, .Cells("unidade_origem").Value, True) & vbCrLf
-                                qc &= ", `quantidade_origem` = " & Set_Double_MySql(IIf(IsNumeric(.Cells("quantidade_origem").Value), .Cells("quantidade_origem").Value, 0)) & vbCrLf
-                                qc &= ", `almox_origem` = " & Set_String_MySql_Id(Id_Material_Origem, .Cells("almox_origem").Value, True) & vbCrLf
+                                Sql &= ", `id_material_origem` = " & IIf(Id_Material_Origem > 0, Id_Material_Origem, "NULL") & vbCrLf
+                                Sql &= ", `descr_material_origem` = " & Set_String_MySql_Id(Id_Material_Origem, .Cells("descr_material_origem").Value, True) & vbCrLf
+                                Sql &= ", `unidade_origem` = " & Set_String_MySql_Id(Id_Material_Origem, .Cells("unidade_origem").Value, True) & vbCrLf
+                                Sql &= ", `quantidade_origem` = " & Set_Double_MySql(IIf(IsNumeric(.Cells("quantidade_origem").Value), .Cells("quantidade_origem").Value, 0)) & vbCrLf
+                                Sql &= ", `almox_origem` = " & Set_String_MySql_Id(Id_Material_Origem, .Cells("almox_origem").Value, True) & vbCrLf
 
-                                qc &= ", `destino` = " & Set_String_MySql_Id(Id_Material_Origem, .Cells("destino").Value, True) & vbCrLf
-                                qc &= ", `unidade_destino` = " & Set_String_MySql_Id(Id_Material_Origem, .Cells("unidade_destino").Value, True) & vbCrLf
-                                qc &= ", `quantidade_destino` = " & Set_Double_MySql(IIf(IsNumeric(.Cells("quantidade_destino").Value), .Cells("quantidade_destino").Value, 0)) & vbCrLf
-                                qc &= ", `almox_destino` = " & Set_String_MySql_Id(Id_Material_Origem, .Cells("almox_destino").Value, True) & vbCrLf
+                                Sql &= ", `destino` = " & Set_String_MySql_Id(Id_Material_Origem, .Cells("destino").Value, True) & vbCrLf
+                                Sql &= ", `unidade_destino` = " & Set_String_MySql_Id(Id_Material_Origem, .Cells("unidade_destino").Value, True) & vbCrLf
+                                Sql &= ", `quantidade_destino` = " & Set_Double_MySql(IIf(IsNumeric(.Cells("quantidade_destino").Value), .Cells("quantidade_destino").Value, 0)) & vbCrLf
+                                Sql &= ", `almox_destino` = " & Set_String_MySql_Id(Id_Material_Origem, .Cells("almox_destino").Value, True) & vbCrLf
 
                                 ' The conversion factor and the weight keep 5 decimals, and the
                                 ' length keeps 2. For example, a factor of 1.2345678 is saved as
                                 ' 1.23457, and a length of 12.3456 as 12.35.
-                                qc &= ", `vl_fator_conversao` = " & Set_Double_MySql(Math.Round(CDbl(IIf(IsNumeric(.Cells("vl_fator_conversao").Value), .Cells("vl_fator_conversao").Value, 0)), 5)) & vbCrLf
+                                Sql &= ", `vl_fator_conversao` = " & Set_Double_MySql(Math.Round(CDbl(IIf(IsNumeric(.Cells("vl_fator_conversao").Value), .Cells("vl_fator_conversao").Value, 0)), 5)) & vbCrLf
 
-                                qc &= ", `vl_total_comprimento` = " & Set_Double_MySql(Math.Round(CDbl(IIf(IsNumeric(.Cells("vl_total_comprimento").Value), .Cells("vl_total_comprimento").Value, 0)), 2)) & vbCrLf
-                                qc &= ", `vl_total_kg` = " & Set_Double_MySql(Math.Round(CDbl(IIf(IsNumeric(.Cells("vl_total_kg").Value), .Cells("vl_total_kg").Value, 0)), 5)) & vbCrLf
+                                Sql &= ", `vl_total_comprimento` = " & Set_Double_MySql(Math.Round(CDbl(IIf(IsNumeric(.Cells("vl_total_comprimento").Value), .Cells("vl_total_comprimento").Value, 0)), 2)) & vbCrLf
+                                Sql &= ", `vl_total_kg` = " & Set_Double_MySql(Math.Round(CDbl(IIf(IsNumeric(.Cells("vl_total_kg").Value), .Cells("vl_total_kg").Value, 0)), 5)) & vbCrLf
 
-                                qc &= ", `padrao` = 0" & vbCrLf
-                                qc &= ", `ativo` = 1" & vbCrLf
+                                Sql &= ", `padrao` = 0" & vbCrLf
+                                Sql &= ", `ativo` = 1" & vbCrLf
 
                                 '
                                 ' Usuários
                                 '
-                                qc &= Set_User_Table_Name("", "")
+                                Sql &= Set_User_Table_Name("", "")
 
                                 '
                                 ' Inserindo os dados no BD.
                                 ' 
-                                Adodb_Connection.Execute(qc)
+                                Adodb_Connection.Execute(Sql)
 
                             End If
 
@@ -383,110 +382,110 @@ Partial Public Module Mod_Query
                                 ' cannot reach a new segment.
                                 Desativa = False
 
-                                qc = "INSERT INTO `" & Integracao.BD_Falcon.Replace("`", "") & "`.`" & CO_Table_Segmento_Media_Tensao_Dmv.Replace("`", "") & "` SET " & vbCrLf
-                                qc &= "  `dt_cadastro` = CURRENT_TIMESTAMP()" & vbCrLf
+                                Sql = "INSERT INTO `" & Integracao.BD_Falcon.Replace("`", "") & "`.`" & CO_Table_Segmento_Media_Tensao_Dmv.Replace("`", "") & "` SET " & vbCrLf
+                                Sql &= "  `dt_cadastro` = CURRENT_TIMESTAMP()" & vbCrLf
 
                                 '
                                 ' Campo Código PAI.
                                 '
-                                qc &= ", `id_parent` = " & Id_Dmv & vbCrLf
+                                Sql &= ", `id_parent` = " & Id_Dmv & vbCrLf
 
-                                qc &= ", `id_segmento_media_tensao` = " & IIf(Id_Segmento_Media_Tensao > 0, Id_Segmento_Media_Tensao, "NULL") & vbCrLf
-                                qc &= ", `sg_segmento_media_tensao` = " & Set_String_MySql_Id(Id_Segmento_Media_Tensao, .Cells("sg_segmento_media_tensao").Value, True) & vbCrLf
-                                qc &= ", `ds_segmento_media_tensao` = " & Set_String_MySql_Id(Id_Segmento_Media_Tensao, .Cells("ds_segmento_media_tensao").Value, True) & vbCrLf
+                                Sql &= ", `id_segmento_media_tensao` = " & IIf(Id_Segmento_Media_Tensao > 0, Id_Segmento_Media_Tensao, "NULL") & vbCrLf
+                                Sql &= ", `sg_segmento_media_tensao` = " & Set_String_MySql_Id(Id_Segmento_Media_Tensao, .Cells("sg_segmento_media_tensao").Value, True) & vbCrLf
+                                Sql &= ", `ds_segmento_media_tensao` = " & Set_String_MySql_Id(Id_Segmento_Media_Tensao, .Cells("ds_segmento_media_tensao").Value, True) & vbCrLf
 
-                                qc &= ", `dt_movimento` = '" & Set_Date_MySql(CDate(.Cells("dt_movimento").Value), True) & "'" & vbCrLf
+                                Sql &= ", `dt_movimento` = '" & Set_Date_MySql(CDate(.Cells("dt_movimento").Value), True) & "'" & vbCrLf
 
-                                qc &= ", `id_tipo_eq_movimento` = " & IIf(Id_Tipo_Equipamento_Movimento > 0, Id_Tipo_Equipamento_Movimento, "NULL") & vbCrLf
-                                qc &= ", `sg_tipo_eq_movimento` = " & Set_String_MySql_Id(Id_Tipo_Equipamento_Movimento, .Cells("sg_tipo_eq_movimento").Value, True) & vbCrLf
-                                qc &= ", `ds_tipo_eq_movimento` = " & Set_String_MySql_Id(Id_Tipo_Equipamento_Movimento, .Cells("ds_tipo_eq_movimento").Value, True) & vbCrLf
+                                Sql &= ", `id_tipo_eq_movimento` = " & IIf(Id_Tipo_Equipamento_Movimento > 0, Id_Tipo_Equipamento_Movimento, "NULL") & vbCrLf
+                                Sql &= ", `sg_tipo_eq_movimento` = " & Set_String_MySql_Id(Id_Tipo_Equipamento_Movimento, .Cells("sg_tipo_eq_movimento").Value, True) & vbCrLf
+                                Sql &= ", `ds_tipo_eq_movimento` = " & Set_String_MySql_Id(Id_Tipo_Equipamento_Movimento, .Cells("ds_tipo_eq_movimento").Value, True) & vbCrLf
 
-                                qc &= ", `id_tipo_motivo_movimento` = " & IIf(Id_Tipo_Motivo_Movimento > 0, Id_Tipo_Motivo_Movimento, "NULL") & vbCrLf
-                                qc &= ", `sg_tipo_motivo_movimento` = " & Set_String_MySql_Id(Id_Tipo_Motivo_Movimento, .Cells("sg_tipo_motivo_movimento").Value, True) & vbCrLf
-                                qc &= ", `ds_tipo_motivo_movimento` = " & Set_String_MySql_Id(Id_Tipo_Motivo_Movimento, .Cells("ds_tipo_motivo_movimento").Value, True) & vbCrLf
+                                Sql &= ", `id_tipo_motivo_movimento` = " & IIf(Id_Tipo_Motivo_Movimento > 0, Id_Tipo_Motivo_Movimento, "NULL") & vbCrLf
+                                Sql &= ", `sg_tipo_motivo_movimento` = " & Set_String_MySql_Id(Id_Tipo_Motivo_Movimento, .Cells("sg_tipo_motivo_movimento").Value, True) & vbCrLf
+                                Sql &= ", `ds_tipo_motivo_movimento` = " & Set_String_MySql_Id(Id_Tipo_Motivo_Movimento, .Cells("ds_tipo_motivo_movimento").Value, True) & vbCrLf
 
-                                qc &= ", `id_tipo_pnt_movimento` = " & IIf(Id_Tipo_Ponto_Movimento > 0, Id_Tipo_Ponto_Movimento, "NULL") & vbCrLf
-                                qc &= ", `sg_tipo_pnt_movimento` = " & Set_String_MySql_Id(Id_Tipo_Ponto_Movimento, .Cells("sg_tipo_pnt_movimento").Value, True) & vbCrLf
-                                qc &= ", `ds_tipo_pnt_movimento` = " & Set_String_MySql_Id(Id_Tipo_Ponto_Movimento, .Cells("ds_tipo_pnt_movimento").Value, True) & vbCrLf
+                                Sql &= ", `id_tipo_pnt_movimento` = " & IIf(Id_Tipo_Ponto_Movimento > 0, Id_Tipo_Ponto_Movimento, "NULL") & vbCrLf
+                                Sql &= ", `sg_tipo_pnt_movimento` = " & Set_String_MySql_Id(Id_Tipo_Ponto_Movimento, .Cells("sg_tipo_pnt_movimento").Value, True) & vbCrLf
+                                Sql &= ", `ds_tipo_pnt_movimento` = " & Set_String_MySql_Id(Id_Tipo_Ponto_Movimento, .Cells("ds_tipo_pnt_movimento").Value, True) & vbCrLf
 
-                                qc &= ", `id_tipo_pnt_mov_clas` = " & IIf(Id_Tipo_Ponto_Movimento_Classe > 0, Id_Tipo_Ponto_Movimento_Classe, "NULL") & vbCrLf
-                                qc &= ", `sg_tipo_pnt_mov_clas` = " & Set_String_MySql_Id(Id_Tipo_Ponto_Movimento_Classe, .Cells("sg_tipo_pnt_mov_clas").Value, True) & vbCrLf
-                                qc &= ", `ds_tipo_pnt_mov_clas` = " & Set_String_MySql_Id(Id_Tipo_Ponto_Movimento_Classe, .Cells("ds_tipo_pnt_mov_clas").Value, True) & vbCrLf
+                                Sql &= ", `id_tipo_pnt_mov_clas` = " & IIf(Id_Tipo_Ponto_Movimento_Classe > 0, Id_Tipo_Ponto_Movimento_Classe, "NULL") & vbCrLf
+                                Sql &= ", `sg_tipo_pnt_mov_clas` = " & Set_String_MySql_Id(Id_Tipo_Ponto_Movimento_Classe, .Cells("sg_tipo_pnt_mov_clas").Value, True) & vbCrLf
+                                Sql &= ", `ds_tipo_pnt_mov_clas` = " & Set_String_MySql_Id(Id_Tipo_Ponto_Movimento_Classe, .Cells("ds_tipo_pnt_mov_clas").Value, True) & vbCrLf
 
-                                qc &= ", `id_tipo_pnt_causas` = " & IIf(Id_Tipo_Ponto_Causas > 0, Id_Tipo_Ponto_Causas, "NULL") & vbCrLf
-                                qc &= ", `sg_tipo_pnt_causas` = " & Set_String_MySql_Id(Id_Tipo_Ponto_Causas, .Cells("sg_tipo_pnt_causas").Value, True) & vbCrLf
-                                qc &= ", `ds_tipo_pnt_causas` = " & Set_String_MySql_Id(Id_Tipo_Ponto_Causas, .Cells("ds_tipo_pnt_causas").Value, True) & vbCrLf
+                                Sql &= ", `id_tipo_pnt_causas` = " & IIf(Id_Tipo_Ponto_Causas > 0, Id_Tipo_Ponto_Causas, "NULL") & vbCrLf
+                                Sql &= ", `sg_tipo_pnt_causas` = " & Set_String_MySql_Id(Id_Tipo_Ponto_Causas, .Cells("sg_tipo_pnt_causas").Value, True) & vbCrLf
+                                Sql &= ", `ds_tipo_pnt_causas` = " & Set_String_MySql_Id(Id_Tipo_Ponto_Causas, .Cells("ds_tipo_pnt_causas").Value, True) & vbCrLf
 
-                                qc &= ", `id_prj` = " & IIf(Id_Projeto > 0, Id_Projeto, "NULL") & vbCrLf
-                                qc &= ", `sg_prj` = " & Set_String_MySql_Id(Id_Projeto, .Cells("sg_prj").Value, True) & vbCrLf
-                                qc &= ", `ds_prj` = " & Set_String_MySql_Id(Id_Projeto, .Cells("ds_prj").Value, True) & vbCrLf
+                                Sql &= ", `id_prj` = " & IIf(Id_Projeto > 0, Id_Projeto, "NULL") & vbCrLf
+                                Sql &= ", `sg_prj` = " & Set_String_MySql_Id(Id_Projeto, .Cells("sg_prj").Value, True) & vbCrLf
+                                Sql &= ", `ds_prj` = " & Set_String_MySql_Id(Id_Projeto, .Cells("ds_prj").Value, True) & vbCrLf
 
-                                qc &= ", `observacao` = '" & Set_String_MySql(.Cells("observacao").Value, True) & "'" & vbCrLf
-                                qc &= ", `validacao` = '" & Set_String_MySql(.Cells("validacao").Value, True) & "'" & vbCrLf
+                                Sql &= ", `observacao` = '" & Set_String_MySql(.Cells("observacao").Value, True) & "'" & vbCrLf
+                                Sql &= ", `validacao` = '" & Set_String_MySql(.Cells("validacao").Value, True) & "'" & vbCrLf
 
-                                qc &= ", `id_pat` = " & IIf(Id_Pat > 0, Id_Pat, "NULL") & vbCrLf
-                                qc &= ", `ds_pat` = " & Set_String_MySql_Id(Id_Pat, .Cells("ds_pat").Value, False) & vbCrLf
+                                Sql &= ", `id_pat` = " & IIf(Id_Pat > 0, Id_Pat, "NULL") & vbCrLf
+                                Sql &= ", `ds_pat` = " & Set_String_MySql_Id(Id_Pat, .Cells("ds_pat").Value, False) & vbCrLf
 
-                                qc &= ", `id_pat_det` = " & IIf(Id_Pat_Det > 0, Id_Pat_Det, "NULL") & vbCrLf
-                                qc &= ", `modelo` = " & Set_String_MySql_Id(Id_Pat_Det, .Cells("modelo").Value, False) & vbCrLf
-                                qc &= ", `ordem` = " & Set_String_MySql_Id(Id_Pat_Det, .Cells("ordem").Value, False) & vbCrLf
-                                qc &= ", `sub_ordem` = " & Set_String_MySql_Id(Id_Pat_Det, .Cells("sub_ordem").Value, False) & vbCrLf
+                                Sql &= ", `id_pat_det` = " & IIf(Id_Pat_Det > 0, Id_Pat_Det, "NULL") & vbCrLf
+                                Sql &= ", `modelo` = " & Set_String_MySql_Id(Id_Pat_Det, .Cells("modelo").Value, False) & vbCrLf
+                                Sql &= ", `ordem` = " & Set_String_MySql_Id(Id_Pat_Det, .Cells("ordem").Value, False) & vbCrLf
+                                Sql &= ", `sub_ordem` = " & Set_String_MySql_Id(Id_Pat_Det, .Cells("sub_ordem").Value, False) & vbCrLf
 
-                                qc &= ", `id_seq_fatd` = " & IIf(Id_Seq_Fatd > 0, Id_Seq_Fatd, "NULL") & vbCrLf
-                                qc &= ", `id_os_fatd` = " & IIf(Id_Os_Fatd > 0, Id_Os_Fatd, "NULL") & vbCrLf
-                                qc &= ", `id_sub_os_fatd` = " & IIf(Id_Sub_Os_Fatd > 0, Id_Sub_Os_Fatd, "NULL") & vbCrLf
+                                Sql &= ", `id_seq_fatd` = " & IIf(Id_Seq_Fatd > 0, Id_Seq_Fatd, "NULL") & vbCrLf
+                                Sql &= ", `id_os_fatd` = " & IIf(Id_Os_Fatd > 0, Id_Os_Fatd, "NULL") & vbCrLf
+                                Sql &= ", `id_sub_os_fatd` = " & IIf(Id_Sub_Os_Fatd > 0, Id_Sub_Os_Fatd, "NULL") & vbCrLf
 
-                                qc &= ", `id_regiao` = " & IIf(Id_Regiao > 0, Id_Regiao, "NULL") & vbCrLf
-                                qc &= ", `sg_regiao` = " & Set_String_MySql_Id(Id_Regiao, .Cells("sg_regiao").Value, True) & vbCrLf
-                                qc &= ", `ds_regiao` = " & Set_String_MySql_Id(Id_Regiao, .Cells("ds_regiao").Value, True) & vbCrLf
+                                Sql &= ", `id_regiao` = " & IIf(Id_Regiao > 0, Id_Regiao, "NULL") & vbCrLf
+                                Sql &= ", `sg_regiao` = " & Set_String_MySql_Id(Id_Regiao, .Cells("sg_regiao").Value, True) & vbCrLf
+                                Sql &= ", `ds_regiao` = " & Set_String_MySql_Id(Id_Regiao, .Cells("ds_regiao").Value, True) & vbCrLf
 
-                                qc &= ", `id_tipo_situacao_dmv` = " & IIf(Id_Tipo_Situacao_Dmv > 0, Id_Tipo_Situacao_Dmv, "NULL") & vbCrLf
-                                qc &= ", `sg_tipo_situacao_dmv` = " & Set_String_MySql_Id(Id_Tipo_Situacao_Dmv, .Cells("sg_tipo_situacao_dmv").Value, True) & vbCrLf
-                                qc &= ", `ds_tipo_situacao_dmv` = " & Set_String_MySql_Id(Id_Tipo_Situacao_Dmv, .Cells("ds_tipo_situacao_dmv").Value, True) & vbCrLf
+                                Sql &= ", `id_tipo_situacao_dmv` = " & IIf(Id_Tipo_Situacao_Dmv > 0, Id_Tipo_Situacao_Dmv, "NULL") & vbCrLf
+                                Sql &= ", `sg_tipo_situacao_dmv` = " & Set_String_MySql_Id(Id_Tipo_Situacao_Dmv, .Cells("sg_tipo_situacao_dmv").Value, True) & vbCrLf
+                                Sql &= ", `ds_tipo_situacao_dmv` = " & Set_String_MySql_Id(Id_Tipo_Situacao_Dmv, .Cells("ds_tipo_situacao_dmv").Value, True) & vbCrLf
 
-                                qc &= ", `id_laudo_almox` = NULL" & vbCrLf
-                                qc &= ", `ds_laudo_almox` = ''" & vbCrLf
-                                qc &= ", `id_saida_almox` = NULL" & vbCrLf
-                                qc &= ", `ds_saida_almox` = ''" & vbCrLf
+                                Sql &= ", `id_laudo_almox` = NULL" & vbCrLf
+                                Sql &= ", `ds_laudo_almox` = ''" & vbCrLf
+                                Sql &= ", `id_saida_almox` = NULL" & vbCrLf
+                                Sql &= ", `ds_saida_almox` = ''" & vbCrLf
 
-                                qc &= ", `id_situacao_segmento_media_tensao` = " & IIf(Id_Situacao_Segmento_Media_Tensao > 0, Id_Situacao_Segmento_Media_Tensao, "NULL") & vbCrLf
-                                qc &= ", `sg_situacao_segmento_media_tensao` = " & Set_String_MySql_Id(Id_Situacao_Segmento_Media_Tensao, .Cells("sg_situacao_segmento_media_tensao").Value, True) & vbCrLf
-                                qc &= ", `ds_situacao_segmento_media_tensao` = " & Set_String_MySql_Id(Id_Situacao_Segmento_Media_Tensao, .Cells("ds_situacao_segmento_media_tensao").Value, True) & vbCrLf
+                                Sql &= ", `id_situacao_segmento_media_tensao` = " & IIf(Id_Situacao_Segmento_Media_Tensao > 0, Id_Situacao_Segmento_Media_Tensao, "NULL") & vbCrLf
+                                Sql &= ", `sg_situacao_segmento_media_tensao` = " & Set_String_MySql_Id(Id_Situacao_Segmento_Media_Tensao, .Cells("sg_situacao_segmento_media_tensao").Value, True) & vbCrLf
+                                Sql &= ", `ds_situacao_segmento_media_tensao` = " & Set_String_MySql_Id(Id_Situacao_Segmento_Media_Tensao, .Cells("ds_situacao_segmento_media_tensao").Value, True) & vbCrLf
 
-                                qc &= ", `id_segmento_condutor` = " & IIf(Id_Segmento_Condutor > 0, Id_Segmento_Condutor, "NULL") & vbCrLf
-                                qc &= ", `sg_segmento_condutor` = " & Set_String_MySql_Id(Id_Segmento_Condutor, .Cells("sg_segmento_condutor").Value, True) & vbCrLf
-                                qc &= ", `ds_segmento_condutor` = " & Set_String_MySql_Id(Id_Segmento_Condutor, .Cells("ds_segmento_condutor").Value, True) & vbCrLf
+                                Sql &= ", `id_segmento_condutor` = " & IIf(Id_Segmento_Condutor > 0, Id_Segmento_Condutor, "NULL") & vbCrLf
+                                Sql &= ", `sg_segmento_condutor` = " & Set_String_MySql_Id(Id_Segmento_Condutor, .Cells("sg_segmento_condutor").Value, True) & vbCrLf
+                                Sql &= ", `ds_segmento_condutor` = " & Set_String_MySql_Id(Id_Segmento_Condutor, .Cells("ds_segmento_condutor").Value, True) & vbCrLf
 
-                                qc &= ", `id_material_almox_fase` = " & IIf(Id_Material_Almox_Fase > 0, Id_Material_Almox_Fase, "NULL") & vbCrLf
-                                qc &= ", `ds_material_almox_fase` = " & Set_String_MySql_Id(Id_Material_Almox_Fase, .Cells("ds_material_almox_fase").Value, False) & vbCrLf
+                                Sql &= ", `id_material_almox_fase` = " & IIf(Id_Material_Almox_Fase > 0, Id_Material_Almox_Fase, "NULL") & vbCrLf
+                                Sql &= ", `ds_material_almox_fase` = " & Set_String_MySql_Id(Id_Material_Almox_Fase, .Cells("ds_material_almox_fase").Value, False) & vbCrLf
 
-                                qc &= ", `id_material_almox_neutro` = " & IIf(Id_Material_Almox_Neutro > 0, Id_Material_Almox_Neutro, "NULL") & vbCrLf
-                                qc &= ", `ds_material_almox_neutro` = " & Set_String_MySql_Id(Id_Material_Almox_Neutro, .Cells("ds_material_almox_neutro").Value, False) & vbCrLf
+                                Sql &= ", `id_material_almox_neutro` = " & IIf(Id_Material_Almox_Neutro > 0, Id_Material_Almox_Neutro, "NULL") & vbCrLf
+                                Sql &= ", `ds_material_almox_neutro` = " & Set_String_MySql_Id(Id_Material_Almox_Neutro, .Cells("ds_material_almox_neutro").Value, False) & vbCrLf
 
-                                qc &= ", `vl_comprimento` = " & Set_Double_MySql(IIf(IsNumeric(.Cells("vl_comprimento").Value), .Cells("vl_comprimento").Value, 0)) & vbCrLf
-                                qc &= ", `vl_comprimento_extra` = " & Set_Double_MySql(IIf(IsNumeric(.Cells("vl_comprimento_extra").Value), .Cells("vl_comprimento_extra").Value, 0)) & vbCrLf
-                                qc &= ", `vl_total_comprimento` = " & Set_Double_MySql(IIf(IsNumeric(.Cells("vl_total_comprimento").Value), .Cells("vl_total_comprimento").Value, 0)) & vbCrLf
+                                Sql &= ", `vl_comprimento` = " & Set_Double_MySql(IIf(IsNumeric(.Cells("vl_comprimento").Value), .Cells("vl_comprimento").Value, 0)) & vbCrLf
+                                Sql &= ", `vl_comprimento_extra` = " & Set_Double_MySql(IIf(IsNumeric(.Cells("vl_comprimento_extra").Value), .Cells("vl_comprimento_extra").Value, 0)) & vbCrLf
+                                Sql &= ", `vl_total_comprimento` = " & Set_Double_MySql(IIf(IsNumeric(.Cells("vl_total_comprimento").Value), .Cells("vl_total_comprimento").Value, 0)) & vbCrLf
 
-                                qc &= ", `vl_total_kg_fase` = " & Set_Double_MySql(IIf(IsNumeric(.Cells("vl_total_kg_fase").Value), .Cells("vl_total_kg_fase").Value, 0)) & vbCrLf
-                                qc &= ", `vl_total_kg_neutro` = " & Set_Double_MySql(IIf(IsNumeric(.Cells("vl_total_kg_neutro").Value), .Cells("vl_total_kg_neutro").Value, 0)) & vbCrLf
+                                Sql &= ", `vl_total_kg_fase` = " & Set_Double_MySql(IIf(IsNumeric(.Cells("vl_total_kg_fase").Value), .Cells("vl_total_kg_fase").Value, 0)) & vbCrLf
+                                Sql &= ", `vl_total_kg_neutro` = " & Set_Double_MySql(IIf(IsNumeric(.Cells("vl_total_kg_neutro").Value), .Cells("vl_total_kg_neutro").Value, 0)) & vbCrLf
 
-                                qc &= IIf(Dt_Instalado.Date > "01/01/1900", ", `dt_instalacao` = '" & Set_Date_MySql(Dt_Instalado, True) & "'" & vbCrLf, "")
-                                qc &= IIf(Dt_Retirado.Date > "01/01/1900", ", `dt_retirado` = '" & Set_Date_MySql(Dt_Retirado, True) & "'" & vbCrLf, "")
+                                Sql &= IIf(Dt_Instalado.Date > "01/01/1900", ", `dt_instalacao` = '" & Set_Date_MySql(Dt_Instalado, True) & "'" & vbCrLf, "")
+                                Sql &= IIf(Dt_Retirado.Date > "01/01/1900", ", `dt_retirado` = '" & Set_Date_MySql(Dt_Retirado, True) & "'" & vbCrLf, "")
 
-                                qc &= ", `desativa` = 0" & vbCrLf
-                                qc &= ", `ctrl_par` = " & IIf(.Cells("validacao").Value.Trim.Length > 0, 1, 0) & vbCrLf
-                                qc &= ", `padrao` = 0" & vbCrLf
-                                qc &= ", `ativo` = 1" & vbCrLf
+                                Sql &= ", `desativa` = 0" & vbCrLf
+                                Sql &= ", `ctrl_par` = " & IIf(.Cells("validacao").Value.Trim.Length > 0, 1, 0) & vbCrLf
+                                Sql &= ", `padrao` = 0" & vbCrLf
+                                Sql &= ", `ativo` = 1" & vbCrLf
 
                                 '
                                 ' Usuários
                                 '
-                                qc &= Set_User_Table_Name("", "")
+                                Sql &= Set_User_Table_Name("", "")
 
                                 '
                                 ' Inserindo os dados no BD.
                                 ' 
-                                Adodb_Connection.Execute(qc)
+                                Adodb_Connection.Execute(Sql)
 
                                 '
                                 ' Preenchendo o CODIGO PAI.
@@ -535,47 +534,47 @@ Partial Public Module Mod_Query
                                 '
                                 ' INSERT
                                 '
-                                qc = "INSERT INTO `" & Integracao.BD_Falcon.Replace("`", "") & "`.`" & CO_Table_Segmento_Media_Tensao_Saida_Dmv.Replace("`", "") & "` SET " & vbCrLf
-                                qc &= "  `dt_cadastro` = CURRENT_TIMESTAMP()" & vbCrLf
+                                Sql = "INSERT INTO `" & Integracao.BD_Falcon.Replace("`", "") & "`.`" & CO_Table_Segmento_Media_Tensao_Saida_Dmv.Replace("`", "") & "` SET " & vbCrLf
+                                Sql &= "  `dt_cadastro` = CURRENT_TIMESTAMP()" & vbCrLf
 
                                 '
                                 ' Campo Código PAI.
                                 '
-                                qc &= ", `id_parent` = " & Id_Dmv & vbCrLf
+                                Sql &= ", `id_parent` = " & Id_Dmv & vbCrLf
 
-                                qc &= ", `id_prj` = " & IIf(Id_Projeto > 0, Id_Projeto, "NULL") & vbCrLf
-                                qc &= ", `sg_prj` = " & Set_String_MySql_Id(Id_Projeto, .Cells("sg_prj").Value, True) & vbCrLf
-                                qc &= ", `ds_prj` = " & Set_String_MySql_Id(Id_Projeto, .Cells("ds_prj").Value, True) & vbCrLf
+                                Sql &= ", `id_prj` = " & IIf(Id_Projeto > 0, Id_Projeto, "NULL") & vbCrLf
+                                Sql &= ", `sg_prj` = " & Set_String_MySql_Id(Id_Projeto, .Cells("sg_prj").Value, True) & vbCrLf
+                                Sql &= ", `ds_prj` = " & Set_String_MySql_Id(Id_Projeto, .Cells("ds_prj").Value, True) & vbCrLf
 
-                                qc &= ", `id_saida_almox` = " & IIf(Id_Saida_Almox > 0, Id_Saida_Almox, "NULL") & vbCrLf
-                                qc &= ", `ds_saida_almox` = " & Set_String_MySql_Id(Id_Saida_Almox, .Cells("ds_saida_almox").Value, True) & vbCrLf
+                                Sql &= ", `id_saida_almox` = " & IIf(Id_Saida_Almox > 0, Id_Saida_Almox, "NULL") & vbCrLf
+                                Sql &= ", `ds_saida_almox` = " & Set_String_MySql_Id(Id_Saida_Almox, .Cells("ds_saida_almox").Value, True) & vbCrLf
 
-                                qc &= ", `id_material` = " & IIf(Id_Material_Origem > 0, Id_Material_Origem, "NULL") & vbCrLf
-                                qc &= ", `descricao` = " & Set_String_MySql_Id(Id_Material_Origem, .Cells("descricao").Value, True) & vbCrLf
-                                qc &= ", `unidade` = " & Set_String_MySql_Id(Id_Material_Origem, .Cells("unidade").Value, True) & vbCrLf
-                                qc &= ", `quantidade_requisitada` = " & Set_Double_MySql(IIf(IsNumeric(.Cells("quantidade_requisitada").Value), .Cells("quantidade_requisitada").Value, 0)) & vbCrLf
-                                qc &= ", `quantidade_saida` = " & Set_Double_MySql(IIf(IsNumeric(.Cells("quantidade_saida").Value), .Cells("quantidade_saida").Value, 0)) & vbCrLf
-                                qc &= ", `quantidade_devolvida` = " & Set_Double_MySql(IIf(IsNumeric(.Cells("quantidade_devolvida").Value), .Cells("quantidade_devolvida").Value, 0)) & vbCrLf
+                                Sql &= ", `id_material` = " & IIf(Id_Material_Origem > 0, Id_Material_Origem, "NULL") & vbCrLf
+                                Sql &= ", `descricao` = " & Set_String_MySql_Id(Id_Material_Origem, .Cells("descricao").Value, True) & vbCrLf
+                                Sql &= ", `unidade` = " & Set_String_MySql_Id(Id_Material_Origem, .Cells("unidade").Value, True) & vbCrLf
+                                Sql &= ", `quantidade_requisitada` = " & Set_Double_MySql(IIf(IsNumeric(.Cells("quantidade_requisitada").Value), .Cells("quantidade_requisitada").Value, 0)) & vbCrLf
+                                Sql &= ", `quantidade_saida` = " & Set_Double_MySql(IIf(IsNumeric(.Cells("quantidade_saida").Value), .Cells("quantidade_saida").Value, 0)) & vbCrLf
+                                Sql &= ", `quantidade_devolvida` = " & Set_Double_MySql(IIf(IsNumeric(.Cells("quantidade_devolvida").Value), .Cells("quantidade_devolvida").Value, 0)) & vbCrLf
 
-                                qc &= ", `vl_fator_conversao` = " & Set_Double_MySql(Math.Round(CDbl(IIf(IsNumeric(.Cells("vl_fator_conversao").Value), .Cells("vl_fator_conversao").Value, 0)), 5)) & vbCrLf
+                                Sql &= ", `vl_fator_conversao` = " & Set_Double_MySql(Math.Round(CDbl(IIf(IsNumeric(.Cells("vl_fator_conversao").Value), .Cells("vl_fator_conversao").Value, 0)), 5)) & vbCrLf
 
                                 ' These use the same rounding as the report rows: length to 2
                                 ' decimals, factor and weight to 5.
-                                qc &= ", `vl_total_comprimento` = " & Set_Double_MySql(Math.Round(CDbl(IIf(IsNumeric(.Cells("vl_total_comprimento").Value), .Cells("vl_total_comprimento").Value, 0)), 2)) & vbCrLf
-                                qc &= ", `vl_total_kg` = " & Set_Double_MySql(Math.Round(CDbl(IIf(IsNumeric(.Cells("vl_total_kg").Value), .Cells("vl_total_kg").Value, 0)), 5)) & vbCrLf
+                                Sql &= ", `vl_total_comprimento` = " & Set_Double_MySql(Math.Round(CDbl(IIf(IsNumeric(.Cells("vl_total_comprimento").Value), .Cells("vl_total_comprimento").Value, 0)), 2)) & vbCrLf
+                                Sql &= ", `vl_total_kg` = " & Set_Double_MySql(Math.Round(CDbl(IIf(IsNumeric(.Cells("vl_total_kg").Value), .Cells("vl_total_kg").Value, 0)), 5)) & vbCrLf
 
-                                qc &= ", `padrao` = 0" & vbCrLf
-                                qc &= ", `ativo` = 1" & vbCrLf
+                                Sql &= ", `padrao` = 0" & vbCrLf
+                                Sql &= ", `ativo` = 1" & vbCrLf
 
                                 '
                                 ' Usuários
                                 '
-                                qc &= Set_User_Table_Name("", "")
+                                Sql &= Set_User_Table_Name("", "")
 
                                 '
                                 ' Inserindo os dados no BD.
                                 ' 
-                                Adodb_Connection.Execute(qc)
+                                Adodb_Connection.Execute(Sql)
 
                             End If
 

@@ -121,10 +121,10 @@ Partial Public Module Mod_Query
         Dim Qry As String = String.Empty
         Dim Sg_Notable_Point As String = String.Empty
         Dim Ds_Notable_Point As String = String.Empty
-        Dim Ds_Sigla As String = String.Empty
+        Dim Sg_Subst As String = String.Empty
         Dim Ds_Subst As String = String.Empty
 
-        Dim Ds_Feed As String = String.Empty
+        Dim Sg_Feed As String = String.Empty
         Dim Ds_Feeder As String = String.Empty
         Dim In_TRfUn As String = String.Empty
         Dim Ds_TRfUn As String = String.Empty
@@ -146,7 +146,7 @@ Partial Public Module Mod_Query
             id_TRfUn = CDbl(Get_Value_Field_Table(Clas_Objetos.CO_Column_Id_Un_Transformador, Clas_Objetos.CO_View_Ponto_Iluminacao, "`id` = " & Id_Lighting_Point, 0, Clas_Main.Integracao.BD_Falcon, False, True))
 
             If Id_Substation > 0 AndAlso Not Id_Substation = Id_Subs Then
-                Ds_Sigla = Get_Value_Field_Table("`sigla`", Clas_Objetos.CO_Table_Subestacao, "`id` = " & Id_Substation, "", Clas_Main.Integracao.BD_Falcon, False, True)
+                Sg_Subst = Get_Value_Field_Table("`sigla`", Clas_Objetos.CO_Table_Subestacao, "`id` = " & Id_Substation, "", Clas_Main.Integracao.BD_Falcon, False, True)
                 Ds_Subst = Get_Value_Field_Table("`descricao`", Clas_Objetos.CO_Table_Subestacao, "`id` = " & Id_Substation, "", Clas_Main.Integracao.BD_Falcon, False, True)
             Else
                 ' Zero means the substation columns are left out of the SET list. For example, if
@@ -159,7 +159,7 @@ Partial Public Module Mod_Query
             ' Same rule as for the substation: only a positive id that differs from the current
             ' feeder is written.
             If Id_Feeder > 0 AndAlso Not Id_Feeder = Id_Feed Then
-                Ds_Feed = Get_Value_Field_Table("`sigla`", Clas_Objetos.CO_Table_Alimentador, "`id` = " & Id_Feeder, "", Clas_Main.Integracao.BD_Falcon, False, True)
+                Sg_Feed = Get_Value_Field_Table("`sigla`", Clas_Objetos.CO_Table_Alimentador, "`id` = " & Id_Feeder, "", Clas_Main.Integracao.BD_Falcon, False, True)
                 Ds_Feeder = Get_Value_Field_Table("`descricao`", Clas_Objetos.CO_Table_Alimentador, "`id` = " & Id_Feeder, "", Clas_Main.Integracao.BD_Falcon, False, True)
             Else
                 Id_Feeder = 0
@@ -203,10 +203,10 @@ Partial Public Module Mod_Query
                 Space(5) & ", `t1`.`d_nox` = " & Clas_Main.Set_Double_MySql(Dn_X) & vbNewLine & _
                 Space(5) & ", `t1`.`d_noy` = " & Clas_Main.Set_Double_MySql(Dn_Y) & vbNewLine & _
                 IIf(Id_Substation > 0, Space(5) & ", `t3`.`id_subestacao` = " & Id_Substation, "") & vbNewLine & _
-                IIf(Id_Substation > 0, Space(5) & ", `t3`.`sg_subestacao` = " & Clas_Main.Set_String_MySql_Id(Id_Substation, Ds_Sigla, False) & vbNewLine, "") & _
+                IIf(Id_Substation > 0, Space(5) & ", `t3`.`sg_subestacao` = " & Clas_Main.Set_String_MySql_Id(Id_Substation, Sg_Subst, False) & vbNewLine, "") & _
                 IIf(Id_Substation > 0, Space(5) & ", `t3`.`ds_subestacao` = " & Clas_Main.Set_String_MySql_Id(Id_Substation, Ds_Subst, False) & vbNewLine, "") & _
                 IIf(Id_Feeder > 0, Space(5) & ", `t3`.`id_alimentador` = " & Id_Feeder, "") & vbNewLine & _
-                IIf(Id_Feeder > 0, Space(5) & ", `t3`.`sg_alimentador` = " & Clas_Main.Set_String_MySql_Id(Id_Feeder, Ds_Feed, False) & vbNewLine, "") & _
+                IIf(Id_Feeder > 0, Space(5) & ", `t3`.`sg_alimentador` = " & Clas_Main.Set_String_MySql_Id(Id_Feeder, Sg_Feed, False) & vbNewLine, "") & _
                 IIf(Id_Feeder > 0, Space(5) & ", `t3`.`ds_alimentador` = " & Clas_Main.Set_String_MySql_Id(Id_Feeder, Ds_Feeder, False) & vbNewLine, "") & _
                 IIf(Id_Unity_Transformer > 0, Space(5) & ", `t3`.`id_un_transformador` = " & Id_Unity_Transformer & vbNewLine, "") & _
                 IIf(Id_Unity_Transformer > 0, Space(5) & ", `t3`.`in_un_transformador` = " & Clas_Main.Set_String_MySql_Id(Id_Unity_Transformer, In_TRfUn, False) & vbNewLine, "") & _

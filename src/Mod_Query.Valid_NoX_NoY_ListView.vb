@@ -162,7 +162,7 @@ Partial Public Module Mod_Query
         Dim _Id As Double = 0
         Dim _Item As String = ""
         Dim _Checked As Boolean = False
-        Dim _Aux_Description As Boolean = False
+        Dim _Description_Exists As Boolean = False
 
         Dim _Field_Order As String = ""
         Dim _Sql As String = ""
@@ -189,7 +189,7 @@ Partial Public Module Mod_Query
             _Aux_Table = Mod_Head.Normalize_Table_Name(ListView_Owner.Name)
 
             'Valida se a coluna existe
-            If Field_Description.Trim.Length > 0 Then _Aux_Description = Mod_Structure_Table.Valid_Column_Exists(_Aux_Table, Field_Description, Schema_Name)
+            If Field_Description.Trim.Length > 0 Then _Description_Exists = Mod_Structure_Table.Valid_Column_Exists(_Aux_Table, Field_Description, Schema_Name)
 
             If Fields_Order IsNot Nothing Then
                 For Each _Field As String In Fields_Order
@@ -221,7 +221,7 @@ Partial Public Module Mod_Query
                                 End If
 
                                 'Carrega o campos de descrição
-                                If Field_Description.Trim.Length > 0 And _Aux_Description Then
+                                If Field_Description.Trim.Length > 0 And _Description_Exists Then
                                     _Item = IIf(IsDBNull(_Rst.Fields(Field_Description.Replace("`", "")).Value), "", _Rst.Fields(Field_Description.Replace("`", "")).Value).ToString
                                 Else
                                     _Item = IIf(IsDBNull(_Rst.Fields("descricao").Value), "", _Rst.Fields("descricao").Value).ToString

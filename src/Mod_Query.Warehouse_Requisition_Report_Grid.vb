@@ -214,23 +214,23 @@ Partial Public Module Mod_Query
                                             ' destination quantity replaces the source quantity
                                             ' only when both units match and it is positive.
                                             If Unidade_Origem = "MT" Then
-                                                Dim Z_Qdt As Double = 0
+                                                Dim Quantidade As Double = 0
                                                 If Unidade_Destino = Unidade_Origem Then
-                                                    Z_Qdt = IIf(Quantidade_Destino > 0, Quantidade_Destino, Quantidade_Origem)
+                                                    Quantidade = IIf(Quantidade_Destino > 0, Quantidade_Destino, Quantidade_Origem)
                                                 Else
-                                                    Z_Qdt = Quantidade_Origem
+                                                    Quantidade = Quantidade_Origem
                                                 End If
-                                                Vl_Total_Comprimento = Z_Qdt
-                                                Vl_Total_Kg = Z_Qdt * Vl_Fator_Conversao_Fase
+                                                Vl_Total_Comprimento = Quantidade
+                                                Vl_Total_Kg = Quantidade * Vl_Fator_Conversao_Fase
                                             ElseIf Unidade_Origem = "KG" Then
-                                                Dim Z_Qdt As Double = 0
+                                                Dim Quantidade As Double = 0
                                                 If Unidade_Destino = Unidade_Origem Then
-                                                    Z_Qdt = IIf(Quantidade_Destino > 0, Quantidade_Destino, Quantidade_Origem)
+                                                    Quantidade = IIf(Quantidade_Destino > 0, Quantidade_Destino, Quantidade_Origem)
                                                 Else
-                                                    Z_Qdt = Quantidade_Origem
+                                                    Quantidade = Quantidade_Origem
                                                 End If
-                                                Vl_Total_Kg = Z_Qdt
-                                                Vl_Total_Comprimento = If(Vl_Fator_Conversao_Fase <> 0, Z_Qdt / Vl_Fator_Conversao_Fase, 0)
+                                                Vl_Total_Kg = Quantidade
+                                                Vl_Total_Comprimento = If(Vl_Fator_Conversao_Fase <> 0, Quantidade / Vl_Fator_Conversao_Fase, 0)
                                             Else
                                                 ' Units other than MT and KG get zero totals.
                                                 Vl_Total_Kg = 0

@@ -93,7 +93,7 @@ Public Module Mod_Search_Setting
         Dim s_Type As String = String.Empty
         Dim s_Alignment As String = String.Empty
         Dim bo_Filter As Boolean = False
-        Dim bo_Order As Integer = 0
+        Dim i_Order As Integer = 0
         Dim bo_Visible_Grid As Boolean = False
         Dim bo_Visible_Search As Boolean = False
         Dim bo_Control As Boolean = False
@@ -136,7 +136,7 @@ Public Module Mod_Search_Setting
                                 s_Type = IIf(IsDBNull(.Fields("type").Value), "", .Fields("type").Value)
                                 s_Alignment = IIf(IsDBNull(.Fields("alignment").Value), "", .Fields("alignment").Value)
                                 bo_Filter = IIf(IsDBNull(.Fields("filter").Value), False, .Fields("filter").Value)
-                                bo_Order = IIf(IsDBNull(.Fields("order").Value), 0, .Fields("order").Value)
+                                i_Order = IIf(IsDBNull(.Fields("order").Value), 0, .Fields("order").Value)
                                 bo_Visible_Grid = IIf(IsDBNull(.Fields("visible_grid").Value), False, .Fields("visible_grid").Value)
                                 bo_Visible_Search = IIf(IsDBNull(.Fields("visible_search").Value), False, .Fields("visible_search").Value)
                                 bo_Control = IIf(IsDBNull(.Fields("control").Value), False, .Fields("control").Value)
@@ -149,7 +149,7 @@ Public Module Mod_Search_Setting
                                 ' parameter order. Swapping two Boolean flags still compiles
                                 ' without any warning.
                                 ls_Result.Add(New Clas_Search_Setting(s_Schema_Name, bo_Prefix, s_Table_Name, s_Coluns_Name, s_Coluns_Friend, s_Type, s_Alignment,
-                                                                       bo_Filter, bo_Order, bo_Visible_Grid, bo_Visible_Search,
+                                                                       bo_Filter, i_Order, bo_Visible_Grid, bo_Visible_Search,
                                                                        bo_Control, bo_Required, bo_Dependency, bo_Combo_Filter))
 
                                 ' Without MoveNext the loop never reaches EOF.
