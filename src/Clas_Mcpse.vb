@@ -383,7 +383,7 @@ Public Class Clas_Mcpse
                 With res
                     ' The result is read and closed only when the recordset is open (adStateOpen =
                     ' 1).
-                    If .State = 1 Then
+                    If .State = ADODB.ObjectStateEnum.adStateOpen Then
                         If .RecordCount > 0 Then
 
                             ' pCampos is positional: 0 is the id box, 1 the regulatory code
@@ -406,11 +406,12 @@ Public Class Clas_Mcpse
 
                                 ' The reset happens only while the id box is enabled. It puts "0"
                                 ' in the id box, empties the code box and returns focus so another
-                                ' id can be typed. The description box is not touched here.
+                                ' id can be typed. The description box is emptied as well.
                                 If CType(pCampos(0), TextBox).Enabled Then
                                     CType(pCampos(0), TextBox).Text = "0"
 
                                     CType(pCampos(1), TextBox).Clear()
+                                    CType(pCampos(2), TextBox).Clear()
 
                                     CType(pCampos(0), TextBox).Focus()
                                 End If

@@ -2,14 +2,13 @@ Imports System.Drawing
 Imports TatukGIS.NDK
 Imports TatukGIS.NDK.WinForms
 
-''' <summary>Map settings (E1-E5): layers and styles, per-user display, conversions, coordinates, symbol files.</summary>
+''' <summary>Map settings: layers and styles, per-user display, conversions, coordinates, symbol files.</summary>
 Public Class MapTests
 
     Public Sub New()
         Db.Open()
     End Sub
 
-    ' E1
     <Fact>
     Public Sub Layer_Configuration_Loads_Once_Per_Call_And_Answers_Style_Queries()
         For Each T As String In {"cnf_layer", "cnf_layer_dsh", "cnf_layer_rules", "cnf_layer_rules_det"}
@@ -40,6 +39,7 @@ Public Class MapTests
         Assert.Equal(TGIS_LabelAlignment.Center, Clas_Layer_Dsh.Get_Layer_Dsh_Lb_Alignment(11, 21))
         Assert.Equal("Arial", Clas_Layer_Dsh.Get_Layer_Dsh_Lb_Font_Name(11, 21))
         Assert.Equal("descricao", Clas_Layer_Dsh.Get_Layer_Dsh_Lb_Field(11, 21))
+        Assert.Equal("", Clas_Layer_Dsh.Get_Layer_Dsh_Lb_Font_Name(11, 99) & Clas_Layer_Dsh.Get_Layer_Dsh_Lb_Field(11, 99))
         ' Styles stored as NULL or as text that names no style fall back to the defaults the conversions give.
         Assert.Equal(TGIS_PenStyle.Solid, Clas_Layer_Dsh.Get_Layer_Dsh_Ln_OutlineStyle(11, 21))
         Assert.Equal(TGIS_LabelPosition.UpRight, Clas_Layer_Dsh.Get_Layer_Dsh_Lb_Position(12, 0))
@@ -55,7 +55,7 @@ Public Class MapTests
         Assert.Equal(If(First = "ativo", 4.0, 3.0), Clas_Layer_Rules_Det.Get_Clas_Layer_Rules_Det_Id_Column_Name(11, 21))
     End Sub
 
-    ' E1: lookups of what is not loaded
+    ' Lookups of what is not loaded
     <Fact>
     Public Sub Layer_Lookups_Of_An_Unknown_Layer_Give_Their_Not_Found_Values()
         Db.Exec("DELETE FROM `falcon`.`cnf_layer`")
@@ -68,7 +68,6 @@ Public Class MapTests
         Assert.False(Clas_Layer_Dsh.Get_Layer_Dsh_Visible(31, 1))
     End Sub
 
-    ' E2
     <Fact>
     Public Sub User_Display_Settings_Are_Saved_Once_And_Put_On_The_Map_Controls()
         Db.Exec("DELETE FROM `falcon`.`cnf_user_dsh` WHERE `id_user` = 7")
@@ -102,7 +101,6 @@ Public Class MapTests
         Assert.Equal(Color.White.ToArgb(), Scale.DividerColor1.ToArgb())
     End Sub
 
-    ' E3
     <Fact>
     Public Sub Colours_And_Styles_Convert_Both_Ways()
         Assert.Equal(Color.Red, Clas_Objetos.Get_DrawingColor("Red"))
@@ -127,7 +125,7 @@ Public Class MapTests
         Assert.Equal(TGIS_LabelAlignment.Single, Clas_Objetos.Get_TgisLabelAlignment("x"))
     End Sub
 
-    ' E3: the combos
+    ' The combos
     <Fact>
     Public Sub Style_Font_And_Field_Combos_Are_Filled()
         Dim Combo As New ComboBox
@@ -149,7 +147,6 @@ Public Class MapTests
         Assert.Equal(New String() {"id", "ordem", "descricao", "table_layer", "geometria"}, Combo.Items.Cast(Of String)().ToArray())
     End Sub
 
-    ' E4
     <Fact>
     Public Sub Coordinates_Are_Read_Named_And_Checked_For_Duplicates()
         Db.Exec("DELETE FROM `falcon`.`un_regulador` WHERE `id` IN (9401, 9402)")
@@ -190,12 +187,11 @@ Public Class MapTests
         Assert.Equal(8, Clas_Objetos.Captura_Camada)
     End Sub
 
-    ' E5
     <Fact>
     Public Sub Symbol_Files_Of_Units_Are_Written_From_Their_Own_Settings()
         Db.Exec("DELETE FROM `falcon`.`cnf_user_obj_ure` WHERE `id_tipo_unidade` = 95")
         Db.Exec("DELETE FROM `falcon`.`cnf_user_obj_usc` WHERE `id_tipo_unidade` = 95")
-        Db.Exec("DELETE FROM `falcon`.`cnf_user_obj_pip` WHERE `id_tipo_unidade` = 95")
+        Db.Exec("DELETE FROM `falcon`.`cnf_user_obj_ucr` WHERE `id_tipo_unidade` = 95")
         Db.Exec("DELETE FROM `falcon`.`cnf_user_obj_utr` WHERE `id_tipo_unidade_transformador` = 95")
         For Each T As String In {"un_regulador", "un_seccionador", "un_compensador_reativo", "un_transformador"}
             Db.Exec("DELETE FROM `falcon`.`" & T & "` WHERE `id` = 9501")
@@ -203,7 +199,7 @@ Public Class MapTests
         Db.Exec("DELETE FROM `falcon`.`eq_transformador` WHERE `id_un_transformador` = 9501")
         Db.Exec("INSERT INTO `falcon`.`cnf_user_obj_ure` (`id_tipo_unidade`, `arq_simb_atv`) VALUES (95, 'Regulador 95.svg')")
         Db.Exec("INSERT INTO `falcon`.`cnf_user_obj_usc` (`id_tipo_unidade`, `arq_simb_atv`) VALUES (95, 'Chave 95.svg')")
-        Db.Exec("INSERT INTO `falcon`.`cnf_user_obj_pip` (`id_tipo_compensador_reativo`, `id_tipo_unidade`, `arq_simb_atv`) VALUES (3, 95, 'Banco 3.svg')")
+        Db.Exec("INSERT INTO `falcon`.`cnf_user_obj_ucr` (`id_tipo_compensador_reativo`, `id_tipo_unidade`, `arq_simb_atv`) VALUES (3, 95, 'Banco 3.svg')")
         Db.Exec("INSERT INTO `falcon`.`cnf_user_obj_utr` (`id_tipo_unidade_transformador`, `id_tipo_posto_transformacao`, `cia`, `equipamento`, `arq_simb_atv`) VALUES (95, 2, 1, 1, 'Trafo d''Ávila.svg')")
         Db.Exec("INSERT INTO `falcon`.`un_regulador` (`id`, `id_tipo_unidade`) VALUES (9501, 95)")
         Db.Exec("INSERT INTO `falcon`.`un_seccionador` (`id`, `id_tipo_unidade`) VALUES (9501, 95)")
@@ -222,7 +218,7 @@ Public Class MapTests
         Assert.Equal("Trafo d'Ávila.svg", Db.Scalar("SELECT `arquivo_simbologia` FROM `falcon`.`un_transformador` WHERE `id` = 9501 AND `ctrl_upd` = 0"))
     End Sub
 
-    ' E5: the symbol used when no setting matches
+    ' The symbol used when no setting matches
     <Fact>
     Public Sub Symbol_File_Without_A_Setting_Is_The_Default_Of_Its_Kind()
         Assert.Equal("Chave_Faca_1° Quadrante.svg", Mod_Query.Get_Simbology_File_Disconnector(-95))

@@ -1,4 +1,4 @@
-''' <summary>C3: search settings and catalogue queries.</summary>
+''' <summary>Search settings and catalogue queries.</summary>
 Public Class SearchSettingTests
 
     Public Sub New()
@@ -8,7 +8,7 @@ Public Class SearchSettingTests
     End Sub
 
     <Fact>
-    Public Sub C3_Assemble_Columns_Gives_Prefixed_Search_Columns_With_Their_Headers_Filters_And_Combos()
+    Public Sub Assemble_Columns_Gives_Prefixed_Search_Columns_With_Their_Headers_Filters_And_Combos()
         SearchTests.Configure("srch_regiao")
         Mod_Structure_Table.Init_Thread_Table_Structure()
         Dim Friend_Alignment(,) As String = Nothing, Names() As String = Nothing, Filters() As String = Nothing, Combos(,) As String = Nothing
@@ -17,6 +17,15 @@ Public Class SearchSettingTests
         Assert.Equal(New String() {"Código", "D", "Nome", "E"}, Friend_Alignment.Cast(Of String)().ToArray())
         Assert.Equal(New String() {"txt_nome"}, Filters)
         Assert.Equal(New String() {"txt_nome", "Nome", "varchar"}, Combos.Cast(Of String)().ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub Monta_Colunas_Keeps_A_Blank_Alignment_Of_The_First_Column()
+        Db.Exec("INSERT INTO `falcon`.`search_setting` (`schema_name`, `table_name`, `column_name`, `column_friend`, `alignment`, `order`, `visible_grid`, `filter`) VALUES " &
+                "('falcon', 'srch_alinha', 'id', 'Código', '', 1, 1, 0), ('falcon', 'srch_alinha', 'nome', 'Nome', 'E', 2, 1, 1)")
+        Dim Friend_Alignment(,) As String = Nothing, Names() As String = Nothing, Filters() As String = Nothing
+        Assert.True(Clas_Pesquisa.Monta_Colunas_Search_Setting("falcon", "falcon", "srch_alinha", Friend_Alignment, Names, Filters))
+        Assert.Equal(New String() {"Código", "", "Nome", "E"}, Friend_Alignment.Cast(Of String)().ToArray())
     End Sub
 
     <Fact>
