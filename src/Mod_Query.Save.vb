@@ -50,7 +50,6 @@ Partial Public Module Mod_Query
         Dim _ReturnSaved As Integer = -1
 
         Dim Valid_Commit As Boolean = True
-        Dim _In_Transaction As Boolean = False
 
         Try
 
@@ -167,7 +166,6 @@ Partial Public Module Mod_Query
 
                     ''Ini. Transation
                     Adodb_Connection.Execute("START TRANSACTION")
-                    _In_Transaction = True
 
                     ''Executa Query Major
                     If Valid_Commit Then Adodb_Connection.Execute(Save_Complement & Mount_sqlMajor)
@@ -291,7 +289,6 @@ Partial Public Module Mod_Query
 
                     ''Commit
                     Adodb_Connection.Execute("COMMIT")
-                    _In_Transaction = False
 
                     ''Sves Images_Picture_Box and Image List in hdd
                     If Not Image_List Is Nothing And Not Combobox_Image_Key Is Nothing And Not Image_Field Is Nothing Then
@@ -362,7 +359,7 @@ Partial Public Module Mod_Query
 
                 Else
 
-                    If _In_Transaction Then Adodb_Connection.Execute("ROLLBACK")
+                    Adodb_Connection.Execute("ROLLBACK")
 
                     MessageBox.Show("Erro: " & ex.Message, Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
