@@ -488,9 +488,7 @@ Partial Public Class Clas_Objetos
     End Property
     Public Shared ReadOnly Property CO_Table_Tipo_Local_Instalacao As String
         Get
-            ' The returned name ends in instalacaor, which is not the same as the property name.
-            ' Callers reach whatever table exists under this exact spelling.
-            Return "tipo_local_instalacaor"
+            Return "tipo_local_instalacao"
         End Get
     End Property
     Public Shared ReadOnly Property CO_Table_Tipo_Luminaria As String
