@@ -210,9 +210,13 @@ Partial Public Class Clas_Pad_Pesq
 
                                     If UBound(pCampos) >= 3 Then
                                         For xLoop As Integer = 3 To UBound(pCampos)
-                                            ' Every control from index 3 is cast to TextBox here,
-                                            ' so a CheckBox at these indexes makes the cast throw.
-                                            CType(pCampos(xLoop), TextBox).Clear()
+                                            ' Text boxes are cleared and check boxes unchecked, as
+                                            ' the fill above reads both kinds from index 3.
+                                            If TypeOf pCampos(xLoop) Is TextBox Then
+                                                CType(pCampos(xLoop), TextBox).Clear()
+                                            ElseIf TypeOf pCampos(xLoop) Is CheckBox Then
+                                                CType(pCampos(xLoop), CheckBox).Checked = False
+                                            End If
                                         Next
 
                                     End If   'If UBound(pCampos) >= 3 Then

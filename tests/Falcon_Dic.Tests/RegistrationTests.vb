@@ -323,11 +323,13 @@ Public Class RegistrationTests
     <Fact>
     Public Sub Pad_Pesq_Fills_The_Group_And_Its_Extra_Boxes_From_The_Default_Row()
         Db.Exec("UPDATE `falcon`.`regiao` SET `padrao` = (`id` = 901)")
-        Dim Group() As Control = {New TextBox With {.Name = "Txt_Id_Regiao"}, New TextBox With {.Name = "Txt_Sg_Regiao"}, New TextBox With {.Name = "Txt_Ds_Regiao"}, New TextBox With {.Name = "txt_padrao"}}
+        Dim Group() As Control = {New TextBox With {.Name = "Txt_Id_Regiao"}, New TextBox With {.Name = "Txt_Sg_Regiao"}, New TextBox With {.Name = "Txt_Ds_Regiao"}, New TextBox With {.Name = "txt_padrao"}, New CheckBox With {.Name = "chk_ativo"}}
         Ui.Run_Answering(Sub() Clas_Pad_Pesq.Preenche_Campos_Valor_Padrao(Group(0), Group))
         Assert.Equal("901|LES|Leste|1", Group(0).Text & "|" & Group(1).Text & "|" & Group(2).Text & "|" & Group(3).Text)
+        Assert.True(CType(Group(4), CheckBox).Checked)
         Ui.Run_Answering(Sub() Clas_Pad_Pesq.Localizar_Tabela_Padrao_1(903, "regiao", Group))
         Assert.Equal("0|||", Group(0).Text & "|" & Group(1).Text & "|" & Group(2).Text & "|" & Group(3).Text)
+        Assert.False(CType(Group(4), CheckBox).Checked)
     End Sub
 
     <Fact>
