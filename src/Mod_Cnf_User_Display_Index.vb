@@ -165,7 +165,7 @@ Public Module Mod_Cnf_User_Display_Index
         Dim Item As Integer = 0
         If Not Table_Cnf_User_Display_Index Is Nothing Then
             Item = Table_Cnf_User_Display_Index.FindIndex(Function(p) p.Id = Id AndAlso p.Fr_Name = Fr_Name AndAlso p.Ob_Name = Ob_Name AndAlso p.Id_User = Usuario.Id AndAlso p.Cl_User = Cl_User)
-            Table_Cnf_User_Display_Index(Item).Dp_User = Dp_user
+            If Item >= 0 Then Table_Cnf_User_Display_Index(Item).Dp_User = Dp_user
         End If
     End Sub
 
@@ -293,8 +293,10 @@ Public Module Mod_Cnf_User_Display_Index
             Adodb_Connection.Execute("COMMIT")
 
             ' The cache is updated only after COMMIT succeeds, so a failed save leaves the cached
-            ' position unchanged.
+            ' position unchanged. An inserted row is read into it with its new id, so that the
+            ' next save of the column updates that row instead of inserting another.
             Upd_Cnf_User_Display_Index_DP(Id, Fr_Name, Ob_Name, Cl_User, Dp_user)
+            If Id = 0 Then Init_Cnf_User_Display_Index()
         Catch ex As Exception
             Adodb_Connection.Execute("ROLLBACK")
         End Try

@@ -40,6 +40,8 @@ Public Class GridUserTests
         Dim Grid As DataGridView = Grid_In_Panel()
         Grid.Columns("sg_regiao").DisplayIndex = 0
         Mod_DataGrid.Save_DataGridView_Display_Index(Grid)
+        ' Saved again before any reload: the rows just inserted are updated, not inserted twice.
+        Mod_DataGrid.Save_DataGridView_Display_Index(Grid)
         Assert.Equal(Indexes(Grid), Stored())
         Grid.Columns("id").DisplayIndex = 2
         Mod_DataGrid.Save_DataGridView_Display_Index(Grid)
