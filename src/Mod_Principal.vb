@@ -161,9 +161,9 @@ Public Module Mod_Principal
         Catch ex As Exception
             With Clas_MySQL.Adodb_Connection.Errors
                 If .Count > 0 Then
-
+                    MessageBox.Show("Erro: " & .Item(.Count - 1).Description.ToString, Clas_Main.Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Else
-
+                    MessageBox.Show("Erro: " & ex.Message, Clas_Main.Default_MessageBox_System, MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End If
             End With
         End Try

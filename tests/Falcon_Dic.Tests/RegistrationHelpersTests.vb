@@ -52,6 +52,11 @@ Public Class RegistrationHelpersTests
         ' A blank lookup text (instalacao) leaves the copy as it was; valor is always copied.
         Assert.Equal("CRG|Carga d'água|I-9|7.25", Row)
         Assert.Equal("PAS", CStr(Db.Scalar("SELECT `sg_t_copy_tipo` FROM `falcon`.`t_copy_item` WHERE `id` = 11")))
+        ' A copy column too short for the code makes the UPDATE fail, and the failure is shown.
+        Db.Exec("ALTER TABLE `falcon`.`t_copy_a_chave` ADD `sg_t_copy_tipo` VARCHAR(2)")
+        Db.Exec("INSERT INTO `falcon`.`t_copy_a_chave` VALUES (30, 2, NULL)")
+        Ui.Run_Answering(Sub() Mod_Principal.De_Para_Sub_Tabelas("falcon", "falcon", "t_copy_tipo", 2))
+        Assert.Contains(Ui.Messages, Function(M) M.Contains("Erro"))
     End Sub
 
     <Fact>
