@@ -36,9 +36,10 @@ Partial Public Module Mod_Query
                         Objt_PRj_Table_Name.Ds_Type_Prj_Movto_Iten = IIf(IsNothing(Parameters_Forms.Ds_Tipo_Prj_Movto_Item), "", Parameters_Forms.Ds_Tipo_Prj_Movto_Item)
                         Objt_PRj_Table_Name.Table_Name = Str_INSERT
                         Objt_PRj_Table_Name.Id_Table = Dbl_Codigo
-                        ' Insert_Prj_Tables catches its own database errors, so a failed row does
-                        ' not stop the loop.
-                        Insert_Prj_Tables(Objt_PRj_Table_Name)
+                        ' Insert_Prj_Tables shows its own database errors and rolls back the
+                        ' caller's transaction, so a failed row ends the copy: later rows would
+                        ' be stored outside that transaction.
+                        If Not Insert_Prj_Tables(Objt_PRj_Table_Name) Then Exit Sub
                     End If
                 Next
             End If
@@ -62,7 +63,7 @@ Partial Public Module Mod_Query
                         Objt_PRj_Table_Name.Ds_Type_Prj_Movto_Iten = IIf(Parameters_Forms.Id_Tipo_Prj_Movto_Item_X > 0, IIf(IsNothing(Parameters_Forms.Ds_Tipo_Prj_Movto_Item_X), "", Parameters_Forms.Ds_Tipo_Prj_Movto_Item_X), IIf(IsNothing(Parameters_Forms.Ds_Tipo_Prj_Movto_Item), "", Parameters_Forms.Ds_Tipo_Prj_Movto_Item))
                         Objt_PRj_Table_Name.Table_Name = Str_INSERT
                         Objt_PRj_Table_Name.Id_Table = Dbl_Codigo
-                        Insert_Prj_Tables(Objt_PRj_Table_Name)
+                        If Not Insert_Prj_Tables(Objt_PRj_Table_Name) Then Exit Sub
                     End If
                 Next
             End If
@@ -74,7 +75,7 @@ Partial Public Module Mod_Query
     ''' <summary>
     ''' Copies the new record and then the old one into the same project table, named by
     ''' Parameters_Forms.Table_Name. Either record may be Nothing, and then only the other is
-    ''' copied.
+    ''' copied. When the new record's copy fails, the old one is not copied.
     ''' </summary>
     Public Sub Insert_Prj_Tables_Dmv(Parameters_Dmv_New As Clas_Dmv.Dmv_Parameters, Parameters_Dmv_Old As Clas_Dmv.Dmv_Parameters, Parameters_Forms As Clas_Forms.Call_Forms)
         Dim Objt_Table As Clas_Prj.Prj_Parameters = New Clas_Prj.Prj_Parameters
@@ -88,7 +89,7 @@ Partial Public Module Mod_Query
             Objt_Table.Ds_Type_Prj_Movto_Iten = IIf(IsNothing(Parameters_Forms.Ds_Tipo_Prj_Movto_Item), "", Parameters_Forms.Ds_Tipo_Prj_Movto_Item)
             Objt_Table.Table_Name = IIf(IsNothing(Parameters_Forms.Table_Name), "", Parameters_Forms.Table_Name)
             Objt_Table.Id_Table = Parameters_Dmv_New.Id_Table
-            Insert_Prj_Tables(Objt_Table)
+            If Not Insert_Prj_Tables(Objt_Table) Then Exit Sub
         End If
         If Not IsNothing(Parameters_Dmv_Old) Then
             Objt_Table.Id_Prj = Parameters_Forms.Id_Project
@@ -106,9 +107,10 @@ Partial Public Module Mod_Query
     End Sub
     ''' <summary>
     ''' Copies one source row, then its "_del" and "_dlo" rows, into the matching "prj_" tables.
-    ''' Each copy is tagged with the project and the movement type.
+    ''' Each copy is tagged with the project and the movement type. Returns False when a
+    ''' statement fails, and True otherwise, also when there is nothing to copy.
     ''' </summary>
-    Public Sub Insert_Prj_Tables(Parameters_Prj As Clas_Prj.Prj_Parameters)
+    Public Function Insert_Prj_Tables(Parameters_Prj As Clas_Prj.Prj_Parameters) As Boolean
         Dim Str_INSERT As String = String.Empty
         Dim Str_Columns_Name As String = String.Empty
         Dim Str_Columns_Name_User As String = String.Empty
@@ -119,12 +121,12 @@ Partial Public Module Mod_Query
             ' below.
             Str_User_Insert = Get_User_Column_Name.Replace("`", "").Replace(" ", "")
             If IsNothing(Parameters_Prj) Then
-                Exit Sub
+                Return True
             End If
             ' Without a table name or a positive ID there is nothing to copy, and no statement is
             ' run.
             If Not (Not String.IsNullOrEmpty(Parameters_Prj.Table_Name) And Parameters_Prj.Id_Table > 0) Then
-                Exit Sub
+                Return True
             End If
 
             ' Example: "poste_dmv" becomes "poste", so rows are read from "poste" and written to
@@ -169,6 +171,7 @@ Partial Public Module Mod_Query
                     Adodb_Connection.Execute(Str_INSERT)
                 End If
             End If
+            Return True
         Catch Ex As Exception
             With Adodb_Connection
                 ' Provider errors are reported by their last description, and the open transaction
@@ -182,5 +185,6 @@ Partial Public Module Mod_Query
                 End If
             End With
         End Try
-    End Sub
+        Return False
+    End Function
 End Module

@@ -70,6 +70,21 @@ Public Class ProjectTests
         Ui.Run_Answering(Sub() Mod_Query.Insert_Prj_Tables_Dwg(Cables, Removed, Forms("")))
         Assert.Single(Ui.Messages)
         Assert.Equal(2L, CLng(Db.Scalar("SELECT COUNT(*) FROM `falcon`.`prj_poste` WHERE `id_prj` = 8201")))
+        ' A row whose copy fails rolls back the caller's transaction and ends the copy: no later row is stored outside it.
+        Db.Exec("DROP TABLE IF EXISTS `falcon`.`t_prj_row`, `falcon`.`prj_t_prj_row`")
+        Db.Exec("CREATE TABLE `falcon`.`t_prj_row` (`id` INT PRIMARY KEY, `sigla` VARCHAR(20), `id_usuario` INT, `ds_usuario` VARCHAR(100))")
+        Db.Exec("CREATE TABLE `falcon`.`prj_t_prj_row` (`id` INT AUTO_INCREMENT PRIMARY KEY, `id_prj` INT, `sg_prj` VARCHAR(20), `ds_prj` VARCHAR(100), `id_tipo_prj_movto_item` INT, `sg_tipo_prj_movto_item` VARCHAR(20), `ds_tipo_prj_movto_item` VARCHAR(100), `id_t_prj_row` INT, `sigla` VARCHAR(2), `id_usuario` INT, `ds_usuario` VARCHAR(100))")
+        Db.Exec("INSERT INTO `falcon`.`t_prj_row` (`id`, `sigla`) VALUES (1, 'Longa'), (2, 'Ok')")
+        Mod_Structure_Table.Init_Thread_Table_Structure()
+        Dim Rows As New DataGridView With {.Name = "Dwg_T_Prj_Row_Instalar"}
+        Rows.Columns.Add("id_t_prj_row", "id")
+        Rows.Rows.Add("1")
+        Rows.Rows.Add("2")
+        Db.Exec("START TRANSACTION")
+        Ui.Run_Answering(Sub() Mod_Query.Insert_Prj_Tables_Dwg(Rows, New DataGridView With {.Name = "Dwg_T_Prj_Row_Retirar"}, Forms("")))
+        Db.Exec("COMMIT")
+        Assert.Single(Ui.Messages)
+        Assert.Equal(0L, CLng(Db.Scalar("SELECT COUNT(*) FROM `falcon`.`prj_t_prj_row`")))
     End Sub
 
     ''' <summary>Runs a copy of an asset into a project, with movement type 1 and Vida order 8211 in place and the Vida tables named by the settings.</summary>
