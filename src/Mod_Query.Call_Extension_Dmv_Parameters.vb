@@ -22,6 +22,8 @@ Partial Public Module Mod_Query
         Dim Id_Ramal_Ligacao_Dmv As Double = Nothing
         Dim Id_Ramal_Ligacao_Dmv_Old As Double = Nothing
         Dim Id_Ramal_Ligacao_Dmv_New As Double = Nothing
+        ' Ids of write-off rows stored before any header, each after a comma.
+        Dim Id_Report_Orphans As String = String.Empty
         Dim Id_Laudo_Almox As Double = Nothing
         Dim Id_Saida_Almox As Double = Nothing
         Dim Id_Material As Double = Nothing
@@ -204,8 +206,8 @@ Partial Public Module Mod_Query
                                             Consulta_sql += "  `dt_cadastro` = CURRENT_TIMESTAMP()" & vbCrLf
                                             ' Write-off rows point at the first header of this
                                             ' change. If the old parameters had no positive
-                                            ' Id_Table, no header has been inserted yet and these
-                                            ' rows get id_parent 0.
+                                            ' Id_Table, no header has been inserted yet: these
+                                            ' rows get id_parent 0 until the new header links them.
                                             Consulta_sql += ", `id_parent` = " & Id_Ramal_Ligacao_Dmv & vbCrLf
                                             Consulta_sql += ", `id_prj` = " & IIf(Id_Prj > 0, Id_Prj, "NULL") & vbCrLf
                                             Consulta_sql += ", `sg_prj` = " & Clas_Main.Set_String_MySql_Id(Id_Prj, IIf(Not IsNothing(.Cells("sg_prj").Value), .Cells("sg_prj").Value, ""), True) & vbCrLf
@@ -235,6 +237,7 @@ Partial Public Module Mod_Query
                                             Consulta_sql += ", `ativo` = 1" & vbCrLf
                                             Consulta_sql += Mod_Head.Set_User_Table_Name("", "")
                                             Clas_MySQL.Adodb_Connection.Execute(Consulta_sql)
+                                            If Id_Ramal_Ligacao_Dmv = 0 Then Id_Report_Orphans &= "," & Mod_Hand.Get_Last_Insert_ID(Clas_Objetos.CO_Table_Ramal_Ligacao_Laudo_Dmv, Clas_Main.Integracao.BD_Falcon)
                                         End If
                                     End If
 
@@ -348,8 +351,9 @@ Partial Public Module Mod_Query
                         ' When an old header was inserted, the value already holds that header's
                         ' id and is kept. The issue rows below then hang off the old header, not
                         ' this one. Only when no old header was written does this take the new
-                        ' header's id.
+                        ' header's id, which the write-off rows stored before it then take.
                         Id_Ramal_Ligacao_Dmv = Mod_Hand.Get_Last_Insert_ID(Clas_Objetos.CO_Table_Ramal_Ligacao_Dmv, Clas_Main.Integracao.BD_Falcon)
+                        Link_Report_Rows(Clas_Objetos.CO_Table_Ramal_Ligacao_Laudo_Dmv, Id_Ramal_Ligacao_Dmv, Id_Report_Orphans)
                     End If
 
                     ' Same rule as for the removed connection: the situation becomes installed

@@ -24,6 +24,8 @@ Partial Public Module Mod_Query
         ' id_parent 0 and becomes the parent. Every later row in all four tables is stored with
         ' its id, so the group can be read back as one movement.
         Dim id_parent As Double = 0
+        ' Ids of report rows stored while id_parent was still 0, each after a comma.
+        Dim id_report_orphans As String = String.Empty
         Dim id_eq_mov As Long = 0
         Dim id_notable_point As Double = 0
         ' These two hold only the id of the last valid row of their grid. With several rows per
@@ -204,8 +206,8 @@ Partial Public Module Mod_Query
             End With
 
             ' Runs after the removed points so that id_parent is already set when one of them was
-            ' valid. If none was, these rows are stored with whatever id_parent holds at this
-            ' point, which can be 0.
+            ' valid. If none was, these rows are stored with id_parent 0 and their ids are kept, so
+            ' the installed row that becomes the parent links them.
             With DataGridView_Owner_Report
 
                 If .Rows.Count > 0 Then
@@ -247,6 +249,7 @@ Partial Public Module Mod_Query
                                 sql_pre_job &= Set_User_Table_Name("", "")
 
                                 Adodb_Connection.Execute(sql_pre_job)
+                                If id_parent = 0 Then id_report_orphans &= "," & Get_Last_Insert_ID(Clas_Objetos.CO_Table_Ponto_Notavel_Laudo_Dmv, Integracao.BD_Falcon)
 
                             End If
 
@@ -258,8 +261,8 @@ Partial Public Module Mod_Query
 
             End With
 
-            ' If no removed row was valid, the first installed row becomes the parent instead. The
-            ' report rows above were then stored before any parent existed.
+            ' If no removed row was valid, the first installed row becomes the parent instead, and
+            ' the report rows above, stored before any parent existed, are linked to it.
             With DataGridView_Owner_New
 
                 If .Rows.Count > 0 Then
@@ -365,6 +368,7 @@ Partial Public Module Mod_Query
                                 ' when no earlier row has set it.
                                 If id_parent = 0 Then
                                     id_parent = Get_Last_Insert_ID(Clas_Objetos.CO_Table_Ponto_Notavel_Dmv, Integracao.BD_Falcon)
+                                    Link_Report_Rows(Clas_Objetos.CO_Table_Ponto_Notavel_Laudo_Dmv, id_parent, id_report_orphans)
                                 End If
 
                                 ' Installed points always move to the installed situation, using

@@ -37,6 +37,8 @@ Partial Module Mod_Query
             ' grids. For example, if the first old row gets id 500, every other row is written
             ' with id_parent = 500.
             Dim Id_Parent As Double = 0
+            ' Ids of report rows stored while Id_Parent was still 0, each after a comma.
+            Dim Id_Report_Orphans As String = String.Empty
 
             Dim Id_Segmento_Baixa_Tensao As Double = 0
             Dim Id_Tipo_Pnt_Movimento As Long = 0
@@ -265,7 +267,7 @@ Partial Module Mod_Query
 
             ' Report rows take whatever Id_Parent the old-segment loop left behind. This loop runs
             ' before the new-segment loop. If no old row was inserted, report rows are written
-            ' with id_parent = 0.
+            ' with id_parent = 0 and linked once the first new row becomes the parent.
             With DataGridView_Owner_Report
                 If .Rows.Count > 0 Then
                     For Each _Row_ As DataGridViewRow In .Rows
@@ -317,6 +319,7 @@ Partial Module Mod_Query
                                 Query &= Set_User_Table_Name("", "")
 
                                 Adodb_Connection.Execute(Query)
+                                If Id_Parent = 0 Then Id_Report_Orphans &= "," & Get_Last_Insert_ID(CO_Table_Segmento_Baixa_Tensao_Laudo_Dmv, Integracao.BD_Falcon)
 
                             End If
                         End With
@@ -468,6 +471,7 @@ Partial Module Mod_Query
                                 Adodb_Connection.Execute(Query)
                                 If Id_Parent = 0 Then
                                     Id_Parent = Get_Last_Insert_ID(CO_Table_Segmento_Baixa_Tensao_Dmv, Integracao.BD_Falcon)
+                                    Link_Report_Rows(CO_Table_Segmento_Baixa_Tensao_Laudo_Dmv, Id_Parent, Id_Report_Orphans)
                                 End If
 
                                 ' Installed segments always queue the installed situation,

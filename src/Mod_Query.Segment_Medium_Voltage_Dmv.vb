@@ -25,6 +25,8 @@ Partial Public Module Mod_Query
             Dim Sql As String = String.Empty
             ' Stays 0 until the first segment row has been inserted.
             Dim Id_Dmv As Double = 0.0
+            ' Ids of report rows stored while Id_Dmv was still 0, each after a comma.
+            Dim Id_Report_Orphans As String = String.Empty
             Dim Id_Tipo_Ponto_Movimento As Long = 0
             Dim Id_Segmento_Media_Tensao As Double = 0.0
             Dim Id_Tipo_Equipamento_Movimento As Long = 0
@@ -332,6 +334,8 @@ Partial Public Module Mod_Query
                                 ' Inserindo os dados no BD.
                                 ' 
                                 Adodb_Connection.Execute(Sql)
+                                ' Stored before any parent existed: linked by the first new segment row.
+                                If Id_Dmv = 0 Then Id_Report_Orphans &= "," & Get_Last_Insert_ID(CO_Table_Segmento_Media_Tensao_Laudo_Dmv, Integracao.BD_Falcon)
 
                             End If
 
@@ -492,8 +496,9 @@ Partial Public Module Mod_Query
                                 '
                                 If Id_Dmv = 0 Then
                                     ' When the removed grid saved nothing, the first new segment
-                                    ' row becomes the parent.
+                                    ' row becomes the parent, also of the report rows saved before.
                                     Id_Dmv = Get_Last_Insert_ID(CO_Table_Segmento_Media_Tensao_Dmv, Integracao.BD_Falcon)
+                                    Link_Report_Rows(CO_Table_Segmento_Media_Tensao_Laudo_Dmv, Id_Dmv, Id_Report_Orphans)
                                 End If
 
                                 '

@@ -18,6 +18,21 @@ Partial Public Module Mod_Query
 
     End Function
 
+    ''' <summary>
+    ''' Gives Id_Parent to the report rows of a movement that were stored before its parent row
+    ''' existed. Ids holds their ids, each one after a comma; when it is empty nothing runs.
+    ''' </summary>
+    Private Sub Link_Report_Rows(Table_Name As String, Id_Parent As Double, Ids As String)
+
+        If Ids.Length = 0 Then Return
+
+        Dim Link As New Command With {.ActiveConnection = Adodb_Connection, .CommandText = "UPDATE `" & Falcon_Sup.Clas_Main.Integracao.BD_Falcon.Replace("`", "") & "`.`" & Table_Name.Replace("`", "") & "` SET `id_parent` = ? WHERE FIND_IN_SET(`id`, ?)"}
+        Link.Parameters.Append(Link.CreateParameter(Value:=Id_Parent))
+        Link.Parameters.Append(Link.CreateParameter(Value:=Ids.Substring(1)))
+        Link.Execute()
+
+    End Sub
+
     Public Function Valid_Registry_Update(Table_Name As String, Query_Details As String,
                                           Optional Schema_Name As String = "") As Boolean
 

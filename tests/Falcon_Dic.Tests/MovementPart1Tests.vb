@@ -60,8 +60,9 @@ Public Class MovementPart1Tests
                             "id_tipo_pnt_causas", 7, "sg_tipo_pnt_causas", "AB", "ds_tipo_pnt_causas", "Abalroamento", "id_tipo_pnt_mov_clas", 2,
                             "sg_tipo_pnt_mov_clas", "MC", "ds_tipo_pnt_mov_clas", "Classe", "desativa", 1)
         Dim New_Grid = Grid(Point_Columns, "id_ponto_notavel", 10002, "sg_ponto_notavel", "P2", "ds_ponto_notavel", "Poste dois", "dt_movimento", Day, "desativa", 0)
-        Dim Report = Grid({"id_laudo_almox", "id_material_origem", "id_prj", "sg_prj", "ds_prj", "ds_laudo_almox", "descr_material_origem", "unidade_origem",
-                           "quantidade_origem", "almox_origem", "destino", "unidade_destino", "quantidade_destino", "almox_destino"})
+        Dim Report_Columns As String() = {"id_laudo_almox", "id_material_origem", "id_prj", "sg_prj", "ds_prj", "ds_laudo_almox", "descr_material_origem", "unidade_origem",
+                                          "quantidade_origem", "almox_origem", "destino", "unidade_destino", "quantidade_destino", "almox_destino"}
+        Dim Report = Grid(Report_Columns)
         Dim Out = Grid({"id_saida_almox", "id_material", "id_prj", "sg_prj", "ds_prj", "ds_saida_almox", "descricao", "unidade",
                         "quantidade_requisitada", "quantidade_saida", "quantidade_devolvida"}, "id_saida_almox", 9, "id_material", 8, "quantidade_saida", 2)
         Dim Call_Form As New Clas_Forms.Call_Forms With {.Rule_Mov = Clas_Objetos.CO_Rule_Mov_Eq_Replace}
@@ -77,6 +78,11 @@ Public Class MovementPart1Tests
         Assert.Equal("3", Str("SELECT `id_situacao_ponto_notavel` FROM `falcon`.`ponto_notavel` WHERE `id` = 10001"))
         Assert.Equal("2024-05-06", Str("SELECT DATE_FORMAT(`dt_desativacao`, '%Y-%m-%d') FROM `falcon`.`ponto_notavel_pat` WHERE `id` = 10001"))
         Assert.Equal("ativo.svg", Wait_For("SELECT `arquivo_simbologia` FROM `falcon`.`ponto_notavel` WHERE `id` = 10002", "ativo.svg"))
+        ' With no removed point, the report rows take the installed row as their parent.
+        Ui.Run_Answering(Sub() Ok = Mod_Query.Add_Notable_Point_Dmv(Grid(Point_Columns, "id_ponto_notavel", 10003, "dt_movimento", Day, "desativa", 0), Grid(Point_Columns),
+                                                                    Grid(Report_Columns, "id_laudo_almox", 10003, "id_material_origem", 6), Grid({"id_saida_almox"}), Call_Form))
+        Assert.True(Ok, String.Join(" | ", Ui.Messages))
+        Assert.Equal(Str("SELECT `id` FROM `falcon`.`ponto_notavel_dmv` WHERE `id_ponto_notavel` = 10003"), Str("SELECT MAX(`id_parent`) FROM `falcon`.`ponto_notavel_laudo_dmv` WHERE `id_laudo_almox` = 10003"))
     End Sub
 
     <Fact>

@@ -117,6 +117,18 @@ Public Class MovementPart2bTests
         Next
     End Sub
 
+    Private Shared ReadOnly Report_Columns As String() = {"id_laudo_almox", "id_material_origem", "id_prj", "sg_prj", "ds_prj", "ds_laudo_almox", "descr_material_origem", "unidade_origem", "quantidade_origem", "almox_origem",
+                                                         "destino", "unidade_destino", "quantidade_destino", "almox_destino", "vl_fator_conversao", "vl_total_comprimento", "vl_total_kg"}
+
+    ''' <summary>Installs segment 11101 with no removed segment: the report row, stored before any parent, takes the installed row as its parent.</summary>
+    Private Shared Sub Report_Takes_The_Installed_Parent(ByVal Kind As String, ByVal Add As Func(Of DataGridView, DataGridView, DataGridView, DataGridView, Boolean))
+        Dim Cols = Segment_Columns(Kind)
+        Dim Ok As Boolean
+        Ui.Run_Answering(Sub() Ok = Add(Grid(Cols, "id_segmento_" & Kind, 11101, "dt_movimento", Day, "desativa", 0), Grid(Cols), Grid(Report_Columns, "id_laudo_almox", 11105, "id_material_origem", 6), Grid({"id_saida_almox"})))
+        Assert.True(Ok, String.Join(" | ", Ui.Messages))
+        Assert.Equal(Str("SELECT MAX(`id`) FROM `falcon`.`segmento_" & Kind & "_dmv` WHERE `id_segmento_" & Kind & "` = 11101"), Str("SELECT MAX(`id_parent`) FROM `falcon`.`segmento_" & Kind & "_laudo_dmv` WHERE `id_laudo_almox` = 11105"))
+    End Sub
+
     ''' <summary>Replaces segment 11102 by 11101 through the grids of a movement; the old row carries cause and class labels.</summary>
     Private Shared Function Replace_Segment(ByVal Kind As String, ByVal Add As Func(Of DataGridView, DataGridView, DataGridView, DataGridView, Boolean)) As Boolean
         Dim Cols = Segment_Columns(Kind)
@@ -124,8 +136,7 @@ Public Class MovementPart2bTests
                             "ds_tipo_pnt_causas", "Abalroamento", "id_tipo_pnt_mov_clas", 2, "sg_tipo_pnt_mov_clas", "MC", "ds_tipo_pnt_mov_clas", "Classe", "desativa", 0)
         Dim New_Grid = Grid(Cols, "id_segmento_" & Kind, 11101, "sg_segmento_" & Kind, "S-1", "dt_movimento", Day, "id_tipo_pnt_causas", 7, "sg_tipo_pnt_causas", "AB",
                             "ds_tipo_pnt_causas", "Abalroamento", "id_tipo_pnt_mov_clas", 2, "ds_tipo_pnt_mov_clas", "Classe", "desativa", 0)
-        Dim Report = Grid({"id_laudo_almox", "id_material_origem", "id_prj", "sg_prj", "ds_prj", "ds_laudo_almox", "descr_material_origem", "unidade_origem", "quantidade_origem", "almox_origem",
-                           "destino", "unidade_destino", "quantidade_destino", "almox_destino", "vl_fator_conversao", "vl_total_comprimento", "vl_total_kg"})
+        Dim Report = Grid(Report_Columns)
         Dim Out = Grid({"id_saida_almox", "id_material", "id_prj", "sg_prj", "ds_prj", "ds_saida_almox", "descricao", "unidade", "quantidade_requisitada", "quantidade_saida",
                         "quantidade_devolvida", "vl_fator_conversao", "vl_total_comprimento", "vl_total_kg"}, "id_saida_almox", 9, "id_material", 8, "quantidade_saida", 2)
         Dim Ok As Boolean
@@ -147,6 +158,7 @@ Public Class MovementPart2bTests
         Assert.Equal("2024-05-06", Str("SELECT DATE_FORMAT(`dt_imobilizacao`, '%Y-%m-%d') FROM `falcon`.`segmento_media_tensao_pat` WHERE `id` = 11101"))
         Assert.Equal("RET", Str("SELECT `sg_situacao_segmento_media_tensao` FROM `falcon`.`segmento_media_tensao` WHERE `id` = 11102"))
         Assert.Equal("2024-05-06", Str("SELECT DATE_FORMAT(`dt_retirado`, '%Y-%m-%d') FROM `falcon`.`segmento_media_tensao` WHERE `id` = 11102"))
+        Report_Takes_The_Installed_Parent("media_tensao", Function(N, O, R, S) Mod_Query.Add_Segment_Medium_Voltage_Dmv(N, O, R, S))
     End Sub
 
     <Fact>
@@ -198,6 +210,7 @@ Public Class MovementPart2bTests
         Assert.Equal("Abalroamento", Str("SELECT `ds_tipo_pnt_causas` FROM `falcon`.`segmento_baixa_tensao_dmv` WHERE `id_segmento_baixa_tensao` = 11101"))
         Assert.Equal("INS", Wait_For("SELECT `sg_situacao_segmento_baixa_tensao` FROM `falcon`.`segmento_baixa_tensao` WHERE `id` = 11101", "INS"))
         Assert.Equal("RET", Str("SELECT `sg_situacao_segmento_baixa_tensao` FROM `falcon`.`segmento_baixa_tensao` WHERE `id` = 11102"))
+        Report_Takes_The_Installed_Parent("baixa_tensao", Function(N, O, R, S) Mod_Query.Add_Segment_Lower_Voltage_Dmv(N, O, R, S))
     End Sub
 
     <Fact>
@@ -272,6 +285,11 @@ Public Class MovementPart2bTests
         Mod_Query.Create_Job_Upd_Call_Extension()
         Assert.Equal("PA", Wait_For("SELECT `sg_ponto_notavel_1` FROM `falcon`.`ramal_ligacao_dlo` WHERE `id` = 11101", "PA"))
         Assert.Equal("R", Wait_For("SELECT `tipo_instalacao` FROM `falcon`.`ramal_ligacao` WHERE `id` = 11101", "R"))
+        ' With no removed connection, the write-off rows take the new header as their parent.
+        Ui.Run_Answering(Sub() Ok = Mod_Query.Add_Call_Extension_Dmv(New Clas_Dmv.Dmv_Parameters, New Clas_Dmv.Dmv_Parameters With {.Id_Table = 11101, .Dt_Moviment = Day, .Amount_Unity = 2},
+                                                                     Grid(Report_Columns, "id_laudo_almox", 11105, "id_material_origem", 6), Nothing))
+        Assert.True(Ok, String.Join(" | ", Ui.Messages))
+        Assert.Equal(Str("SELECT MAX(`id`) FROM `falcon`.`ramal_ligacao_dmv` WHERE `id_ramal_ligacao` = 11101"), Str("SELECT MAX(`id_parent`) FROM `falcon`.`ramal_ligacao_laudo_dmv` WHERE `id_laudo_almox` = 11105"))
     End Sub
 
     <Fact>
