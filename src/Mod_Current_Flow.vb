@@ -428,6 +428,15 @@ Public Module Mod_Current_Flow
                                 id_ponto_notavel_2_r = IIf(IsDBNull(.Fields("id_ponto_notavel_2").Value), 0, .Fields("id_ponto_notavel_2").Value)
                                 posicao_2_r = IIf(IsDBNull(.Fields("posicao_2").Value), 0, .Fields("posicao_2").Value)
 
+                                ' A neighbour that a deeper call numbered after this recordset was
+                                ' read is skipped, so it is neither written again nor walked twice.
+                                Dim Numbered As New ADODB.Command With {.ActiveConnection = Clas_MySQL.Adodb_Connection, .CommandText = "SELECT 1 FROM `teste_flecha` WHERE `id_segmento_media_tensao` = ? AND `sequencia` IS NOT NULL AND `sequencia_det` IS NOT NULL"}
+                                Numbered.Parameters.Append(Numbered.CreateParameter(Value:=id_segmento_media_tensao_r))
+                                If Numbered.Execute().RecordCount > 0 Then
+                                    .MoveNext()
+                                    Continue While
+                                End If
+
                                 ' Next detail number among segments of the same unit that share
                                 ' this sequence. For example, if two of them already hold
                                 ' sequencia_det 1 and 2, this segment gets 3.

@@ -157,11 +157,12 @@ Public Class BusinessRulesTests
     <Fact>
     Public Sub Arrow_Trial_Numbers_Segments_Outward_From_The_Entry_Point()
         Db.Exec("DELETE FROM `falcon`.`teste_flecha`")
-        Db.Exec("INSERT INTO `falcon`.`teste_flecha` (`id_segmento_media_tensao`, `id_un_seccionador`, `id_ponto_notavel_1`, `id_ponto_notavel_2`, `sequencia`, `sequencia_det`) VALUES (1, 5, 13005, 2, 9, 9), (2, 5, 2, 3, NULL, NULL), (3, 5, 3, 4, NULL, NULL), (4, 6, 50, 51, NULL, NULL)")
+        Db.Exec("INSERT INTO `falcon`.`teste_flecha` (`id_segmento_media_tensao`, `id_un_seccionador`, `id_ponto_notavel_1`, `id_ponto_notavel_2`, `sequencia`, `sequencia_det`) VALUES (1, 5, 13005, 2, 9, 9), (2, 5, 2, 3, NULL, NULL), (3, 5, 3, 4, NULL, NULL), (4, 6, 50, 51, NULL, NULL), (5, 5, 3, 6, NULL, NULL)")
         Ui.Run_Answering(AddressOf Mod_Current_Flow.Teste_Flecha_1)
         Assert.Empty(Ui.Messages)
         Dim Numbers As String = CStr(Db.Scalar("SELECT GROUP_CONCAT(CONCAT(`id_segmento_media_tensao`, ':', IFNULL(`sequencia`, '-'), '.', IFNULL(`sequencia_det`, '-')) ORDER BY `id_segmento_media_tensao`) FROM `falcon`.`teste_flecha`"))
-        Assert.Equal("1:1.1,2:1.2,3:2.1,4:-.-", Numbers)
+        ' Segment 5 is numbered once, from segment 3 that reaches it first, not again by the walk from segment 2.
+        Assert.Equal("1:1.1,2:1.2,3:2.1,4:-.-,5:3.1", Numbers)
     End Sub
 
     <Fact>
