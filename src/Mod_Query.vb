@@ -52,9 +52,10 @@ Partial Public Module Mod_Query
             If Str_Exec.EndsWith(",") Then
 
                 ' Turns the SET list into a "some value differs" test, e.g. "`cd`='A',
-                ' `ds`='B'," becomes "`cd`<>'A' OR `ds`<>'B'".
-                Str_Exec = Str_Exec.Substring(0, (Str_Exec.Length - 1)) _
-                        .Replace(",", " OR ").Replace("OR  ", "OR ").Replace("=", "<>")
+                ' `ds`='B'," becomes "`cd`<>'A' OR `ds`<>'B'". Quoted values are kept as they
+                ' are, so a comma or equals sign inside one is not rewritten.
+                Str_Exec = System.Text.RegularExpressions.Regex.Replace(Str_Exec.Substring(0, (Str_Exec.Length - 1)), "'(?:[^'\\]|\\.|'')*'|, ?|=",
+                        Function(Part) If(Part.Value.StartsWith("'"), Part.Value, If(Part.Value = "=", "<>", " OR ")))
 
                 ' The text after WHERE keeps the row selection, e.g. "(`cd`<>'A' OR `ds`<>'B')
                 ' AND `id`=5".

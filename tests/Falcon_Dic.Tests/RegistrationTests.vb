@@ -207,6 +207,10 @@ Public Class RegistrationTests
         Assert.False(Mod_Query.Valid_Registry_In_Use("regiao", 901, Nothing, "", True))
         Assert.True(Mod_Query.Valid_Registry_In_Use("regiao", 902, Nothing, "", True))
         Assert.False(Mod_Query.Valid_Registry_In_Use("regiao", 902, {"t_reg_poste"}, "", True))
+        ' An update is a change only when a value differs, a comma or equals sign inside a value included.
+        Db.Exec("UPDATE `falcon`.`regiao` SET `descricao` = 'Sul, a=b' WHERE `id` = 903")
+        Assert.False(Mod_Query.Valid_Registry_Update("regiao", "`sigla`='SUL', `descricao`='Sul, a=b', `id_usuario` = 7 WHERE `id` = 903"))
+        Assert.True(Mod_Query.Valid_Registry_Update("regiao", "`sigla`='SUL', `descricao`='Sul', `id_usuario` = 7 WHERE `id` = 903"))
 
         Ui.Run_Answering(Sub() Result = Mod_Query.Exclude(F, "regiao", 901), AddressOf Answer_Yes)
         Assert.True(Result)
