@@ -1026,7 +1026,8 @@ Public Module Mod_Structure_Table
 
             ' Both filters are case-insensitive substring tests. An empty Not_Contains excludes
             ' every table, because every name contains "". Table_Structure holds one row per
-            ' column, so the same table name repeats and is skipped once already in Result.
+            ' column, so the same table name repeats and is skipped once already in Result, as a
+            ' whole comma-separated name.
             For Each row_data In Table_Structure.FindAll(Function(p) p.Istr_Schema_Name.Replace("`", "") = Schema_Name.Replace("`", "") And
                                                                      p.Istr_Table_Name.Replace("`", "").ToLower.Contains(Value_Contains.ToLower) And
                                                                      Not p.Istr_Table_Name.Replace("`", "").ToLower.Contains(Not_Contains.ToLower))
@@ -1034,7 +1035,7 @@ Public Module Mod_Structure_Table
                 'Verificar se não está nos ignorados
                 If Not Tables_Exclude.Contains(row_data.Istr_Table_Name) Then
                     'Verificar se não já foi inserido
-                    If Not Result.Contains(row_data.Istr_Table_Name) Then
+                    If Not ("," & Result & ",").Contains("," & row_data.Istr_Table_Name & ",") Then
                         'Montar a string
                         Result &= IIf(Result.Trim.Length > 0, ",", "") & row_data.Istr_Table_Name
                     End If

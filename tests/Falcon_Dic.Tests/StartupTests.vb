@@ -65,6 +65,8 @@ Public Class StartupTests
             Clas_Main.Integracao.BD_Medicao = ""
             Clas_Main.Integracao.BD_Vida = ""
             Assert.True(Mod_Structure_Table.Valid_Column_Exists("regiao", "sigla", "falcon"))
+            ' A table whose name lies inside a name listed before it is listed too.
+            Assert.Contains("un_seccionador", Mod_Structure_Table.Get_Tables_Name_Contains("un_seccionador", "_dmv"))
         Finally
             Clas_Main.Integracao.BD_Medicao = Medicao
             Clas_Main.Integracao.BD_Vida = Vida
