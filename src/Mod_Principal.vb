@@ -673,7 +673,8 @@ Public Module Mod_Principal
                                         ' The box is checked only when the stored value equals 1.
                                         CType(Control_Loop, Windows.Forms.CheckBox).Checked = IIf(IIf(IsDBNull(rst.Fields(strColuna).Value), 0, rst.Fields(strColuna).Value) = 1, True, False)
                                     ElseIf TypeOf Control_Loop Is Windows.Forms.DateTimePicker Then
-                                        CType(Control_Loop, Windows.Forms.DateTimePicker).Value = IIf(IsDBNull(rst.Fields(strColuna).Value), Nothing, rst.Fields(strColuna).Value)
+                                        ' A NULL date is shown as 01/01/1900, the no-date value.
+                                        CType(Control_Loop, Windows.Forms.DateTimePicker).Value = IIf(IsDBNull(rst.Fields(strColuna).Value), "01/01/1900", rst.Fields(strColuna).Value)
                                     End If
                                 Next
                                 rst.MoveNext()

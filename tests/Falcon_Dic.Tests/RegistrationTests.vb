@@ -289,8 +289,12 @@ Public Class RegistrationTests
         Assert.Equal("5|P5|Rua B", Box(F, "Txt_Id").Text & "|" & Box(F, "Txt_Descricao").Text & "|" & Box(F, "Txt_Ds_Cep_Logradouro").Text)
 
         Dim R As Form = Regiao_Form()
-        Ui.Run_Answering(Sub() Mod_Principal.Load_Dinamic_Dice(New TextBox With {.Name = "Txt_Id_Regiao"}, {Box(R, "Txt_Sigla"), Box(R, "Txt_Descricao")}, "`id` = 902"))
-        Assert.Equal("OES|Oeste", Box(R, "Txt_Sigla").Text & "|" & Box(R, "Txt_Descricao").Text)
+        ' A NULL date reaches its picker as the no-date value, and the boxes after it are filled.
+        Db.Exec("UPDATE `falcon`.`regiao` SET `dt_cadastro` = NULL WHERE `id` = 902")
+        Dim Picker As New DateTimePicker With {.Name = "Dtp_Dt_Cadastro"}
+        Ui.Run_Answering(Sub() Mod_Principal.Load_Dinamic_Dice(New TextBox With {.Name = "Txt_Id_Regiao"}, {Picker, Box(R, "Txt_Sigla"), Box(R, "Txt_Descricao")}, "`id` = 902"))
+        Assert.Empty(Ui.Messages)
+        Assert.Equal("OES|Oeste|1900", Box(R, "Txt_Sigla").Text & "|" & Box(R, "Txt_Descricao").Text & "|" & Picker.Value.Year)
     End Sub
 
     ' ---------------- Lookup groups ----------------
