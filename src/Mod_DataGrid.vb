@@ -588,13 +588,13 @@ Public Module Mod_DataGrid
 
         Next
 
-        If DirectCast(ToolStrip_Filters(Int_Index_ToolStrip_Filters).Items.Item(Int_Index_ToolStripTextBox_Total), System.Windows.Forms.ToolStripTextBox).Name.Contains("_Tst_Qtd_") Then
+        If Int_Index_ToolStripTextBox_Total >= 0 AndAlso DirectCast(ToolStrip_Filters(Int_Index_ToolStrip_Filters).Items.Item(Int_Index_ToolStripTextBox_Total), System.Windows.Forms.ToolStripTextBox).Name.Contains("_Tst_Qtd_") Then
 
             Value_Km = 1
             Istr_Type_Classe = "#0"
             Int_Factor_Divide = 1
 
-        ElseIf DirectCast(ToolStrip_Filters(Int_Index_ToolStrip_Filters).Items.Item(Int_Index_ToolStripTextBox_Total), System.Windows.Forms.ToolStripTextBox).Name.Contains("_Tst_Km_") Then
+        ElseIf Int_Index_ToolStripTextBox_Total >= 0 AndAlso DirectCast(ToolStrip_Filters(Int_Index_ToolStrip_Filters).Items.Item(Int_Index_ToolStripTextBox_Total), System.Windows.Forms.ToolStripTextBox).Name.Contains("_Tst_Km_") Then
 
             Value_Km = 0
             Istr_Type_Classe = "#,#####0.00000"

@@ -54,6 +54,10 @@ Public Class GridFilterTests
         Next
         Mod_DataGrid.Totalize_Sub_Tables_DataGridView_Toolstrip(Grid, {Length})
         Assert.Equal({Format$(3.5, "#,#####0.00000"), Format$(2.25, "#,#####0.00000"), Format$(1.75, "#,#####0.00000")}, Length.Items.Cast(Of ToolStripItem)().Select(Function(T) T.Text).ToArray())
+        ' A toolstrip without a total box, whose name gives the count or length mode, runs without failing.
+        Dim No_Total As New ToolStrip With {.Name = "Tsp_Grid_Trecho"}
+        No_Total.Items.Add(New ToolStripTextBox With {.Name = "Tsp_Grid_Trecho_Tst_Qtd_Urbano"})
+        Mod_DataGrid.Totalize_Sub_Tables_DataGridView_Toolstrip(Grid, {No_Total})
     End Sub
 
     <Fact>
