@@ -1292,6 +1292,10 @@ Public Module Mod_DataGrid
             If Not Alias_Value Is Nothing Then
 
                 lng_Find_Alias = Array.IndexOf(Alias_Value, Left(ColumnDGV.Name, InStr(ColumnDGV.Name, "_", CompareMethod.Binary)))
+
+                '*p Coluna cujo prefixo não é de nenhum apelido, como uma calculada, mantém o próprio cabeçalho
+                If lng_Find_Alias < 0 Then Continue For
+
                 Istr_Column_Name = ColumnDGV.Name.Replace(Alias_Value(lng_Find_Alias), "")
 
             Else
