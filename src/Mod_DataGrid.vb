@@ -1296,7 +1296,7 @@ Public Module Mod_DataGrid
                 '*p Coluna cujo prefixo não é de nenhum apelido, como uma calculada, mantém o próprio cabeçalho
                 If lng_Find_Alias < 0 Then Continue For
 
-                Istr_Column_Name = ColumnDGV.Name.Replace(Alias_Value(lng_Find_Alias), "")
+                Istr_Column_Name = ColumnDGV.Name.Substring(Alias_Value(lng_Find_Alias).Length)
 
             Else
 

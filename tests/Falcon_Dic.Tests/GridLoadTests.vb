@@ -146,10 +146,11 @@ Public Class GridLoadTests
         Mod_DataGrid.Fill_DataGrigView_Replace_Headers(Grid, Nothing, {"grid_trecho"}, {"falcon"}, {""})
         Assert.Equal({"Código", "Descrição", "Cadastro"}, Grid.Columns.Cast(Of DataGridViewColumn)().Select(Function(C) C.HeaderText).ToArray())
         Assert.Equal(GetType(Date), Grid.Columns("dt_cadastro").ValueType)
-        ' Aliased columns are named from their alias's table; a column of no alias keeps its own header.
-        Ui.Run_Answering(Sub() Mod_DataGrid.Fill_DataGridView("SELECT `t`.`id` AS `t_id`, `t`.`descricao` AS `t_descricao`, 1 AS `total` FROM `falcon`.`grid_trecho` `t`", Grid))
+        ' Aliased columns are named from their alias's table, with only the leading alias taken off; a column of no alias keeps its own header.
+        Ui.Run_Answering(Sub() Mod_DataGrid.Fill_DataGridView("SELECT `t`.`id` AS `t_id`, `t`.`dt_cadastro` AS `t_dt_cadastro`, 1 AS `total` FROM `falcon`.`grid_trecho` `t`", Grid))
         Mod_DataGrid.Fill_DataGrigView_Replace_Headers(Grid, {"t_"}, {"grid_trecho"}, {"falcon"}, {""})
-        Assert.Equal({"Código", "Descrição", "total"}, Grid.Columns.Cast(Of DataGridViewColumn)().Select(Function(C) C.HeaderText).ToArray())
+        Assert.Equal({"Código", "Cadastro", "total"}, Grid.Columns.Cast(Of DataGridViewColumn)().Select(Function(C) C.HeaderText).ToArray())
+        Assert.Equal(GetType(Date), Grid.Columns("t_dt_cadastro").ValueType)
     End Sub
 
 End Class
